@@ -1,0 +1,12 @@
+namespace TC.DAL.DataMGT.DTO
+{
+    public class ChartDataDTO : BaseDTO
+    {
+        public decimal XValue;
+        public decimal YValue;
+
+        public ChartDataDTO()
+        {
+        }
+    }
+}

@@ -1,0 +1,13 @@
+using System.Collections.Generic;
+
+namespace TC.DAL.DataMGT.DTO
+{
+    public class MarkbookMaintGroupElementStudentListDTO : BaseDTO
+    {
+        /// <summary>
+        /// The list starts empty rather than null, so callers can add or iterate without a null
+        /// check.
+        /// </summary>
+        public List<MarkbookMaintGroupElementStudentDTO> DTOlist = new List<MarkbookMaintGroupElementStudentDTO>();
+    }
+}

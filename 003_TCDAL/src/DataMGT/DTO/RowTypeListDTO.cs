@@ -1,0 +1,14 @@
+using System.Collections.Generic;
+using TC.DAL.DataMGT.Interfaces;
+
+namespace TC.DAL.DataMGT.DTO
+{
+    public class RowTypeListDTO : BaseDTO
+    {
+        /// <summary>
+        /// The list starts empty rather than null, so callers can add or iterate without a null
+        /// check.
+        /// </summary>
+        public List<RowTypeDTO> DTOlist = new List<RowTypeDTO>();
+    }
+}

@@ -1,0 +1,13 @@
+using System.Collections.Generic;
+
+namespace TC.DAL.DataMGT.DTO
+{
+    public class StaffListDTO : BaseDTO
+    {
+        /// <summary>
+        /// The list starts empty rather than null, so callers can add or iterate without a null
+        /// check.
+        /// </summary>
+        public List<StaffDTO> DTOlist = new List<StaffDTO>();
+    }
+}

@@ -1,0 +1,8 @@
+using System.Web;
+
+namespace SELDEVEX
+{
+    public class AuditLog
+    {
+    }
+}

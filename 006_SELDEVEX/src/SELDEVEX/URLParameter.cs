@@ -1,0 +1,10 @@
+using System.Web;
+
+namespace SELDEVEX
+{
+    public class URLParameter
+    {
+        public string ParameterName { get; set; }
+        public string ParameterValue { get; set; }
+    }
+}

@@ -1,0 +1,84 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class CAQualTypeGrade
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.ExtendedDataGridView1 = New OneGrade.ExtendedDataGridView()
+        Me.lblSaveInfo = New System.Windows.Forms.Label()
+        Me.SuspendLayout()
+        '
+        'ExtendedDataGridView1
+        '
+        Me.ExtendedDataGridView1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.ExtendedDataGridView1.ColorCells = False
+        Me.ExtendedDataGridView1.ColumnArrayList = Nothing
+        Me.ExtendedDataGridView1.ColumnsToHide = Nothing
+        Me.ExtendedDataGridView1.DataSource = Nothing
+        Me.ExtendedDataGridView1.DataSourceType = ""
+        Me.ExtendedDataGridView1.DefaultSortOrder = ""
+        Me.ExtendedDataGridView1.DetailsForm = Nothing
+        Me.ExtendedDataGridView1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ExtendedDataGridView1.FooterFields = ""
+        Me.ExtendedDataGridView1.FrozenColumns = 0
+        Me.ExtendedDataGridView1.HeaderFontSize = New Decimal(New Integer() {0, 0, 0, 0})
+        Me.ExtendedDataGridView1.Location = New System.Drawing.Point(0, 0)
+        Me.ExtendedDataGridView1.Margin = New System.Windows.Forms.Padding(2)
+        Me.ExtendedDataGridView1.Name = "ExtendedDataGridView1"
+        Me.ExtendedDataGridView1.ParentGridForm = Nothing
+        Me.ExtendedDataGridView1.ReplacementHeaderTextColumnArrayList = Nothing
+        Me.ExtendedDataGridView1.RetainFilterFields = False
+        Me.ExtendedDataGridView1.ShowFooter = False
+        Me.ExtendedDataGridView1.Size = New System.Drawing.Size(212, 186)
+        Me.ExtendedDataGridView1.TabIndex = 0
+        Me.ExtendedDataGridView1.WhereClause = ""
+        '
+        'lblSaveInfo
+        '
+        Me.lblSaveInfo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.lblSaveInfo.AutoSize = True
+        Me.lblSaveInfo.BackColor = System.Drawing.Color.Transparent
+        Me.lblSaveInfo.ForeColor = System.Drawing.Color.Green
+        Me.lblSaveInfo.Location = New System.Drawing.Point(3, 188)
+        Me.lblSaveInfo.Name = "lblSaveInfo"
+        Me.lblSaveInfo.Size = New System.Drawing.Size(50, 13)
+        Me.lblSaveInfo.TabIndex = 51
+        Me.lblSaveInfo.Text = "SaveInfo"
+        Me.lblSaveInfo.Visible = False
+        '
+        'CAQualTypeGrade
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(212, 206)
+        Me.Controls.Add(Me.lblSaveInfo)
+        Me.Controls.Add(Me.ExtendedDataGridView1)
+        Me.Name = "CAQualTypeGrade"
+        Me.Padding = New System.Windows.Forms.Padding(0, 0, 0, 20)
+        Me.Text = "CA Qual Type Grade"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents ExtendedDataGridView1 As ExtendedDataGridView
+    Friend WithEvents lblSaveInfo As Label
+End Class

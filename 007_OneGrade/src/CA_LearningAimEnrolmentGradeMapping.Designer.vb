@@ -1,0 +1,112 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class CA_LearningAimEnrolmentGradeMapping
+    Inherits System.Windows.Forms.Form
+
+    'Form reemplaza a Dispose para limpiar la lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Requerido por el Diseñador de Windows Forms
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
+    'Se puede modificar usando el Diseñador de Windows Forms.  
+    'No lo modifique con el editor de código.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.btnDelete = New System.Windows.Forms.Button()
+        Me.lblSaveInfo = New System.Windows.Forms.Label()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.ExtendedDataGridView1 = New OneGrade.ExtendedDataGridView()
+        Me.SuspendLayout()
+        '
+        'btnDelete
+        '
+        Me.btnDelete.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnDelete.BackColor = System.Drawing.Color.SteelBlue
+        Me.btnDelete.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnDelete.ForeColor = System.Drawing.SystemColors.ButtonHighlight
+        Me.btnDelete.Location = New System.Drawing.Point(11, 170)
+        Me.btnDelete.Margin = New System.Windows.Forms.Padding(2)
+        Me.btnDelete.Name = "btnDelete"
+        Me.btnDelete.Size = New System.Drawing.Size(67, 29)
+        Me.btnDelete.TabIndex = 36
+        Me.btnDelete.Text = "Delete"
+        Me.btnDelete.UseVisualStyleBackColor = False
+        '
+        'lblSaveInfo
+        '
+        Me.lblSaveInfo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.lblSaveInfo.AutoSize = True
+        Me.lblSaveInfo.BackColor = System.Drawing.Color.Transparent
+        Me.lblSaveInfo.ForeColor = System.Drawing.Color.Green
+        Me.lblSaveInfo.Location = New System.Drawing.Point(83, 186)
+        Me.lblSaveInfo.Name = "lblSaveInfo"
+        Me.lblSaveInfo.Size = New System.Drawing.Size(50, 13)
+        Me.lblSaveInfo.TabIndex = 49
+        Me.lblSaveInfo.Text = "SaveInfo"
+        Me.lblSaveInfo.Visible = False
+        '
+        'Label1
+        '
+        Me.Label1.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(86, 170)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(397, 13)
+        Me.Label1.TabIndex = 50
+        Me.Label1.Text = "Mappings are created / updated using the Enrolment Imported Data details screen."
+        '
+        'ExtendedDataGridView1
+        '
+        Me.ExtendedDataGridView1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.ExtendedDataGridView1.ColorCells = False
+        Me.ExtendedDataGridView1.ColumnArrayList = Nothing
+        Me.ExtendedDataGridView1.ColumnsToHide = Nothing
+        Me.ExtendedDataGridView1.DataSource = Nothing
+        Me.ExtendedDataGridView1.DataSourceType = ""
+        Me.ExtendedDataGridView1.DefaultSortOrder = ""
+        Me.ExtendedDataGridView1.DetailsForm = Nothing
+        Me.ExtendedDataGridView1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ExtendedDataGridView1.FooterFields = ""
+        Me.ExtendedDataGridView1.FrozenColumns = 0
+        Me.ExtendedDataGridView1.HeaderFontSize = New Decimal(New Integer() {0, 0, 0, 0})
+        Me.ExtendedDataGridView1.Location = New System.Drawing.Point(0, 0)
+        Me.ExtendedDataGridView1.Margin = New System.Windows.Forms.Padding(2)
+        Me.ExtendedDataGridView1.Name = "ExtendedDataGridView1"
+        Me.ExtendedDataGridView1.ParentGridForm = Nothing
+        Me.ExtendedDataGridView1.ReplacementHeaderTextColumnArrayList = Nothing
+        Me.ExtendedDataGridView1.ShowFooter = False
+        Me.ExtendedDataGridView1.Size = New System.Drawing.Size(521, 166)
+        Me.ExtendedDataGridView1.TabIndex = 0
+        Me.ExtendedDataGridView1.WhereClause = ""
+        '
+        'CA_LearningAimEnrolmentGradeMapping
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(521, 206)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblSaveInfo)
+        Me.Controls.Add(Me.btnDelete)
+        Me.Controls.Add(Me.ExtendedDataGridView1)
+        Me.Name = "CA_LearningAimEnrolmentGradeMapping"
+        Me.Padding = New System.Windows.Forms.Padding(0, 0, 0, 40)
+        Me.Text = "CA Learning Aim - Enrolment Grade Mapping"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents ExtendedDataGridView1 As ExtendedDataGridView
+    Friend WithEvents btnDelete As System.Windows.Forms.Button
+    Friend WithEvents lblSaveInfo As Label
+    Friend WithEvents Label1 As Label
+End Class

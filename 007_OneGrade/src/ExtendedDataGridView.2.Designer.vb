@@ -1,0 +1,63 @@
+Partial Class ExtendedDataGridView
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
+    Friend WithEvents lblRowCount As System.Windows.Forms.Label
+    Friend WithEvents ImgAlert As System.Windows.Forms.PictureBox
+    Friend WithEvents ImgInformation As System.Windows.Forms.PictureBox
+    Friend WithEvents ImgInformationEnrolmentGrade As System.Windows.Forms.PictureBox
+    Friend WithEvents btnFilter As System.Windows.Forms.Button
+    Friend WithEvents tb_QOEPoints_College As System.Windows.Forms.TextBox
+    Friend WithEvents tb_QOEPoints_GCSE_College As System.Windows.Forms.TextBox
+    Friend WithEvents tb_MostRecentCollegeEstPoints As System.Windows.Forms.TextBox
+    Friend WithEvents tb_EnrolmentPoints As System.Windows.Forms.TextBox
+    Friend WithEvents tb_EnrolmentGradeVAScore_vs_MostRecent As System.Windows.Forms.TextBox
+    Friend WithEvents tb_QOEPoints_Final As System.Windows.Forms.TextBox
+    Friend WithEvents tb_QOEPoints_GCSE_Final As System.Windows.Forms.TextBox
+    Friend WithEvents tb_EstPoints_L3VAStu As System.Windows.Forms.TextBox
+    Friend WithEvents tb_EstPoints_AcYrMin1 As System.Windows.Forms.TextBox
+    Friend WithEvents tb_EstPoints_AcYrMin2 As System.Windows.Forms.TextBox
+    Friend WithEvents tb_EstPoints_AcYrMin3 As System.Windows.Forms.TextBox
+    Friend WithEvents tb_ActPoints_L3VAStu As System.Windows.Forms.TextBox
+    Friend WithEvents tb_EnrolmentGradeVAScore_vs_Adj As System.Windows.Forms.TextBox
+    Friend WithEvents tb_EnrolmentGradeVAScore_vs_Orig As System.Windows.Forms.TextBox
+    Friend WithEvents tb_VAScore_L3VAStu As System.Windows.Forms.TextBox
+    Friend WithEvents tb_VAScore_vs_Adj As System.Windows.Forms.TextBox
+    Friend WithEvents tb_VAScore_vs_Orig As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point3_vs_Adj As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point3_vs_Orig As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point3_Points As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point2_vs_Adj As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point2_vs_Orig As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point2_Points As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point1_vs_Adj As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point1_vs_Orig As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point1_Points As System.Windows.Forms.TextBox
+    Friend WithEvents tb_EnrolmentGradeVAScore_vs_AcYr As System.Windows.Forms.TextBox
+    Friend WithEvents tb_EstPoints_AcYr As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point8_Points As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point7_Points As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point6_Points As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point5_Points As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point4_vs_Adj As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point4_vs_Orig As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point4_Points As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point8_vs_MostRecent As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point7_vs_MostRecent As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point6_vs_MostRecent As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point5_vs_MostRecent As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point4_vs_MostRecent As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point3_vs_MostRecent As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point2_vs_MostRecent As System.Windows.Forms.TextBox
+    Friend WithEvents tb_Point1_vs_MostRecent As System.Windows.Forms.TextBox
+    Friend WithEvents tb_VAScore_vs_MostRecent As System.Windows.Forms.TextBox
+    Friend WithEvents tb_IYMostRecent_vs_RecentTarget As System.Windows.Forms.TextBox
+    Friend WithEvents tb_IYMostRecent_vs_Adj As System.Windows.Forms.TextBox
+    Friend WithEvents tb_IYMostRecent_vs_Orig As System.Windows.Forms.TextBox
+    Friend WithEvents tb_IYMostRecentPoints As System.Windows.Forms.TextBox
+    Friend WithEvents lblrecordLimit As System.Windows.Forms.Label
+    Friend WithEvents tb_Point12_vs_MostRecent As System.Windows.Forms.TextBox
+
+End Class

@@ -1,0 +1,122 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class ImportLatestInformation
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.lblSaveInfo = New System.Windows.Forms.Label()
+        Me.ExtendedDataGridView1 = New OneGrade.ExtendedDataGridView()
+        Me.btnClearFilter = New System.Windows.Forms.Button()
+        Me.txtInfo = New System.Windows.Forms.TextBox()
+        Me.SuspendLayout()
+        '
+        'lblSaveInfo
+        '
+        Me.lblSaveInfo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.lblSaveInfo.AutoSize = True
+        Me.lblSaveInfo.BackColor = System.Drawing.Color.Transparent
+        Me.lblSaveInfo.ForeColor = System.Drawing.Color.Green
+        Me.lblSaveInfo.Location = New System.Drawing.Point(80, 186)
+        Me.lblSaveInfo.Name = "lblSaveInfo"
+        Me.lblSaveInfo.Size = New System.Drawing.Size(50, 13)
+        Me.lblSaveInfo.TabIndex = 49
+        Me.lblSaveInfo.Text = "SaveInfo"
+        Me.lblSaveInfo.Visible = False
+        '
+        'ExtendedDataGridView1
+        '
+        Me.ExtendedDataGridView1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.ExtendedDataGridView1.ColorCells = False
+        Me.ExtendedDataGridView1.ColumnArrayList = Nothing
+        Me.ExtendedDataGridView1.ColumnsToHide = Nothing
+        Me.ExtendedDataGridView1.ColumnsToIncludeinSQLbutNotDisplay = Nothing
+        Me.ExtendedDataGridView1.DataSource = Nothing
+        Me.ExtendedDataGridView1.DataSourceType = ""
+        Me.ExtendedDataGridView1.DataViewName = ""
+        Me.ExtendedDataGridView1.DefaultSortOrder = ""
+        Me.ExtendedDataGridView1.DetailsForm = Nothing
+        Me.ExtendedDataGridView1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ExtendedDataGridView1.FooterFields = ""
+        Me.ExtendedDataGridView1.FrozenColumns = 0
+        Me.ExtendedDataGridView1.HeaderFontSize = New Decimal(New Integer() {0, 0, 0, 0})
+        Me.ExtendedDataGridView1.Location = New System.Drawing.Point(0, 0)
+        Me.ExtendedDataGridView1.Margin = New System.Windows.Forms.Padding(2)
+        Me.ExtendedDataGridView1.Name = "ExtendedDataGridView1"
+        Me.ExtendedDataGridView1.ParentGridForm = Nothing
+        Me.ExtendedDataGridView1.ReplacementHeaderTextColumnArrayList = Nothing
+        Me.ExtendedDataGridView1.RetainFilterFields = False
+        Me.ExtendedDataGridView1.ShowFooter = False
+        Me.ExtendedDataGridView1.ShowNationalColourCoding = False
+        Me.ExtendedDataGridView1.ShowOrigAdj = False
+        Me.ExtendedDataGridView1.Size = New System.Drawing.Size(693, 166)
+        Me.ExtendedDataGridView1.TabIndex = 0
+        Me.ExtendedDataGridView1.WhereClause = ""
+        '
+        'btnClearFilter
+        '
+        Me.btnClearFilter.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnClearFilter.BackColor = System.Drawing.Color.SteelBlue
+        Me.btnClearFilter.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnClearFilter.ForeColor = System.Drawing.SystemColors.ButtonHighlight
+        Me.btnClearFilter.Location = New System.Drawing.Point(2, 170)
+        Me.btnClearFilter.Margin = New System.Windows.Forms.Padding(2)
+        Me.btnClearFilter.Name = "btnClearFilter"
+        Me.btnClearFilter.Size = New System.Drawing.Size(67, 29)
+        Me.btnClearFilter.TabIndex = 50
+        Me.btnClearFilter.Text = "Clear Filter"
+        Me.btnClearFilter.UseVisualStyleBackColor = False
+        Me.btnClearFilter.Visible = False
+        '
+        'txtInfo
+        '
+        Me.txtInfo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.txtInfo.BackColor = System.Drawing.SystemColors.Control
+        Me.txtInfo.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.txtInfo.ForeColor = System.Drawing.Color.Purple
+        Me.txtInfo.Location = New System.Drawing.Point(83, 171)
+        Me.txtInfo.Name = "txtInfo"
+        Me.txtInfo.ReadOnly = True
+        Me.txtInfo.Size = New System.Drawing.Size(428, 13)
+        Me.txtInfo.TabIndex = 53
+        Me.txtInfo.Visible = False
+        '
+        'ImportLatestInformation
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(693, 206)
+        Me.Controls.Add(Me.txtInfo)
+        Me.Controls.Add(Me.btnClearFilter)
+        Me.Controls.Add(Me.lblSaveInfo)
+        Me.Controls.Add(Me.ExtendedDataGridView1)
+        Me.Name = "ImportLatestInformation"
+        Me.Padding = New System.Windows.Forms.Padding(0, 0, 0, 40)
+        Me.Text = "Import Latest Information"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents ExtendedDataGridView1 As ExtendedDataGridView
+    Friend WithEvents lblSaveInfo As Label
+    Friend WithEvents btnClearFilter As Button
+    Friend WithEvents txtInfo As TextBox
+End Class

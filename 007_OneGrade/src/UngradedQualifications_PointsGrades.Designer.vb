@@ -1,0 +1,172 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
+Partial Class UngradedQualifications_PointsGrades
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        Me.btnNew = New System.Windows.Forms.Button()
+        Me.btnDelete = New System.Windows.Forms.Button()
+        Me.lblSaveInfo = New System.Windows.Forms.Label()
+        Me.ExtendedDataGridView1 = New OneGrade.ExtendedDataGridView()
+        Me.btnDefaultTargetGrade = New System.Windows.Forms.Button()
+        Me.btnDefaultInflatedGrade = New System.Windows.Forms.Button()
+        Me.lblInfo = New System.Windows.Forms.Label()
+        Me.SuspendLayout()
+        '
+        'btnNew
+        '
+        Me.btnNew.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnNew.BackColor = System.Drawing.Color.SteelBlue
+        Me.btnNew.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnNew.ForeColor = System.Drawing.SystemColors.ButtonHighlight
+        Me.btnNew.Location = New System.Drawing.Point(11, 160)
+        Me.btnNew.Margin = New System.Windows.Forms.Padding(2)
+        Me.btnNew.Name = "btnNew"
+        Me.btnNew.Size = New System.Drawing.Size(67, 29)
+        Me.btnNew.TabIndex = 35
+        Me.btnNew.Text = "New"
+        Me.btnNew.UseVisualStyleBackColor = False
+        '
+        'btnDelete
+        '
+        Me.btnDelete.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnDelete.BackColor = System.Drawing.Color.SteelBlue
+        Me.btnDelete.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnDelete.ForeColor = System.Drawing.SystemColors.ButtonHighlight
+        Me.btnDelete.Location = New System.Drawing.Point(82, 160)
+        Me.btnDelete.Margin = New System.Windows.Forms.Padding(2)
+        Me.btnDelete.Name = "btnDelete"
+        Me.btnDelete.Size = New System.Drawing.Size(67, 29)
+        Me.btnDelete.TabIndex = 36
+        Me.btnDelete.Text = "Delete"
+        Me.btnDelete.UseVisualStyleBackColor = False
+        '
+        'lblSaveInfo
+        '
+        Me.lblSaveInfo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.lblSaveInfo.AutoSize = True
+        Me.lblSaveInfo.BackColor = System.Drawing.Color.Transparent
+        Me.lblSaveInfo.ForeColor = System.Drawing.Color.Green
+        Me.lblSaveInfo.Location = New System.Drawing.Point(572, 168)
+        Me.lblSaveInfo.Name = "lblSaveInfo"
+        Me.lblSaveInfo.Size = New System.Drawing.Size(50, 13)
+        Me.lblSaveInfo.TabIndex = 47
+        Me.lblSaveInfo.Text = "SaveInfo"
+        Me.lblSaveInfo.Visible = False
+        '
+        'ExtendedDataGridView1
+        '
+        Me.ExtendedDataGridView1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.ExtendedDataGridView1.ColorCells = False
+        Me.ExtendedDataGridView1.ColumnArrayList = Nothing
+        Me.ExtendedDataGridView1.ColumnsToHide = Nothing
+        Me.ExtendedDataGridView1.ColumnsToIncludeinSQLbutNotDisplay = Nothing
+        Me.ExtendedDataGridView1.DataSource = Nothing
+        Me.ExtendedDataGridView1.DataSourceType = ""
+        Me.ExtendedDataGridView1.DataViewName = ""
+        Me.ExtendedDataGridView1.DefaultSortOrder = ""
+        Me.ExtendedDataGridView1.DetailsForm = Nothing
+        Me.ExtendedDataGridView1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ExtendedDataGridView1.FooterFields = ""
+        Me.ExtendedDataGridView1.FrozenColumns = 0
+        Me.ExtendedDataGridView1.HeaderFontSize = New Decimal(New Integer() {0, 0, 0, 0})
+        Me.ExtendedDataGridView1.Location = New System.Drawing.Point(0, 0)
+        Me.ExtendedDataGridView1.Margin = New System.Windows.Forms.Padding(2)
+        Me.ExtendedDataGridView1.Name = "ExtendedDataGridView1"
+        Me.ExtendedDataGridView1.ParentGridForm = Nothing
+        Me.ExtendedDataGridView1.ReplacementHeaderTextColumnArrayList = Nothing
+        Me.ExtendedDataGridView1.RetainFilterFields = False
+        Me.ExtendedDataGridView1.ShowFooter = False
+        Me.ExtendedDataGridView1.ShowNationalColourCoding = False
+        Me.ExtendedDataGridView1.ShowOrigAdj = False
+        Me.ExtendedDataGridView1.Size = New System.Drawing.Size(858, 156)
+        Me.ExtendedDataGridView1.TabIndex = 0
+        Me.ExtendedDataGridView1.WhereClause = ""
+        '
+        'btnDefaultTargetGrade
+        '
+        Me.btnDefaultTargetGrade.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnDefaultTargetGrade.BackColor = System.Drawing.Color.SteelBlue
+        Me.btnDefaultTargetGrade.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnDefaultTargetGrade.ForeColor = System.Drawing.SystemColors.ButtonHighlight
+        Me.btnDefaultTargetGrade.Location = New System.Drawing.Point(230, 160)
+        Me.btnDefaultTargetGrade.Margin = New System.Windows.Forms.Padding(2)
+        Me.btnDefaultTargetGrade.Name = "btnDefaultTargetGrade"
+        Me.btnDefaultTargetGrade.Size = New System.Drawing.Size(160, 29)
+        Me.btnDefaultTargetGrade.TabIndex = 48
+        Me.btnDefaultTargetGrade.Text = "Set to Default Target Grade"
+        Me.btnDefaultTargetGrade.UseVisualStyleBackColor = False
+        '
+        'btnDefaultInflatedGrade
+        '
+        Me.btnDefaultInflatedGrade.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnDefaultInflatedGrade.BackColor = System.Drawing.Color.SteelBlue
+        Me.btnDefaultInflatedGrade.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnDefaultInflatedGrade.ForeColor = System.Drawing.SystemColors.ButtonHighlight
+        Me.btnDefaultInflatedGrade.Location = New System.Drawing.Point(394, 160)
+        Me.btnDefaultInflatedGrade.Margin = New System.Windows.Forms.Padding(2)
+        Me.btnDefaultInflatedGrade.Name = "btnDefaultInflatedGrade"
+        Me.btnDefaultInflatedGrade.Size = New System.Drawing.Size(160, 29)
+        Me.btnDefaultInflatedGrade.TabIndex = 49
+        Me.btnDefaultInflatedGrade.Text = "Set to Default Inflated Grade"
+        Me.btnDefaultInflatedGrade.UseVisualStyleBackColor = False
+        '
+        'lblInfo
+        '
+        Me.lblInfo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.lblInfo.AutoSize = True
+        Me.lblInfo.BackColor = System.Drawing.Color.Transparent
+        Me.lblInfo.ForeColor = System.Drawing.Color.Black
+        Me.lblInfo.Location = New System.Drawing.Point(83, 191)
+        Me.lblInfo.Name = "lblInfo"
+        Me.lblInfo.Size = New System.Drawing.Size(561, 13)
+        Me.lblInfo.TabIndex = 50
+        Me.lblInfo.Text = "Rather than deleting or editing grades that have been used, set them to be obsole" &
+    "te if you no longer wish to use them."
+        '
+        'UngradedQualifications_PointsGrades
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(858, 206)
+        Me.Controls.Add(Me.lblInfo)
+        Me.Controls.Add(Me.btnDefaultInflatedGrade)
+        Me.Controls.Add(Me.btnDefaultTargetGrade)
+        Me.Controls.Add(Me.lblSaveInfo)
+        Me.Controls.Add(Me.btnDelete)
+        Me.Controls.Add(Me.btnNew)
+        Me.Controls.Add(Me.ExtendedDataGridView1)
+        Me.Name = "UngradedQualifications_PointsGrades"
+        Me.Padding = New System.Windows.Forms.Padding(0, 0, 0, 50)
+        Me.Text = "Pass / Fail Qualifications Points Grades"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents ExtendedDataGridView1 As ExtendedDataGridView
+    Friend WithEvents btnNew As Button
+    Friend WithEvents btnDelete As Button
+    Friend WithEvents lblSaveInfo As Label
+    Friend WithEvents btnDefaultTargetGrade As Button
+    Friend WithEvents btnDefaultInflatedGrade As Button
+    Friend WithEvents lblInfo As Label
+End Class
