@@ -3164,4 +3164,35 @@ Public Class ImportSpecification
 
     End Function
 
+    ''' <summary>
+    ''' Unit (Import ID 31), qualification unit (32) and Ofqual certification end date (33) layouts,
+    ''' in the same four-string row form as the lists above.
+    ''' </summary>
+    Public ReadOnly Property UnitImportColumnList As List(Of List(Of String))
+        Get
+            Return New List(Of List(Of String)) From {
+                New List(Of String) From {"ID", "System.Int32", "0", "True"},
+                New List(Of String) From {"UnitRef", "System.String", "20", "True"},
+                New List(Of String) From {"UnitTitle", "System.String", "255", "True"}}
+        End Get
+    End Property
+
+    Public ReadOnly Property QualificationUnitImportColumnList As List(Of List(Of String))
+        Get
+            Return New List(Of List(Of String)) From {
+                New List(Of String) From {"ID", "System.Int32", "0", "True"},
+                New List(Of String) From {"LearningAimRef", "System.String", "8", "True"},
+                New List(Of String) From {"UnitRef", "System.String", "20", "True"}}
+        End Get
+    End Property
+
+    Public ReadOnly Property QualificationExpiryImportColumnList As List(Of List(Of String))
+        Get
+            Return New List(Of List(Of String)) From {
+                New List(Of String) From {"ID", "System.Int32", "0", "True"},
+                New List(Of String) From {"LearningAimRef", "System.String", "8", "True"},
+                New List(Of String) From {"CertificationEndDate", "System.DateTime", "0", "True"}}
+        End Get
+    End Property
+
 End Class

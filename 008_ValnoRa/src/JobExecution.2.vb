@@ -1,4 +1,3 @@
-Imports ValnoRa.Common
 Imports System.Data.SqlClient
 
 Partial Public Module JobExecution

@@ -1,0 +1,66 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports ValnoRa
+Imports Xunit
+
+Public Class ImportTests
+
+    Private Const NoServer As String = "Server=localhost;Database=OneGrade;User ID=sa;Password=x;Connect Timeout=1"
+
+    ' The import source is normally loaded from the Import row; without a database the test sets
+    ' the same module fields that LoadConnectionSourceDetails fills, then runs the public steps.
+    Private Shared Sub SetCsvSource(path As String, spec As List(Of List(Of String)))
+        Dim m = GetType(ImportJob).Assembly.GetType("ValnoRa.JobExecution")
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Static
+        m.GetField("m_strImportSource", flags).SetValue(Nothing, "CSV")
+        m.GetField("m_strCSVFilePathandName", flags).SetValue(Nothing, path)
+        m.GetField("m_ImportLib_ImportSpec", flags).SetValue(Nothing, spec)
+    End Sub
+
+    Private Shared Function ImportTable() As DataTable
+        Return CType(GetType(ImportJob).Assembly.GetType("ValnoRa.JobExecution").GetField("_importTable", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), DataTable)
+    End Function
+
+    <Theory>
+    <InlineData("2425,S1,,05/03/2025 10:00:00,  note  " & vbCrLf & "2425,S2,C1,20/01/2025,", 0)>
+    <InlineData("2425,S1,C1,2025-13-45,x" & vbCrLf & "2425,S2,C1,20/01/2025,", 1)>
+    Public Sub CsvImportIsReadCheckedAndTidied(csv As String, errorRows As Integer)
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("en-GB")
+        Dim file = Path.GetTempFileName()
+        IO.File.WriteAllText(file, csv)
+        SetCsvSource(file, New ImportSpecification().DeltaStudentInterventionImportColumnList)
+
+        Dim dt = JobExecution.P_ReadDataSource()
+        Assert.Equal(2, dt.Rows.Count)
+        Dim errors = JobExecution.P_IdentifyErrorFields(dt)
+        Assert.Equal(errorRows, errors.Rows.Count)
+        If errorRows > 0 Then
+            Assert.Contains("(!)Date Field", errors.Rows(0)("InterventionDate").ToString())
+        Else
+            Assert.Equal("", JobExecution.P_TidyUpData(29))
+            Dim tidy = ImportTable()
+            Assert.Equal("05/03/2025", tidy.Rows(0)("InterventionDate"))
+            Assert.Equal("n/a", tidy.Rows(0)("CourseCode"))
+            Assert.Equal("note", tidy.Rows(0)("Information"))
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub DoJobRefusesNonUkDateFormat()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
+        Assert.StartsWith("ERROR: date locale must be UK format", JobExecution.DoJob(1, NoServer, 1, False))
+    End Sub
+
+    <Theory>
+    <InlineData("", 1, "ConnectionString is Missing")>
+    <InlineData(NoServer, 0, "JobID is Missing")>
+    <InlineData(NoServer, 1, "Cannot check Job ID=1")>
+    Public Sub ExecuteJobReportsFailureInRetDTO(cs As String, jobID As Integer, message As String)
+        Dim result = ImportJob.ExecuteJob(cs, jobID, 1, False)
+        Assert.False(result.Success)
+        Assert.Contains(message, result.ErrMsg & result.FriendlyMsg)
+    End Sub
+
+End Class
