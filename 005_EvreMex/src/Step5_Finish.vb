@@ -362,7 +362,7 @@ Public Class Step5_Finish
 
                 ' Open Sql Script
                 Dim sqlScript As String = System.IO.File.ReadAllText(FileandPath)
-                Dim connection As New SqlClient.SqlConnection(SQLConnectionString(DatabaseName))
+                Dim connection As New Microsoft.Data.SqlClient.SqlConnection(SQLConnectionString(DatabaseName))
 
                 ' Create an SMO connection to the instance
                 Dim serverConnection As New Microsoft.SqlServer.Management.Common.ServerConnection(connection)

@@ -1,0 +1,2 @@
+GRANT SELECT ON vwSystemVersion TO public
+GO
