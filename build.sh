@@ -12,7 +12,7 @@ export MONO_IOMAP=all
 dotnet build Suite.sln
 log=$(mktemp)
 set +e
-xvfb-run -a dotnet test Suite.sln --no-build 2>&1 | tee "$log"
+xvfb-run -a dotnet test Suite.sln --no-build -m:1 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}
 set -e
 awk '/^(Passed|Failed)!/ { for (i = 1; i <= NF; i++) { if ($i == "Passed:") p += $(i+1); if ($i == "Failed:") f += $(i+1) } }

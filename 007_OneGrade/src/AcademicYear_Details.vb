@@ -141,7 +141,7 @@ Public Class AcademicYear_Details
         Try
             ' The row is read before saving because the refresh inside DataAction_Update can move
             ' the record to another row.
-            Dim iRow As Integer = AcademicYear.ExtendedDataGridView1.GetRow(ID)
+            Dim iRow As Integer = AcademicYear.ExtendedDataGridView1.GetRowIndex(ID)
             Dim IntDataAction As Integer = DataAction_Update()
             If IntDataAction = 1 Then
                 Exit Sub
@@ -156,7 +156,7 @@ Public Class AcademicYear_Details
                 ' Compares the record's row after the refresh with its row before, so the step
                 ' back starts from where the record now sits; the flag passed to MoveBackRecord
                 ' differs when the record moved up.
-                If AcademicYear.ExtendedDataGridView1.GetRow(ID) < iRow Then
+                If AcademicYear.ExtendedDataGridView1.GetRowIndex(ID) < iRow Then
                     AcademicYear.ExtendedDataGridView1.MoveBackRecord(False)
                 Else
                     AcademicYear.ExtendedDataGridView1.MoveBackRecord(True)
@@ -175,7 +175,7 @@ Public Class AcademicYear_Details
 
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
         Try
-            Dim iRow As Integer = AcademicYear.ExtendedDataGridView1.GetRow(ID)
+            Dim iRow As Integer = AcademicYear.ExtendedDataGridView1.GetRowIndex(ID)
             Dim IntDataAction As Integer = DataAction_Update()
             If IntDataAction = 1 Then
                 Exit Sub
@@ -187,7 +187,7 @@ Public Class AcademicYear_Details
                 AcademicYear.ExtendedDataGridView1.RefreshRow(iRow)
                 ' Mirror of Back: the flag passed to MoveNextRecord differs when the saved record
                 ' moved down the list.
-                If AcademicYear.ExtendedDataGridView1.GetRow(ID) > iRow Then
+                If AcademicYear.ExtendedDataGridView1.GetRowIndex(ID) > iRow Then
                     AcademicYear.ExtendedDataGridView1.MoveNextRecord(False)
                 Else
                     AcademicYear.ExtendedDataGridView1.MoveNextRecord(True)

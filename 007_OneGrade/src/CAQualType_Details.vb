@@ -228,7 +228,7 @@ Public Class CAQualType_Details
         Try
             'Record the current record ordinal within the CAQualType entity
             '(It might be currently displayed in the grid to allow the user to select one, So may not be the same as the record ID)
-            Dim intOrdinalID As Integer = CAQualType.ExtendedDataGridView1.Item(ID)
+            Dim intOrdinalID As Integer = CAQualType.ExtendedDataGridView1.GetRowIndex(ID)
 
             'Perform the data save operation
             Dim intResult As Integer = DataAction_Update()
@@ -251,7 +251,7 @@ Public Class CAQualType_Details
                         CAQualType.ExtendedDataGridView1.RefreshRow(intOrdinalID)
                         ' If the saved record now sits before its old position, MoveBackRecord is
                         ' called with False. Otherwise it is called with True.
-                        If CAQualType.ExtendedDataGridView1.Item(ID) < intOrdinalID Then
+                        If CAQualType.ExtendedDataGridView1.GetRowIndex(ID) < intOrdinalID Then
                             CAQualType.ExtendedDataGridView1.MoveBackRecord(False)
                         Else
                             CAQualType.ExtendedDataGridView1.MoveBackRecord(True)
@@ -275,7 +275,7 @@ Public Class CAQualType_Details
         Try
             'Record the current record ordinal within the CAQualType entity
             '(It might be currently displayed in the grid, so may not be the same as the record ID)
-            Dim intOrdinalID As Integer = CAQualType.ExtendedDataGridView1.Item(ID)
+            Dim intOrdinalID As Integer = CAQualType.ExtendedDataGridView1.GetRowIndex(ID)
 
             'Perform the data save operation
             Dim intResult As Integer = DataAction_Update()
@@ -296,7 +296,7 @@ Public Class CAQualType_Details
                         CAQualType.ExtendedDataGridView1.RefreshRow(intOrdinalID)
                         ' Mirror of Back: MoveNextRecord gets False when the saved record moved
                         ' further down the grid.
-                        If CAQualType.ExtendedDataGridView1.Item(ID) > intOrdinalID Then
+                        If CAQualType.ExtendedDataGridView1.GetRowIndex(ID) > intOrdinalID Then
                             CAQualType.ExtendedDataGridView1.MoveNextRecord(False)
                         Else
                             CAQualType.ExtendedDataGridView1.MoveNextRecord(True)

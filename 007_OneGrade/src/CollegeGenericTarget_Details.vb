@@ -180,7 +180,7 @@ Public Class CollegeGenericTarget_Details
     Private Sub btnBack_Click(sender As System.Object, e As System.EventArgs) Handles btnBack.Click
         Try
             SelectedRowIndex = CollegeGenericTarget.ExtendedDataGridView1.SelectedRowIndex
-            Dim CurrentID As Integer = CollegeGenericTarget.ExtendedDataGridView1.GetItemID("ID", SelectedRowIndex)
+            Dim CurrentID As Integer = CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim resultNumber As Integer
             ' Saves any valid changes before stepping, so moving never loses an accepted edit.
@@ -196,10 +196,9 @@ Public Class CollegeGenericTarget_Details
 
                 CollegeGenericTarget.ExtendedDataGridView1.RefreshRow(CurrentID)
 
-                ' After the refresh, the row at the old index may hold a different record. The
-                ' flag passed to MoveBackRecord depends on whether that row's ID is below the
-                ' saved one.
-                If CollegeGenericTarget.ExtendedDataGridView1.GetItemID("ID", SelectedRowIndex) < CurrentID Then
+                ' After the refresh the record may stand on another row. The flag passed to
+                ' MoveBackRecord depends on whether its row is now above the old one.
+                If CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID) < CurrentID Then
                     CollegeGenericTarget.ExtendedDataGridView1.MoveBackRecord(False)
                 Else
                     CollegeGenericTarget.ExtendedDataGridView1.MoveBackRecord(True)
@@ -221,7 +220,7 @@ Public Class CollegeGenericTarget_Details
     Private Sub btnNext_Click(sender As System.Object, e As System.EventArgs) Handles btnNext.Click
         Try
             SelectedRowIndex = CollegeGenericTarget.ExtendedDataGridView1.SelectedRowIndex
-            Dim CurrentID As Integer = CollegeGenericTarget.ExtendedDataGridView1.GetItemID("ID", SelectedRowIndex)
+            Dim CurrentID As Integer = CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID)
             Dim resultNumber As Integer
             resultNumber = DataAction_Update()
 
@@ -237,8 +236,8 @@ Public Class CollegeGenericTarget_Details
                 CollegeGenericTarget.ExtendedDataGridView1.RefreshRow(CurrentID)
 
                 ' Same check as in btnBack_Click, reversed. The flag for MoveNextRecord depends on
-                ' whether the row at the old index now has a higher ID than the saved one.
-                If CollegeGenericTarget.ExtendedDataGridView1.GetItemID("ID", SelectedRowIndex) > CurrentID Then
+                ' whether the record's row is now below the old one.
+                If CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID) > CurrentID Then
                     CollegeGenericTarget.ExtendedDataGridView1.MoveNextRecord(False)
                 Else
                     CollegeGenericTarget.ExtendedDataGridView1.MoveNextRecord(True)

@@ -18,7 +18,6 @@ Partial Public Class CombinedImportData
 #End Region
 
 #Region "External Variables"
-    Public TimerDisplay As New Timer
     Public m_JobID As Integer = 0
 #End Region
 

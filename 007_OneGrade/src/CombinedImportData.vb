@@ -1,4 +1,3 @@
-Imports OneGrade.CommonModule
 
 Imports System.Data.OleDb
 Imports System.Data.SqlClient
@@ -84,5 +83,5 @@ Partial Public Class CombinedImportData
     ''' and the labels directly. A Tick that runs long delays further ticks and blocks other UI
     ''' messages.
     ''' </summary>
-    Friend WithEvents TimerDisplay As System.Windows.Forms.Timer 'to display the progress
+    Friend WithEvents TimerDisplay As New System.Windows.Forms.Timer 'to display the progress
 End Class

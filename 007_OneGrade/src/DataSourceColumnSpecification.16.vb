@@ -1,6 +1,4 @@
 Imports System.Windows.Forms.DataVisualization.Charting
-Imports OneGrade.Framework
-Imports OneGrade.Sys
 
 Partial Public Class DataSourceColumnSpecification
 

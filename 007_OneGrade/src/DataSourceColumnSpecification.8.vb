@@ -1,4 +1,3 @@
-Imports OneGrade.GlobalConstants
 
 Partial Public Class DataSourceColumnSpecification
 

@@ -240,7 +240,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
 
         Try
             ' Save the details if required
-            Dim intCurrentRowID As Integer = DeltaAcYrWeek1StartDate.ExtendedDataGridView1.Item(ID)
+            Dim intCurrentRowID As Integer = DeltaAcYrWeek1StartDate.ExtendedDataGridView1.GetRowIndex(ID)
 
             ' Save the record if it has been changed
             Select Case DataAction_Update()
@@ -261,7 +261,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
                     DeltaAcYrWeek1StartDate.ExtendedDataGridView1.RefreshRow(intCurrentRowID)
 
                     'If the main data sort has changed, need to find the correct row to return to
-                    If DeltaAcYrWeek1StartDate.ExtendedDataGridView1.Item(ID) < intCurrentRowID Then
+                    If DeltaAcYrWeek1StartDate.ExtendedDataGridView1.GetRowIndex(ID) < intCurrentRowID Then
                         DeltaAcYrWeek1StartDate.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         DeltaAcYrWeek1StartDate.ExtendedDataGridView1.MoveBackRecord(True)
@@ -298,7 +298,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
         '########################################################################################
         Try
             ' Save the details if required
-            Dim intCurrentRowID As Integer = DeltaAcYrWeek1StartDate.ExtendedDataGridView1.Item(ID)
+            Dim intCurrentRowID As Integer = DeltaAcYrWeek1StartDate.ExtendedDataGridView1.GetRowIndex(ID)
 
             ' Save the record if it has been changed
             Select Case DataAction_Update()
@@ -318,7 +318,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
                     DeltaAcYrWeek1StartDate.ExtendedDataGridView1.RefreshRow(intCurrentRowID)
 
                     'If the main data sort has changed, need to find the correct row to return to
-                    If DeltaAcYrWeek1StartDate.ExtendedDataGridView1.Item(ID) > intCurrentRowID Then
+                    If DeltaAcYrWeek1StartDate.ExtendedDataGridView1.GetRowIndex(ID) > intCurrentRowID Then
                         DeltaAcYrWeek1StartDate.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         DeltaAcYrWeek1StartDate.ExtendedDataGridView1.MoveNextRecord(True)

@@ -268,7 +268,7 @@ Public Class DeltaCategoryBanding_Details
             ' The row position is taken before the save, because the refresh that follows an
             ' update can reorder rows; comparing old and new positions chooses the argument passed
             ' to MoveBackRecord.
-            Dim intRowIndexPre As Integer = DeltaCategoryBanding.ExtendedDataGridView1.Item(ID)
+            Dim intRowIndexPre As Integer = DeltaCategoryBanding.ExtendedDataGridView1.GetRowIndex(ID)
 
             DataActionResult = DataAction_Update() 'Update
             ' Invalid input has already been reported, so the form stays on the current record.
@@ -284,7 +284,7 @@ Public Class DeltaCategoryBanding_Details
                 'get the data to the main form list
                 DeltaCategoryBanding.ExtendedDataGridView1.RefreshRow(intRowIndexPre)
 
-                If DeltaCategoryBanding.ExtendedDataGridView1.Item(ID) < intRowIndexPre Then 'Back one
+                If DeltaCategoryBanding.ExtendedDataGridView1.GetRowIndex(ID) < intRowIndexPre Then 'Back one
                     DeltaCategoryBanding.ExtendedDataGridView1.MoveBackRecord(False)
                 Else
                     DeltaCategoryBanding.ExtendedDataGridView1.MoveBackRecord(True)
@@ -313,7 +313,7 @@ Public Class DeltaCategoryBanding_Details
         Try
             ' Same as Back: the position before the save is compared with the position after the
             ' refresh to choose the MoveNextRecord argument.
-            Dim intRowIndexPre As Integer = DeltaCategoryBanding.ExtendedDataGridView1.Item(ID)
+            Dim intRowIndexPre As Integer = DeltaCategoryBanding.ExtendedDataGridView1.GetRowIndex(ID)
 
             DataActionResult = DataAction_Update() 'Update
             If DataActionResult = Enums.DataActionResults.Save_Cancel Then 'Means we failed to finish
@@ -327,7 +327,7 @@ Public Class DeltaCategoryBanding_Details
 
                 'get the data to the main form list
                 DeltaCategoryBanding.ExtendedDataGridView1.RefreshRow(intRowIndexPre)
-                If DeltaCategoryBanding.ExtendedDataGridView1.Item(ID) > intRowIndexPre Then 'Next 1
+                If DeltaCategoryBanding.ExtendedDataGridView1.GetRowIndex(ID) > intRowIndexPre Then 'Next 1
                     DeltaCategoryBanding.ExtendedDataGridView1.MoveNextRecord(False)
                 Else
                     DeltaCategoryBanding.ExtendedDataGridView1.MoveNextRecord(True)

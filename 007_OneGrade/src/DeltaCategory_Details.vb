@@ -323,7 +323,7 @@ Public Class DeltaCategory_Details
         Try
             ' The record's row position is taken before saving, because DataAction_Update
             ' refreshes the grid and the row may move.
-            Dim intGridRowIndex As Integer = DeltaCategory.ExtendedDataGridView1.Rows(ID)
+            Dim intGridRowIndex As Integer = DeltaCategory.ExtendedDataGridView1.GetRowIndex(ID)
             Dim retval As Integer = DataAction_Update()
             ' On 1 the selection is not moved. The steps after the If still run, reloading
             ' whatever record the grid has selected.
@@ -338,7 +338,7 @@ Public Class DeltaCategory_Details
                 DeltaCategory.ExtendedDataGridView1.RefreshRow(intGridRowIndex)
                 ' After the save, the record's new row is compared with the old one, and the
                 ' direction it moved decides the flag passed to MoveBackRecord.
-                If DeltaCategory.ExtendedDataGridView1.Rows(ID) < intGridRowIndex Then
+                If DeltaCategory.ExtendedDataGridView1.GetRowIndex(ID) < intGridRowIndex Then
                     DeltaCategory.ExtendedDataGridView1.MoveBackRecord(False)
                 Else
                     DeltaCategory.ExtendedDataGridView1.MoveBackRecord(True)
@@ -361,7 +361,7 @@ Public Class DeltaCategory_Details
 
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
         Try
-            Dim intGridRowIndex As Integer = DeltaCategory.ExtendedDataGridView1.Rows(ID)
+            Dim intGridRowIndex As Integer = DeltaCategory.ExtendedDataGridView1.GetRowIndex(ID)
             Dim retval As Integer = DataAction_Update()
             ' On 1 the selection is not moved. The steps after the If still run, reloading
             ' whatever record the grid has selected.
@@ -376,7 +376,7 @@ Public Class DeltaCategory_Details
                 DeltaCategory.ExtendedDataGridView1.RefreshRow(intGridRowIndex)
                 ' After the save, the record's new row is compared with the old one, and the
                 ' direction it moved decides the flag passed to MoveNextRecord.
-                If DeltaCategory.ExtendedDataGridView1.Rows(ID) > intGridRowIndex Then
+                If DeltaCategory.ExtendedDataGridView1.GetRowIndex(ID) > intGridRowIndex Then
                     DeltaCategory.ExtendedDataGridView1.MoveNextRecord(False)
                 Else
                     DeltaCategory.ExtendedDataGridView1.MoveNextRecord(True)

@@ -1,4 +1,3 @@
-Imports OneGrade.ValnoRa
 
 Partial Public Class DeltaImportData
     Inherits System.Windows.Forms.Form

@@ -321,4 +321,12 @@ Partial Public Class DeltaImportData
     End Function
 
 
+    Private Class ImportFiles
+        Enum ImportTypes
+            ImportCurriculumDelta = 27
+            ImportCurriculumDeltaCourses = 28
+            ImportCurriculumDeltaInterventions = 29
+            ImportCurriculumDeltaLearning = 30
+        End Enum
+    End Class
 End Class

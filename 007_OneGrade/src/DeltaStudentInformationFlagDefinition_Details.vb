@@ -187,7 +187,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
         Try
             ' The record's grid position is taken before the save, because DataAction_Update
             ' refreshes the grid and the edited row may move.
-            Dim row As Integer = DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.Item(ID)
+            Dim row As Integer = DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim intAction As Integer = DataAction_Update()
             Select Case intAction
@@ -213,7 +213,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
                     ' Compares the record's position after the refresh with its position before,
                     ' to decide how to step back from where the selection now is.
-                    If DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.Item(ID) < row Then
+                    If DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.GetRowIndex(ID) < row Then
                         DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.MoveBackRecord(True)
@@ -245,7 +245,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
             ' Same as the Back handler: the grid position is captured before the save may reorder
             ' the grid.
-            Dim row As Integer = DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.Item(ID)
+            Dim row As Integer = DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intAction As Integer = DataAction_Update()
             Select Case intAction
 
@@ -268,7 +268,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
                     ' Mirrors the Back handler, comparing the post-refresh position with the old
                     ' one.
-                    If DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.Item(ID) > row Then
+                    If DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.GetRowIndex(ID) > row Then
                         DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.MoveNextRecord(True)
@@ -536,4 +536,8 @@ Public Class DeltaStudentInformationFlagDefinition_Details
         DeltaStudentInformationFlagDefinition.lblSaveInfo.Visible = False
     End Sub
 
+    Private Enum FormModes
+        Create = 1
+        Browse = 2
+    End Enum
 End Class

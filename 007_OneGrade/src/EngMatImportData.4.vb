@@ -595,4 +595,16 @@ Partial Public Class EngMatImportData
         End Try
     End Sub
 #End Region
+    Private Enum ImportTypes
+        Course = 4
+        EngMatStudent = 9
+        EngMatEnrolment = 10
+        EngMatQOE = 11
+        EngMatInYearGrade = 12
+        EngMatKS5Pupil = 13
+        StaffUser = 15
+        StudentUser = 16
+        EngMatStaffTeachingGroup = 18
+        EngMatInYearGrade_PersonalTargetGrade = 20
+    End Enum
 End Class

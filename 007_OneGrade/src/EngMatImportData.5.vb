@@ -1,5 +1,4 @@
 Imports System.Data.OleDb
-Imports ValnoRa.ImportCheckerHelper
 Imports System.Web
 
 Partial Public Class EngMatImportData

@@ -106,6 +106,35 @@ Partial Public Class EngMatImportData
         LblSummariseData.Text = strDate
     End Sub
 
+    ''' <summary>
+    ''' Runs the English/Maths summary once an Eng/Mat Student, Enrolment or QOE import has recorded
+    ''' its academic years, then shows the new summary time (as CombinedImportData's Eng/Maths button).
+    ''' </summary>
+    Private Async Sub btnSummarise_Click(sender As Object, e As EventArgs) Handles btnSummarise.Click
+        Try
+            Dim Message As String = GetSingleSQLStringValue("SELECT COALESCE(SystemSettingValue, DefaultValue) FROM SystemSettingValue WHERE SystemSettingID = 75")
+            Dim TimeoutSecs As Integer = GetSingleSQLIntegerValue("SELECT COALESCE(SystemSettingValue, DefaultValue) FROM SystemSettingValue WHERE SystemSettingID = 76")
+            If TimeoutSecs > 0 Then
+                ToolTipSummarise.Show(Message, btnSummarise, 0, -btnSummarise.Height * 1.5, TimeoutSecs * 1000)
+            End If
+            Await Task.Delay(50)
+
+            Dim AcademicYrs As String = GetSingleSQLStringValue("SELECT TOP(1) LastImportedAcYrIDs FROM Import WHERE ImportName IN ('EngMatEnrolment', 'EngMatStudent', 'EngMatQOE') AND LEN(ISNULL(LastImportedAcYrIDs,'')) > 0")
+            If Len(AcademicYrs) > 0 Then
+                Dim RetStr As String = SummariseEM()
+                If InStr(1, RetStr, "SUCCESS:") <> 1 Then
+                    ErrMsgbox.Show("There was a problem Populating the Summary data table" & vbCrLf & RetStr, RetStr)
+                Else
+                    LoadSummaryTime()
+                End If
+            Else
+                MsgBox("Cannot Summarise Data until a Student, Enrolment or QOE Import has been successful", vbInformation, "OneGrade")
+            End If
+        Catch ex As Exception
+            ErrMsgbox.Show("There was a problem determining the Academic Years to Summarise." & vbCrLf & ex.Message, ex.StackTrace)
+        End Try
+    End Sub
+
     Private Sub btnDetails_Click(sender As Object, e As EventArgs) Handles btnDetails.Click
         Try
             Dim FormToOpen As New Form

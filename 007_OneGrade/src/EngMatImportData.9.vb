@@ -1,5 +1,4 @@
 Imports OneGrade.SQLData
-Imports ValnoRa.OneGradeImport
 Imports System.Data.SqlClient
 Imports System.Threading
 

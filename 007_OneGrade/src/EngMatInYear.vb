@@ -1,4 +1,3 @@
-Imports ValnoRa.OneGradeImportDatabaseMapping
 
 ''' <summary>
 ''' Staff report form listing English and Maths in-year grades for one academic year, with a tick

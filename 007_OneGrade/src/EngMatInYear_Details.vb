@@ -330,7 +330,7 @@ Public Class EngMatInYear_Details
             ' The row index is taken before the save because the update can change where this
             ' record sits in the main grid. The index read again after RefreshRow is compared with
             ' it to decide which argument MoveBackRecord gets.
-            Dim orig_RowIndex As Integer = EngMatInYear.ExtendedDataGridView1.RowIndex(Me.ID)
+            Dim orig_RowIndex As Integer = EngMatInYear.ExtendedDataGridView1.GetRowIndex(Me.ID)
             Select Case DataAction_Update()
                 Case 1
                     'Invalid data
@@ -346,7 +346,7 @@ Public Class EngMatInYear_Details
                     ' edited record was displayed.
                     EngMatInYear.ExtendedDataGridView1.RefreshRow(orig_RowIndex)
                     'Move the main display grid focus to reflect the change made on the details form
-                    If EngMatInYear.ExtendedDataGridView1.RowIndex(Me.ID) <= orig_RowIndex Then
+                    If EngMatInYear.ExtendedDataGridView1.GetRowIndex(Me.ID) <= orig_RowIndex Then
                         'Moving backward
                         EngMatInYear.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
@@ -381,7 +381,7 @@ Public Class EngMatInYear_Details
         Try
             ' The row index is captured before the save, as in btnBack_Click. A later index
             ' greater than this one selects MoveNextRecord(False).
-            Dim orig_RowIndex As Integer = EngMatInYear.ExtendedDataGridView1.RowIndex(Me.ID)
+            Dim orig_RowIndex As Integer = EngMatInYear.ExtendedDataGridView1.GetRowIndex(Me.ID)
 
             ' For result 1 nothing is saved and the grid does not move, but the current record is
             ' still reloaded below.
@@ -398,7 +398,7 @@ Public Class EngMatInYear_Details
 
                     EngMatInYear.ExtendedDataGridView1.RefreshRow(orig_RowIndex)
                     'Move the main display grid focus to reflect the change made on the details form
-                    If EngMatInYear.ExtendedDataGridView1.RowIndex(Me.ID) > orig_RowIndex Then
+                    If EngMatInYear.ExtendedDataGridView1.GetRowIndex(Me.ID) > orig_RowIndex Then
                         'Moving forward
                         EngMatInYear.ExtendedDataGridView1.MoveNextRecord(False)
                     Else

@@ -276,8 +276,8 @@ Public Class EntryLearningAimTypeGrade_Details
     Private Sub btnBack_Click(sender As Object, e As EventArgs) Handles btnBack.Click
         Try
             ' Taken before DataAction_Update, which refreshes the grid, so it can be compared with
-            ' Item(ID) afterwards to choose the kind of move.
-            Dim intRow As Integer = EntryLearningAimTypeGrade.ExtendedDataGridView1.Item(ID)
+            ' GetRowIndex(ID) afterwards to choose the kind of move.
+            Dim intRow As Integer = EntryLearningAimTypeGrade.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intReturnValue As Integer
 
             intReturnValue = DataAction_Update()
@@ -292,7 +292,7 @@ Public Class EntryLearningAimTypeGrade_Details
                 TimerDisplay.Enabled = True
                 EntryLearningAimTypeGrade.ExtendedDataGridView1.RefreshRow(intRow)
 
-                If EntryLearningAimTypeGrade.ExtendedDataGridView1.Item(ID) < intRow Then
+                If EntryLearningAimTypeGrade.ExtendedDataGridView1.GetRowIndex(ID) < intRow Then
                     EntryLearningAimTypeGrade.ExtendedDataGridView1.MoveBackRecord(False)
                 Else
                     EntryLearningAimTypeGrade.ExtendedDataGridView1.MoveBackRecord(True)
@@ -313,8 +313,8 @@ Public Class EntryLearningAimTypeGrade_Details
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
         Try
             ' Taken before DataAction_Update, which refreshes the grid, so it can be compared with
-            ' Item(ID) afterwards to choose the kind of move.
-            Dim intRow As Integer = EntryLearningAimTypeGrade.ExtendedDataGridView1.Item(ID)
+            ' GetRowIndex(ID) afterwards to choose the kind of move.
+            Dim intRow As Integer = EntryLearningAimTypeGrade.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intReturnValue As Integer
 
             intReturnValue = DataAction_Update()
@@ -328,7 +328,7 @@ Public Class EntryLearningAimTypeGrade_Details
                 TimerDisplay.Enabled = True
                 EntryLearningAimTypeGrade.ExtendedDataGridView1.RefreshRow(intRow)
 
-                If EntryLearningAimTypeGrade.ExtendedDataGridView1.Item(ID) > intRow Then
+                If EntryLearningAimTypeGrade.ExtendedDataGridView1.GetRowIndex(ID) > intRow Then
                     EntryLearningAimTypeGrade.ExtendedDataGridView1.MoveNextRecord(False)
                 Else
                     EntryLearningAimTypeGrade.ExtendedDataGridView1.MoveNextRecord(True)
@@ -723,4 +723,11 @@ Public Class EntryLearningAimTypeGrade_Details
         EntryLearningAimTypeGrade.lblSaveInfo.Visible = False
     End Sub
 
+    Private Enum FormMode
+        Insert = 1
+        Edit = 2
+        SaveSuccessful = 3
+        SaveUnsuccessful = 4
+        Cancel = 5
+    End Enum
 End Class

@@ -151,7 +151,7 @@ Public Class EntryLearningAimType_Details
         Try
             ' Read before DataAction_Update, because that call refreshes the grid and reselects
             ' the record; the value for the same ID is compared with this one after the save.
-            Dim PreviousPosition As Integer = EntryLearningAimType.ExtendedDataGridView1(ID)
+            Dim PreviousPosition As Integer = EntryLearningAimType.ExtendedDataGridView1.GetRowIndex(ID)
             Dim result As Integer = DataAction_Update()
 
             Select Case result
@@ -166,7 +166,7 @@ Public Class EntryLearningAimType_Details
                     EntryLearningAimType.ExtendedDataGridView1.RefreshRow(PreviousPosition)
                     ' The saved row can sit elsewhere after the refresh, so its new value against
                     ' PreviousPosition decides the argument passed to MoveBackRecord.
-                    If EntryLearningAimType.ExtendedDataGridView1(ID) < PreviousPosition Then
+                    If EntryLearningAimType.ExtendedDataGridView1.GetRowIndex(ID) < PreviousPosition Then
                         EntryLearningAimType.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         EntryLearningAimType.ExtendedDataGridView1.MoveBackRecord(True)
@@ -185,7 +185,7 @@ Public Class EntryLearningAimType_Details
 
     Private Sub btnNext_Click(sender As System.Object, e As System.EventArgs) Handles btnNext.Click
         Try
-            Dim PreviousPosition As Integer = EntryLearningAimType.ExtendedDataGridView1(ID)
+            Dim PreviousPosition As Integer = EntryLearningAimType.ExtendedDataGridView1.GetRowIndex(ID)
             Dim result As Integer = DataAction_Update()
 
             Select Case result
@@ -198,7 +198,7 @@ Public Class EntryLearningAimType_Details
                     EntryLearningAimType.ExtendedDataGridView1.RefreshRow(PreviousPosition)
                     ' Same comparison as in btnBack_Click, reversed for forward movement: a higher
                     ' value after the save changes the argument passed to MoveNextRecord.
-                    If EntryLearningAimType.ExtendedDataGridView1(ID) > PreviousPosition Then
+                    If EntryLearningAimType.ExtendedDataGridView1.GetRowIndex(ID) > PreviousPosition Then
                         EntryLearningAimType.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         EntryLearningAimType.ExtendedDataGridView1.MoveNextRecord(True)

@@ -25,4 +25,16 @@ Public Class Enums
         Update_Continue = 3
         NoUpdate_Continue = 4
     End Enum
+    Public Enum ScreenMode
+        Insert = 1
+    End Enum
+    Public Enum SQLDataAction
+        SQLInsert = 1
+        SQLUpdate = 2
+    End Enum
+    Public Enum DataActionResults
+        Save_Cancel = 1
+        Save_Continue = 3
+        NoSave_Continue = 4
+    End Enum
 End Class

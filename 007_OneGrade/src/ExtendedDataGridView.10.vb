@@ -3,16 +3,12 @@
 Imports System
 Imports System.Data.SqlClient
 Imports System.Drawing.Printing
-Imports OneGrade.GenFunctions
-Imports OneGrade.DBAccessFunctions
 Imports System.ComponentModel.TypeConverter
 Imports System.ComponentModel
 Imports System.Windows.Forms.DataVisualization.Charting
 Imports System.Web.UI.WebControls
 Imports System.Xml
-Imports OneGrade.LearningAims
 Imports System.Text.RegularExpressions
-Imports OneGrade.Enumerations
 Imports System.IO
 
 #End Region

@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 Imports System.Drawing.Printing
 Imports System.Math
-Imports OneGrade.BtnFormatting
 
 Partial Public Class ExtendedDataGridView
     Inherits System.Windows.Forms.UserControl

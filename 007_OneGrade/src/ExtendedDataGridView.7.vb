@@ -199,13 +199,12 @@ Partial Public Class ExtendedDataGridView
         tbrefresh.TextAlign = ContentAlignment.MiddleLeft
         ContextMenuStrip1.Items.Add(tbrefresh)
 
-        AddHandler tbrefresh.Click, AddressOf dm
+        AddHandler tbrefresh.Click, AddressOf RefreshGrid
 
     End Sub
 
     ''' <summary>
-    ''' A shorter menu. With no filters, Refresh is shown only when mDataSource is set. Its handler
-    ''' differs between the two branches.
+    ''' A shorter menu. With no filters, Refresh is shown only when mDataSource is set.
     ''' </summary>
     Private Sub SetupContextMenu_ClearFilter()
         If filterlistarray.Count > 0 Then
@@ -241,7 +240,7 @@ Partial Public Class ExtendedDataGridView
             tbrefresh.TextAlign = ContentAlignment.MiddleLeft
             ContextMenuStrip1.Items.Add(tbrefresh)
 
-            AddHandler tbrefresh.Click, AddressOf dr
+            AddHandler tbrefresh.Click, AddressOf RefreshGrid
         Else
             If IsNothing(mDataSource) = False Then
                 Dim tbrefresh As New Windows.Forms.ToolStripButton
@@ -250,7 +249,7 @@ Partial Public Class ExtendedDataGridView
                 tbrefresh.Width = 150
                 tbrefresh.TextAlign = ContentAlignment.MiddleLeft
                 ContextMenuStrip1.Items.Add(tbrefresh)
-                AddHandler tbrefresh.Click, AddressOf du
+                AddHandler tbrefresh.Click, AddressOf RefreshGrid
             End If
         End If
 

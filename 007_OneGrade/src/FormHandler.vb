@@ -292,7 +292,11 @@ Module FormHandler
         ' This makes the details form a child window of Main, so the Location set below is
         ' measured from Main's client area, not the screen. Reparent before positioning and
         ' showing.
-        SetParent(frmNewform.Handle, Main.Handle)
+        Try
+            SetParent(frmNewform.Handle, Main.Handle)
+        Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+            ' No user32 here (Mono off Windows): the details form opens as a window of its own.
+        End Try
 
         'activate child form
         frmNewform.Activate()

@@ -200,7 +200,7 @@ Public Class GradingScheme_NoGrade_Details
         Try
             ' The row position is captured before the save, because DataAction_Update refreshes
             ' the grid and reselects the record, which can move it.
-            Dim intRowIndex As Integer = GradingScheme_NoGrade.ExtendedDataGridView1(ID)
+            Dim intRowIndex As Integer = GradingScheme_NoGrade.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intResult As Integer = DataAction_Update()
 
             ' The method exits before LoadData so the invalid edits stay on screen for correction.
@@ -215,7 +215,7 @@ Public Class GradingScheme_NoGrade_Details
                 'data was saved successfully so refresh the row and highlight it in the grid
                 GradingScheme_NoGrade.ExtendedDataGridView1.RefreshRow(intRowIndex)
                 'if backbutton is clicked we want to show the previous row selected
-                If GradingScheme_NoGrade.ExtendedDataGridView1(ID) < intRowIndex Then
+                If GradingScheme_NoGrade.ExtendedDataGridView1.GetRowIndex(ID) < intRowIndex Then
                     GradingScheme_NoGrade.ExtendedDataGridView1.MoveBackRecord(False)
                 Else
                     GradingScheme_NoGrade.ExtendedDataGridView1.MoveBackRecord(True)
@@ -241,7 +241,7 @@ Public Class GradingScheme_NoGrade_Details
         Try
             ' The row position is captured before the save, because DataAction_Update refreshes
             ' the grid and reselects the record, which can move it.
-            Dim intRowIndex As Integer = GradingScheme_NoGrade.ExtendedDataGridView1(ID)
+            Dim intRowIndex As Integer = GradingScheme_NoGrade.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intResult As Integer = DataAction_Update()
 
             If intResult = DataActionResult.ValidationFailed Then
@@ -255,7 +255,7 @@ Public Class GradingScheme_NoGrade_Details
                 'data was saved successfully so refresh the row and highlight it in the grid
                 GradingScheme_NoGrade.ExtendedDataGridView1.RefreshRow(intRowIndex)
                 'if next button is clicked we want to show the next row selected
-                If GradingScheme_NoGrade.ExtendedDataGridView1(ID) > intRowIndex Then
+                If GradingScheme_NoGrade.ExtendedDataGridView1.GetRowIndex(ID) > intRowIndex Then
                     GradingScheme_NoGrade.ExtendedDataGridView1.MoveNextRecord(False)
                 Else
                     GradingScheme_NoGrade.ExtendedDataGridView1.MoveNextRecord(True)
@@ -598,4 +598,13 @@ Public Class GradingScheme_NoGrade_Details
         MainFormTimerDisplay.Enabled = False
         GradingScheme_NoGrade.lblSaveInfo.Visible = False
     End Sub
+    Private Enum popFormMode
+        InsertMode = 1
+        ViewMode = 2
+    End Enum
+    Private Enum DataActionResult
+        ValidationFailed = 1
+        Successful = 3
+        NoChanges = 4
+    End Enum
 End Class

@@ -210,7 +210,7 @@ Public Class GradingScheme_Ofqual_Details
             ' The position is taken before saving because saving refreshes the grid and may
             ' re-sort it; comparing it with the position afterwards decides which argument
             ' MoveBackRecord gets.
-            Dim originalSortIndex As Integer = GradingScheme_Ofqual.ExtendedDataGridView1.ItemIndex(ID)
+            Dim originalSortIndex As Integer = GradingScheme_Ofqual.ExtendedDataGridView1.GetRowIndex(ID)
             Select Case DataAction_Update()
                 Case 1 'An error occurred. Do nothing.
                     ' Exit Try skips the reload below, so a failed validation leaves the user's
@@ -225,7 +225,7 @@ Public Class GradingScheme_Ofqual_Details
                     'Updates the row in the underlying datasource
                     GradingScheme_Ofqual.ExtendedDataGridView1.RefreshRow(originalSortIndex)
                     'Moves the record based on the order the record appears in the datagridview based on sorting.
-                    If GradingScheme_Ofqual.ExtendedDataGridView1.ItemIndex(ID) < originalSortIndex Then
+                    If GradingScheme_Ofqual.ExtendedDataGridView1.GetRowIndex(ID) < originalSortIndex Then
                         GradingScheme_Ofqual.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         GradingScheme_Ofqual.ExtendedDataGridView1.MoveBackRecord(True)
@@ -254,7 +254,7 @@ Public Class GradingScheme_Ofqual_Details
         '
         Try
             'Get row index before data is changed
-            Dim originalSortIndex As Integer = GradingScheme_Ofqual.ExtendedDataGridView1.ItemIndex(ID)
+            Dim originalSortIndex As Integer = GradingScheme_Ofqual.ExtendedDataGridView1.GetRowIndex(ID)
             Select Case DataAction_Update()
                 Case 1 'An error occurred. Do nothing.
                     Exit Try
@@ -267,7 +267,7 @@ Public Class GradingScheme_Ofqual_Details
                     'Updates the row in the underlying datasource
                     GradingScheme_Ofqual.ExtendedDataGridView1.RefreshRow(originalSortIndex)
                     'Moves the record based on the order the record appears in the datagridview based on sorting.
-                    If GradingScheme_Ofqual.ExtendedDataGridView1.ItemIndex(ID) > originalSortIndex Then
+                    If GradingScheme_Ofqual.ExtendedDataGridView1.GetRowIndex(ID) > originalSortIndex Then
                         GradingScheme_Ofqual.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         GradingScheme_Ofqual.ExtendedDataGridView1.MoveNextRecord(True)

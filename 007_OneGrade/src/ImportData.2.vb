@@ -1,10 +1,8 @@
 Imports System.IO
 Imports System.Data.SqlClient
-Imports ValnoRa.ImportGeneric
 Imports ValnoRa
 Imports System.Web
 Imports System.Globalization
-Imports OneGradeDAL
 
 Partial Public Class ImportData
 	Inherits System.Windows.Forms.Form

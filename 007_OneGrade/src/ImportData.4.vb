@@ -1,4 +1,3 @@
-Imports OneGrade.ImportSpecification
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.ComponentModel

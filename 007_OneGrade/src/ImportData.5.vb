@@ -151,7 +151,7 @@ Partial Public Class ImportData
                     ' is the first 3 characters, "12 ", trimmed to "12".
                     alertsubstringStartPos = InStr(1, Trim(Trim(CType(row.Cells(col).Value, String)).ToUpper), "(!)", CompareMethod.Text) + 3
                     Dim strTooltip As String = Mid(Trim(CType(row.Cells(col).Value, String)).ToString, alertsubstringStartPos)
-                    Dim strValue As String = Trim(Mid(Trim(CType(row.Cells(col).Value, String)).ToString, startindex:=1, length:=alertsubstringStartPos - 4))
+                    Dim strValue As String = Trim(Mid(Trim(CType(row.Cells(col).Value, String)).ToString, Start:=1, Length:=alertsubstringStartPos - 4))
                     row.Cells(col).ToolTipText = strTooltip
                     row.Cells(col).Value = strValue
                 End If

@@ -128,7 +128,7 @@ Public Class InYearGradeEffort_Details
     Private Sub btnBack_Click(sender As Object, e As EventArgs) Handles btnBack.Click
         Try
             'Save start point
-            Dim intStart As Integer = InYearGradeEffort.ExtendedDataGridView1(ID)
+            Dim intStart As Integer = InYearGradeEffort.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intResult As Integer = DataAction_Update()
             Select Case intResult
                 Case 1 'Error
@@ -138,7 +138,7 @@ Public Class InYearGradeEffort_Details
                 Case 3 'Updated a record
                     TimerDisplay.Interval = 4000 : lblSaveInfo.Text = "The record was saved successfully" : lblSaveInfo.Visible = True : TimerDisplay.Enabled = True
                     InYearGradeEffort.ExtendedDataGridView1.RefreshRow(intStart)
-                    If InYearGradeEffort.ExtendedDataGridView1(ID) < intStart Then 'Record has moved down
+                    If InYearGradeEffort.ExtendedDataGridView1.GetRowIndex(ID) < intStart Then 'Record has moved down
                         InYearGradeEffort.ExtendedDataGridView1.MoveBackRecord(False)
                     Else 'Record has moved up
                         InYearGradeEffort.ExtendedDataGridView1.MoveBackRecord(True)
@@ -159,7 +159,7 @@ Public Class InYearGradeEffort_Details
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
         Try
             'Save start location so that we can determine if the record has moved up or down.
-            Dim intStart As Integer = InYearGradeEffort.ExtendedDataGridView1(ID)
+            Dim intStart As Integer = InYearGradeEffort.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intResult As Integer = DataAction_Update()
             Select Case intResult
                 Case 1 'Error
@@ -167,7 +167,7 @@ Public Class InYearGradeEffort_Details
                 Case 3 'Updated a record
                     TimerDisplay.Interval = 4000 : lblSaveInfo.Text = "The record was saved successfully" : lblSaveInfo.Visible = True : TimerDisplay.Enabled = True
                     InYearGradeEffort.ExtendedDataGridView1.RefreshRow(intStart)
-                    If InYearGradeEffort.ExtendedDataGridView1(ID) > intStart Then 'Record has moved down
+                    If InYearGradeEffort.ExtendedDataGridView1.GetRowIndex(ID) > intStart Then 'Record has moved down
                         InYearGradeEffort.ExtendedDataGridView1.MoveNextRecord(False)
                     Else 'Record has moved up
                         InYearGradeEffort.ExtendedDataGridView1.MoveNextRecord(True)

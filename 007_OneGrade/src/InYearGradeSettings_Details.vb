@@ -184,7 +184,7 @@ Public Class InYearGradeSettings_Details
         'Move back to the previous record on the main screen
         Try
             ' Read before the save so it can be compared with the grid's value after RefreshRow.
-            Dim RecID As Integer = InYearGradeSettings.ExtendedDataGridView1.Item(ID)
+            Dim RecID As Integer = InYearGradeSettings.ExtendedDataGridView1.GetRowIndex(ID)
             Dim rv As Integer = DataAction_Update()
             If rv = 1 Then
                 'do nothing
@@ -195,7 +195,7 @@ Public Class InYearGradeSettings_Details
                 lblSaveInfo.Visible = True
                 TimerDisplay.Enabled = True
                 InYearGradeSettings.ExtendedDataGridView1.RefreshRow(RecID)
-                If InYearGradeSettings.ExtendedDataGridView1.Item(ID) < RecID Then
+                If InYearGradeSettings.ExtendedDataGridView1.GetRowIndex(ID) < RecID Then
                     InYearGradeSettings.ExtendedDataGridView1.MoveBackRecord(False)
                 Else
                     InYearGradeSettings.ExtendedDataGridView1.MoveBackRecord(True)
@@ -218,7 +218,7 @@ Public Class InYearGradeSettings_Details
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
         Try
             ' Read before the save so it can be compared with the grid's value after RefreshRow.
-            Dim RecID As Integer = InYearGradeSettings.ExtendedDataGridView1.Item(ID)
+            Dim RecID As Integer = InYearGradeSettings.ExtendedDataGridView1.GetRowIndex(ID)
             Dim rv As Integer = DataAction_Update()
             If rv = 1 Then
                 'do nothing
@@ -228,7 +228,7 @@ Public Class InYearGradeSettings_Details
                 lblSaveInfo.Visible = True
                 TimerDisplay.Enabled = True
                 InYearGradeSettings.ExtendedDataGridView1.RefreshRow(RecID)
-                If InYearGradeSettings.ExtendedDataGridView1.Item(ID) > RecID Then
+                If InYearGradeSettings.ExtendedDataGridView1.GetRowIndex(ID) > RecID Then
                     InYearGradeSettings.ExtendedDataGridView1.MoveNextRecord(False)
                 Else
                     InYearGradeSettings.ExtendedDataGridView1.MoveNextRecord(True)
@@ -382,4 +382,10 @@ Public Class InYearGradeSettings_Details
         InYearGradeSettings.lblSaveInfo.Visible = False
     End Sub
 
+    Private Enum MoveAction
+        DoNothing = 1
+        Ignore = 2
+        ActionComplete = 3
+        NoAction = 4
+    End Enum
 End Class

@@ -352,7 +352,7 @@ Public Class InYear_Details
 
             ' Read before DataAction_Update so the comparison after RefreshRow sees the value from
             ' before the save.
-            Dim intOriginalID As Integer = InYear.ExtendedDataGridView1(ID)
+            Dim intOriginalID As Integer = InYear.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intReturn As Integer = DataAction_Update()
 
             ' DataAction_Update returns 1 (validation failed), 3 (changes written) or 4 (nothing
@@ -369,7 +369,7 @@ Public Class InYear_Details
                     'If the record was updated then refresh the datagrid
                     InYear.ExtendedDataGridView1.RefreshRow(intOriginalID)
                     'Check to see if this update has changed the sort order of the record and hence move the record position accordingly
-                    If InYear.ExtendedDataGridView1(ID) < intOriginalID Then
+                    If InYear.ExtendedDataGridView1.GetRowIndex(ID) < intOriginalID Then
                         'For previous record, move up one
                         InYear.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
@@ -398,7 +398,7 @@ Public Class InYear_Details
 
             ' Read before DataAction_Update so the comparison after RefreshRow sees the value from
             ' before the save.
-            Dim intOriginalID As Integer = InYear.ExtendedDataGridView1(ID)
+            Dim intOriginalID As Integer = InYear.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intReturn As Integer = DataAction_Update()
 
             Select Case intReturn
@@ -413,7 +413,7 @@ Public Class InYear_Details
                     'If the record was updated then refresh the datagrid
                     InYear.ExtendedDataGridView1.RefreshRow(intOriginalID)
                     'Check to see if this update has changed the sort order of the record and hence move the record position accordingly
-                    If InYear.ExtendedDataGridView1(ID) > intOriginalID Then
+                    If InYear.ExtendedDataGridView1.GetRowIndex(ID) > intOriginalID Then
                         InYear.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         InYear.ExtendedDataGridView1.MoveNextRecord(True)

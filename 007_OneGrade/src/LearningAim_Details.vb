@@ -1,6 +1,5 @@
 Imports System.Data.SqlClient
 Imports System.Windows.Forms.DataVisualization.Charting
-Imports ValnoRa.SqlData
 
 ''' <summary>
 ''' Detail window for the record selected in LearningAim's ExtendedDataGridView1. Back and Next move

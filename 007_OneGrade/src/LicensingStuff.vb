@@ -36,7 +36,7 @@ Public Class LicenceKey
 
     End Property
 
-    Public Property so As String
+    Public Property LicenceKeyCode As String
         Get
             Return mLicenceKey
         End Get

@@ -247,10 +247,7 @@ Partial Public Class Main
         OpenFormInTab(Form1, "Database Connection Settings")
         Form1 = Nothing
     End Sub
-    ''' <summary>
-    ''' No Handles clause is attached to this method, unlike the others in this region.
-    ''' </summary>
-    Private Sub UserAccountsToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub UserAccountsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UserAccountsToolStripMenuItem.Click
         Dim Form1 As New Form
         Form1 = SystemUserAccount
         OpenFormInTab(Form1, "System User Account")

@@ -214,7 +214,7 @@ Public Class PermissionGroup_Details
             ' The record's row position is captured before saving. RefreshGrid and SelectRecord
             ' can change where the record sits, and the new position is compared with this one to
             ' decide how to step back.
-            IntSelectedrow = PermissionGroup.ExtendedDataGridView1.Item(PermissionGroupID)
+            IntSelectedrow = PermissionGroup.ExtendedDataGridView1.GetRowIndex(PermissionGroupID)
 
             Dim intsave As Integer
             intsave = DataAction_Update()
@@ -231,7 +231,7 @@ Public Class PermissionGroup_Details
                     PermissionGroup.ExtendedDataGridView1.RefreshRow(IntSelectedrow)
 
                     'Save was updated
-                    If PermissionGroup.ExtendedDataGridView1.Item(PermissionGroupID) < IntSelectedrow Then
+                    If PermissionGroup.ExtendedDataGridView1.GetRowIndex(PermissionGroupID) < IntSelectedrow Then
                         PermissionGroup.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         PermissionGroup.ExtendedDataGridView1.MoveBackRecord(True)
@@ -259,7 +259,7 @@ Public Class PermissionGroup_Details
             Dim IntSelectedrow As Integer
             ' Mirrors btnBack: the position before saving decides whether the refreshed record
             ' moved past the old row.
-            IntSelectedrow = PermissionGroup.ExtendedDataGridView1.Item(PermissionGroupID)
+            IntSelectedrow = PermissionGroup.ExtendedDataGridView1.GetRowIndex(PermissionGroupID)
 
             Dim intsave As Integer
             intsave = DataAction_Update()
@@ -276,7 +276,7 @@ Public Class PermissionGroup_Details
                     PermissionGroup.ExtendedDataGridView1.RefreshRow(IntSelectedrow)
 
                     'Save was updated
-                    If PermissionGroup.ExtendedDataGridView1.Item(PermissionGroupID) > IntSelectedrow Then
+                    If PermissionGroup.ExtendedDataGridView1.GetRowIndex(PermissionGroupID) > IntSelectedrow Then
                         PermissionGroup.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         PermissionGroup.ExtendedDataGridView1.MoveNextRecord(True)

@@ -148,7 +148,7 @@ Public Class QualificationCodeGrade_Details
             ' The row position is taken before saving, because the save refreshes the grid and the
             ' row may sit elsewhere afterwards. The before and after positions then choose the
             ' argument passed to MoveBackRecord.
-            Dim CurrentRowIndexBeforeUpdate As Integer = QualificationCodeGrade.ExtendedDataGridView1(ID)
+            Dim CurrentRowIndexBeforeUpdate As Integer = QualificationCodeGrade.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim intSaveResult = DataAction_Update()
 
@@ -161,7 +161,7 @@ Public Class QualificationCodeGrade_Details
                     lblSaveInfo.Visible = True
                     TimerDisplay.Enabled = True
                     QualificationCodeGrade.ExtendedDataGridView1.RefreshRow(CurrentRowIndexBeforeUpdate)
-                    If QualificationCodeGrade.ExtendedDataGridView1(ID) < CurrentRowIndexBeforeUpdate Then
+                    If QualificationCodeGrade.ExtendedDataGridView1.GetRowIndex(ID) < CurrentRowIndexBeforeUpdate Then
                         QualificationCodeGrade.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         QualificationCodeGrade.ExtendedDataGridView1.MoveBackRecord(True)
@@ -186,7 +186,7 @@ Public Class QualificationCodeGrade_Details
             ' The row position is taken before saving, because the save refreshes the grid and the
             ' row may sit elsewhere afterwards. The before and after positions then choose the
             ' argument passed to MoveNextRecord.
-            Dim CurrentRowIndexBeforeUpdate As Integer = QualificationCodeGrade.ExtendedDataGridView1(ID)
+            Dim CurrentRowIndexBeforeUpdate As Integer = QualificationCodeGrade.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim intSaveResult = DataAction_Update()
 
@@ -197,7 +197,7 @@ Public Class QualificationCodeGrade_Details
                     lblSaveInfo.Visible = True
                     TimerDisplay.Enabled = True
                     QualificationCodeGrade.ExtendedDataGridView1.RefreshRow(CurrentRowIndexBeforeUpdate)
-                    If QualificationCodeGrade.ExtendedDataGridView1(ID) > CurrentRowIndexBeforeUpdate Then
+                    If QualificationCodeGrade.ExtendedDataGridView1.GetRowIndex(ID) > CurrentRowIndexBeforeUpdate Then
                         QualificationCodeGrade.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         QualificationCodeGrade.ExtendedDataGridView1.MoveNextRecord(True)

@@ -198,7 +198,7 @@ Public Class QualificationCode_Details
     Private Sub btnBack_Click(sender As Object, e As EventArgs) Handles btnBack.Click
         Try
             'allow a row can be updated
-            Dim intRowIndex As Integer = QualificationCode.ExtendedDataGridView1.GetIndexFromID(ID)
+            Dim intRowIndex As Integer = QualificationCode.ExtendedDataGridView1.GetRowIndex(ID)
 
             Select Case DataAction_Update()
                 ' A validation message has already been shown, so the user stays on the current
@@ -221,7 +221,7 @@ Public Class QualificationCode_Details
                     'We need to move to the next record after that.
                     'If the user selects to sort by clicking on the header, the ID will return to an earlier
                     'vaue than the intRowIndex
-                    If QualificationCode.ExtendedDataGridView1.GetIndexFromID(ID) < intRowIndex Then
+                    If QualificationCode.ExtendedDataGridView1.GetRowIndex(ID) < intRowIndex Then
                         'The record has moved down in the grid
                         QualificationCode.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
@@ -249,7 +249,7 @@ Public Class QualificationCode_Details
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
         Try
             'allow a row can be updated
-            Dim intRowIndex As Integer = QualificationCode.ExtendedDataGridView1.GetIndexFromID(ID)
+            Dim intRowIndex As Integer = QualificationCode.ExtendedDataGridView1.GetRowIndex(ID)
 
             Select Case DataAction_Update()
                 Case UpdateReturnCode.SaveError
@@ -270,7 +270,7 @@ Public Class QualificationCode_Details
                     'We need to move to the next record after that.
                     'If the user selects to sort by clicking on the header, the ID will return to an earlier
                     'vaue than the intRowIndex
-                    If QualificationCode.ExtendedDataGridView1.GetIndexFromID(ID) > intRowIndex Then
+                    If QualificationCode.ExtendedDataGridView1.GetRowIndex(ID) > intRowIndex Then
                         'The record has moved down in the grid
                         QualificationCode.ExtendedDataGridView1.MoveNextRecord(False)
                     Else

@@ -205,8 +205,8 @@ Public Class StudentAccount_Details
         Try
             Dim RowID As Integer
             ' RowID is read before the update so that, after RefreshRow, it can be compared with
-            ' Item(ID) to choose the argument for MoveBackRecord.
-            RowID = StudentAccount.ExtendedDataGridView1.Item(ID)
+            ' GetRowIndex(ID) to choose the argument for MoveBackRecord.
+            RowID = StudentAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim retVal As Integer = DataAction_Update()
             ' A return of 1 leaves the current record in place.
             If retVal <> 1 Then
@@ -218,7 +218,7 @@ Public Class StudentAccount_Details
                     lblSaveInfo.Visible = True
                     TimerDisplay.Enabled = True
                     StudentAccount.ExtendedDataGridView1.RefreshRow(RowID)
-                    If StudentAccount.ExtendedDataGridView1.Item(ID) < RowID Then
+                    If StudentAccount.ExtendedDataGridView1.GetRowIndex(ID) < RowID Then
                         StudentAccount.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         StudentAccount.ExtendedDataGridView1.MoveBackRecord(True)
@@ -259,7 +259,7 @@ Public Class StudentAccount_Details
         Try
             Dim RowID As Integer
             ' Works the same as Back, with the comparison reversed for MoveNextRecord.
-            RowID = StudentAccount.ExtendedDataGridView1.Item(ID)
+            RowID = StudentAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim retVal As Integer = DataAction_Update()
             If retVal <> 1 Then
                 If retVal = 3 Then
@@ -268,7 +268,7 @@ Public Class StudentAccount_Details
                     lblSaveInfo.Visible = True
                     TimerDisplay.Enabled = True
                     StudentAccount.ExtendedDataGridView1.RefreshRow(RowID)
-                    If StudentAccount.ExtendedDataGridView1.Item(ID) > RowID Then
+                    If StudentAccount.ExtendedDataGridView1.GetRowIndex(ID) > RowID Then
                         StudentAccount.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         StudentAccount.ExtendedDataGridView1.MoveNextRecord(True)

@@ -36,7 +36,7 @@ Public Class SystemChecks
                 result = "Please enter a Licence Key." & vbNewLine & "Details can be entered on the Licence Key screen."
             Else
                 Dim lLicence As LicenceKey = New LicenceKey
-                lLicence.so = licenceString
+                lLicence.LicenceKeyCode = licenceString
                 lLicence.OrganisationCode = organisationString
                 lLicence.Product = productString
                 If Len(licenceString) > 0 Then
@@ -51,7 +51,7 @@ Public Class SystemChecks
                 End If
 
                 Dim lLicence2 As LicenceKey = New LicenceKey
-                lLicence2.so = licenceString2
+                lLicence2.LicenceKeyCode = licenceString2
                 lLicence2.OrganisationCode = organisationString2
                 lLicence2.Product = productString2
                 If Len(licenceString2) > 0 Then
@@ -65,7 +65,7 @@ Public Class SystemChecks
                 End If
 
                 Dim lLicence3 As LicenceKey = New LicenceKey
-                lLicence3.so = licenceString3
+                lLicence3.LicenceKeyCode = licenceString3
                 lLicence3.OrganisationCode = organisationString3
                 lLicence3.Product = productString3
                 If Len(licenceString3) > 0 Then

@@ -177,7 +177,7 @@ Public Class SystemLicenceKey_Details
             Dim thisLicenceKey As New LicenceKey
             thisLicenceKey.Product = cboProduct.SelectedValue
             thisLicenceKey.OrganisationCode = txtOrganisationCode.Text
-            thisLicenceKey.so = txtLicenceKey.Text
+            thisLicenceKey.LicenceKeyCode = txtLicenceKey.Text
             If thisLicenceKey.VerifyLicenceKey = False Then
                 ' InvalidReasonText is appended with no separator after the full stop.
                 ValidateData = "The licence key is not valid." & thisLicenceKey.InvalidReasonText
@@ -249,7 +249,7 @@ Public Class SystemLicenceKey_Details
         Try
             ' This value is read before the save, so the comparison after RefreshRow uses the
             ' value from before the update.
-            Dim currentID As Integer = SystemLicenceKey.ExtendedDataGridView1.Item(SystemLicenceKey.ExtendedDataGridView1.Columns("ID").Index, ID).Value
+            Dim currentID As Integer = SystemLicenceKey.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim DataUpdateResult As Integer
             ' A result of 1 exits before the grid moves, so the invalid values stay on screen for
@@ -270,9 +270,9 @@ Public Class SystemLicenceKey_Details
                 'We need to move the focus ONLY if the sort order has changed.
 
                 SystemLicenceKey.ExtendedDataGridView1.RefreshRow(currentID)
-                Dim newID As Integer = SystemLicenceKey.ExtendedDataGridView1.Item(SystemLicenceKey.ExtendedDataGridView1.Columns("ID").Index, ID).Value
-                ' The grid is moved differently depending on whether the ID column value for the
-                ' row went down after the refresh.
+                Dim newID As Integer = SystemLicenceKey.ExtendedDataGridView1.GetRowIndex(ID)
+                ' The grid is moved differently depending on whether the record's row index
+                ' went down after the refresh.
                 If newID < currentID Then
                     SystemLicenceKey.ExtendedDataGridView1.MoveBackRecord(False)
                 Else
@@ -299,7 +299,7 @@ Public Class SystemLicenceKey_Details
         'Show the next record 
         '------------------------------------------------------
         Try
-            Dim currentID As Integer = SystemLicenceKey.ExtendedDataGridView1.Item(SystemLicenceKey.ExtendedDataGridView1.Columns("ID").Index, ID).Value
+            Dim currentID As Integer = SystemLicenceKey.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim DataUpdateResult As Integer
             DataUpdateResult = DataAction_Update()
@@ -318,7 +318,7 @@ Public Class SystemLicenceKey_Details
                 'We need to move the focus ONLY if the sort order has changed.
 
                 SystemLicenceKey.ExtendedDataGridView1.RefreshRow(currentID)
-                Dim newID As Integer = SystemLicenceKey.ExtendedDataGridView1.Item(SystemLicenceKey.ExtendedDataGridView1.Columns("ID").Index, ID).Value
+                Dim newID As Integer = SystemLicenceKey.ExtendedDataGridView1.GetRowIndex(ID)
                 ' Mirror of the Back logic, checking whether the value went up.
                 If newID > currentID Then
                     SystemLicenceKey.ExtendedDataGridView1.MoveNextRecord(False)

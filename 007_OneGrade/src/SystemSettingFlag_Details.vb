@@ -177,7 +177,7 @@ Public Class SystemSettingFlag_Details
             Dim intDataAction As Integer = 0
             ' The record's grid row is taken before saving because the refresh in
             ' DataAction_Update can reorder the rows.
-            intSelectedRowIndex = SystemSettingFlag.ExtendedDataGridView1.Item(ID)
+            intSelectedRowIndex = SystemSettingFlag.ExtendedDataGridView1.GetRowIndex(ID)
             intDataAction = DataAction_Update()
 
             ' On 1 the form stays on the current record, without moving or reloading, so the user
@@ -190,9 +190,9 @@ Public Class SystemSettingFlag_Details
                 TimerDisplay.Enabled = True
 
                 SystemSettingFlag.ExtendedDataGridView1.RefreshRow(intSelectedRowIndex)
-                ' Item(ID) gives the record's row after the refresh. Comparing it with the row
+                ' GetRowIndex(ID) gives the record's row after the refresh. Comparing it with the row
                 ' from before the save decides the flag passed to MoveBackRecord.
-                If SystemSettingFlag.ExtendedDataGridView1.Item(ID) < intSelectedRowIndex Then
+                If SystemSettingFlag.ExtendedDataGridView1.GetRowIndex(ID) < intSelectedRowIndex Then
                     SystemSettingFlag.ExtendedDataGridView1.MoveBackRecord(False) 'Update case passing True ensures that the record will be selected even if it has moved position
                 Else
                     SystemSettingFlag.ExtendedDataGridView1.MoveBackRecord(True) 'Update case passing True ensures that the record will be selected even if it has moved position
@@ -216,7 +216,7 @@ ExitMod:
         Try
             Dim intSelectedRowIndex As Integer
             Dim intDataAction As Integer = 0
-            intSelectedRowIndex = SystemSettingFlag.ExtendedDataGridView1.Item(ID)
+            intSelectedRowIndex = SystemSettingFlag.ExtendedDataGridView1.GetRowIndex(ID)
             intDataAction = DataAction_Update()
 
             If intDataAction = 1 Then GoTo ExitMod
@@ -227,7 +227,7 @@ ExitMod:
                 TimerDisplay.Enabled = True
                 SystemSettingFlag.ExtendedDataGridView1.RefreshRow(intSelectedRowIndex)
                 ' Same as in btnBack_Click, with the comparison reversed for moving forward.
-                If SystemSettingFlag.ExtendedDataGridView1.Item(ID) > intSelectedRowIndex Then
+                If SystemSettingFlag.ExtendedDataGridView1.GetRowIndex(ID) > intSelectedRowIndex Then
                     SystemSettingFlag.ExtendedDataGridView1.MoveNextRecord(False)
                 Else
                     SystemSettingFlag.ExtendedDataGridView1.MoveNextRecord(True)

@@ -217,7 +217,7 @@ Public Class SystemSettingValue_Details
         Try
             ' The grid position is captured before saving, because DataAction_Update refreshes the
             ' grid and a changed value can move the row to a new position.
-            Dim intCurRecPosition As Integer = SystemSettingValue.ExtendedDataGridView1(ID)
+            Dim intCurRecPosition As Integer = SystemSettingValue.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim intToDo As Integer
             intToDo = DataAction_Update() ' Save data before moving back
@@ -239,7 +239,7 @@ Public Class SystemSettingValue_Details
 
                     ' The argument passed depends on whether the saved record now sits before its
                     ' old position in the grid.
-                    If SystemSettingValue.ExtendedDataGridView1(ID) < intCurRecPosition Then
+                    If SystemSettingValue.ExtendedDataGridView1.GetRowIndex(ID) < intCurRecPosition Then
                         SystemSettingValue.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         SystemSettingValue.ExtendedDataGridView1.MoveBackRecord(True)
@@ -263,7 +263,7 @@ Public Class SystemSettingValue_Details
 
     Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNext.Click
         Try
-            Dim intCurRecPosition As Integer = SystemSettingValue.ExtendedDataGridView1(ID)
+            Dim intCurRecPosition As Integer = SystemSettingValue.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim intToDo As Integer
             intToDo = DataAction_Update() ' Save data before moving next
@@ -285,7 +285,7 @@ Public Class SystemSettingValue_Details
 
                     ' The argument passed depends on whether the saved record now sits after its
                     ' old position in the grid.
-                    If SystemSettingValue.ExtendedDataGridView1(ID) > intCurRecPosition Then
+                    If SystemSettingValue.ExtendedDataGridView1.GetRowIndex(ID) > intCurRecPosition Then
                         SystemSettingValue.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         SystemSettingValue.ExtendedDataGridView1.MoveNextRecord(True)

@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports OneGrade.EncryptDecrypt
 
 Public Class SystemUserAccount_Details
     Dim m_ExtendedDataGridSelectedValue As Integer = 0
@@ -135,7 +134,7 @@ Public Class SystemUserAccount_Details
 
     Private Sub btnBack_Click(sender As Object, e As EventArgs) Handles btnBack.Click
         Try
-            Dim intIndex As Integer = SystemUserAccount.ExtendedDataGridView1.Item(ID)
+            Dim intIndex As Integer = SystemUserAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intUpdateResult As Integer = DataAction_Update()
             Select Case intUpdateResult
                 Case ClsErrCodes.InvalidForm
@@ -146,7 +145,7 @@ Public Class SystemUserAccount_Details
                     lblSaveInfo.Visible = True
                     TimerDisplay.Enabled = True
                     SystemUserAccount.ExtendedDataGridView1.RefreshRow(intIndex)
-                    If SystemUserAccount.ExtendedDataGridView1.Item(ID) < intIndex Then
+                    If SystemUserAccount.ExtendedDataGridView1.GetRowIndex(ID) < intIndex Then
                         SystemUserAccount.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         SystemUserAccount.ExtendedDataGridView1.MoveBackRecord(True)
@@ -166,7 +165,7 @@ Public Class SystemUserAccount_Details
 
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
         Try
-            Dim intIndex As Integer = SystemUserAccount.ExtendedDataGridView1.Item(ID)
+            Dim intIndex As Integer = SystemUserAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intUpdateResult As Integer = DataAction_Update()
             Select Case intUpdateResult
                 Case ClsErrCodes.InvalidForm
@@ -177,7 +176,7 @@ Public Class SystemUserAccount_Details
                     lblSaveInfo.Visible = True
                     TimerDisplay.Enabled = True
                     SystemUserAccount.ExtendedDataGridView1.RefreshRow(intIndex)
-                    If SystemUserAccount.ExtendedDataGridView1.Item(ID) > intIndex Then
+                    If SystemUserAccount.ExtendedDataGridView1.GetRowIndex(ID) > intIndex Then
                         SystemUserAccount.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         SystemUserAccount.ExtendedDataGridView1.MoveNextRecord(True)
@@ -454,4 +453,20 @@ Public Class SystemUserAccount_Details
         MainFormTimerDisplay.Enabled = False
         SystemUserAccount.lblSaveInfo.Visible = False
     End Sub
+    Private Enum ClsFormMode
+        FormAdd = 1
+        FormEdit = 2
+    End Enum
+    Private Enum ClsDataAction
+        InsertData = 1
+        UpdateData = 2
+    End Enum
+    Private Enum ClsErrCodes
+        NoError = 0
+        InvalidForm = 1
+        DataChangedNotSaved = 2
+        DataChangedAndSaved = 3
+        DataNotChanged = 4
+        SystemError = 5
+    End Enum
 End Class

@@ -192,7 +192,7 @@ Public Class UngradedQualifications_PointsGrades_Details
             ' The record's position is read before saving because the save reloads the grid.
             ' Comparing it with the position afterwards decides which argument MoveBackRecord
             ' gets.
-            Dim LastSelectedPosition As Integer = UngradedQualifications_PointsGrades.ExtendedDataGridView1(ID)
+            Dim LastSelectedPosition As Integer = UngradedQualifications_PointsGrades.ExtendedDataGridView1.GetRowIndex(ID)
             Dim SaveStatus As DataSaveStatus = DataAction_Update()
             ' After a validation error the dialog stays on this record with the user's edits still
             ' in the boxes.
@@ -204,7 +204,7 @@ Public Class UngradedQualifications_PointsGrades_Details
                 lblSaveInfo.Visible = True
                 TimerDisplay.Enabled = True
                 UngradedQualifications_PointsGrades.ExtendedDataGridView1.RefreshRow(LastSelectedPosition)
-                If UngradedQualifications_PointsGrades.ExtendedDataGridView1(ID) < LastSelectedPosition Then
+                If UngradedQualifications_PointsGrades.ExtendedDataGridView1.GetRowIndex(ID) < LastSelectedPosition Then
                     UngradedQualifications_PointsGrades.ExtendedDataGridView1.MoveBackRecord(False)
                 Else
                     UngradedQualifications_PointsGrades.ExtendedDataGridView1.MoveBackRecord(True)
@@ -227,7 +227,7 @@ Public Class UngradedQualifications_PointsGrades_Details
         Try
             ' Mirrors btnBack_Click. The position check uses greater-than and the grid moves
             ' forward.
-            Dim LastSelectedPosition As Integer = UngradedQualifications_PointsGrades.ExtendedDataGridView1(ID)
+            Dim LastSelectedPosition As Integer = UngradedQualifications_PointsGrades.ExtendedDataGridView1.GetRowIndex(ID)
             Dim SaveStatus As DataSaveStatus = DataAction_Update()
             If SaveStatus = DataSaveStatus.UserNotifiedOfDataSaveError Then
                 Exit Sub
@@ -237,7 +237,7 @@ Public Class UngradedQualifications_PointsGrades_Details
                 lblSaveInfo.Visible = True
                 TimerDisplay.Enabled = True
                 UngradedQualifications_PointsGrades.ExtendedDataGridView1.RefreshRow(LastSelectedPosition)
-                If UngradedQualifications_PointsGrades.ExtendedDataGridView1(ID) > LastSelectedPosition Then
+                If UngradedQualifications_PointsGrades.ExtendedDataGridView1.GetRowIndex(ID) > LastSelectedPosition Then
                     UngradedQualifications_PointsGrades.ExtendedDataGridView1.MoveNextRecord(False)
                 Else
                     UngradedQualifications_PointsGrades.ExtendedDataGridView1.MoveNextRecord(True)
@@ -540,4 +540,14 @@ Public Class UngradedQualifications_PointsGrades_Details
         UngradedQualifications_PointsGrades.lblSaveInfo.Visible = False
 
     End Sub
+    Private Enum FormMode
+        AddNew = 1
+        Edit = 2
+    End Enum
+    Private Enum DataSaveStatus
+        UserNotifiedOfDataSaveError = 1
+        UserNotifiedOfError = 2
+        UserNotifiedOfDataHasBeenSaved = 3
+        NoChangeNotMoved = 4
+    End Enum
 End Class

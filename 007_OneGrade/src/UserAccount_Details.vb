@@ -288,7 +288,7 @@ Public Class UserAccount_Details
 
         Try
             'Let's get the current record ID so we can check if it has been successful and highlight the correct row.
-            intCurrentRecordID = UserAccount.ExtendedDataGridView1(ID)
+            intCurrentRecordID = UserAccount.ExtendedDataGridView1.GetRowIndex(ID)
 
             intDataAction = DataAction_Update()
 
@@ -307,7 +307,7 @@ Public Class UserAccount_Details
                     UserAccount.ExtendedDataGridView1.RefreshRow(intCurrentRecordID)
 
                     'Finally Move back a record in the ExtendedDataGrid
-                    If UserAccount.ExtendedDataGridView1(ID) < intCurrentRecordID Then
+                    If UserAccount.ExtendedDataGridView1.GetRowIndex(ID) < intCurrentRecordID Then
                         UserAccount.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         UserAccount.ExtendedDataGridView1.MoveBackRecord(True)
@@ -346,7 +346,7 @@ Public Class UserAccount_Details
 
         Try
             'Let's get the current record ID so we can check if it has been successful and highlight the correct row.
-            intCurrentRecordID = UserAccount.ExtendedDataGridView1(ID)
+            intCurrentRecordID = UserAccount.ExtendedDataGridView1.GetRowIndex(ID)
 
             intDataAction = DataAction_Update()
 
@@ -365,7 +365,7 @@ Public Class UserAccount_Details
                     UserAccount.ExtendedDataGridView1.RefreshRow(intCurrentRecordID)
 
                     'Finally Move forward a record in the ExtendedDataGrid
-                    If UserAccount.ExtendedDataGridView1(ID) > intCurrentRecordID Then
+                    If UserAccount.ExtendedDataGridView1.GetRowIndex(ID) > intCurrentRecordID Then
                         UserAccount.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         UserAccount.ExtendedDataGridView1.MoveNextRecord(True)

@@ -227,7 +227,7 @@ Public Class UserDefinedFields_Details
         Try
 
             'Find the index of the current row
-            Dim currentRowIndex As Integer = UserDefinedFields.ExtendedDataGridView1(ID)
+            Dim currentRowIndex As Integer = UserDefinedFields.ExtendedDataGridView1.GetRowIndex(ID)
 
             Select Case DataAction_Update()
 
@@ -246,7 +246,7 @@ Public Class UserDefinedFields_Details
                     ' The row's index is read again after RefreshRow because it can differ from
                     ' currentRowIndex, and the flag passed to MoveBackRecord depends on whether
                     ' the row now sits before its old position.
-                    If UserDefinedFields.ExtendedDataGridView1(ID) < currentRowIndex Then
+                    If UserDefinedFields.ExtendedDataGridView1.GetRowIndex(ID) < currentRowIndex Then
                         UserDefinedFields.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         UserDefinedFields.ExtendedDataGridView1.MoveBackRecord(True)
@@ -275,7 +275,7 @@ Public Class UserDefinedFields_Details
         Try
 
             'Find the index of the current row
-            Dim currentRowIndex As Integer = UserDefinedFields.ExtendedDataGridView1(ID)
+            Dim currentRowIndex As Integer = UserDefinedFields.ExtendedDataGridView1.GetRowIndex(ID)
 
             Select Case DataAction_Update()
 
@@ -291,7 +291,7 @@ Public Class UserDefinedFields_Details
                     UserDefinedFields.ExtendedDataGridView1.RefreshRow(currentRowIndex)
                     ' Same check as in Back, mirrored: the flag depends on whether the refreshed
                     ' row now sits after its old position.
-                    If UserDefinedFields.ExtendedDataGridView1(ID) > currentRowIndex Then
+                    If UserDefinedFields.ExtendedDataGridView1.GetRowIndex(ID) > currentRowIndex Then
                         UserDefinedFields.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         UserDefinedFields.ExtendedDataGridView1.MoveNextRecord(True)
@@ -540,5 +540,12 @@ Public Class UserDefinedFields_Details
         UserDefinedFields.lblSaveInfo.Visible = False
 
     End Sub
+
+    Private Enum ActionResult
+        InvalidData = 1
+        NoSaveNeeded = 2
+        DataSaved = 3
+        DataCancelled = 4
+    End Enum
 
 End Class

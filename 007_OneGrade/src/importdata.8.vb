@@ -3,7 +3,6 @@ Imports System.Windows.Forms.DataVisualization.Charting
 Imports System.ComponentModel
 Imports System.Globalization
 Imports ValnoRa
-Imports ValnoRa.TableAdapters
 Imports Microsoft.VisualBasic
 
 

@@ -1,58 +1,9 @@
 Imports OneGrade
 Imports System.Data.SqlClient
 
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 Partial Public Class CombinedImportData
     Inherits System.Windows.Forms.Form
-
-    Friend WithEvents gbImport As System.Windows.Forms.GroupBox
-    Friend WithEvents rbCourse As System.Windows.Forms.RadioButton
-    Friend WithEvents rbQOE As System.Windows.Forms.RadioButton
-    Friend WithEvents rbEnrolment As System.Windows.Forms.RadioButton
-    Friend WithEvents rbStudent As System.Windows.Forms.RadioButton
-    Friend WithEvents btnSaveSettings As System.Windows.Forms.Button
-    Friend WithEvents gb_SQLSettings As System.Windows.Forms.GroupBox
-    Friend WithEvents txtDataSource As System.Windows.Forms.TextBox
-    Friend WithEvents lblPassword As System.Windows.Forms.Label
-    Friend WithEvents lblUserName As System.Windows.Forms.Label
-    Friend WithEvents txtPassword As System.Windows.Forms.TextBox
-    Friend WithEvents txtUserName As System.Windows.Forms.TextBox
-    Friend WithEvents chkWinAuth As System.Windows.Forms.CheckBox
-    Friend WithEvents txtDatabase As System.Windows.Forms.TextBox
-    Friend WithEvents txtServer As System.Windows.Forms.TextBox
-    Friend WithEvents gbCSV_Settings As System.Windows.Forms.GroupBox
-    Friend WithEvents txtFilePathplusFile As System.Windows.Forms.TextBox
-    Friend WithEvents gbDataSource As System.Windows.Forms.GroupBox
-    Friend WithEvents rbCSV As System.Windows.Forms.RadioButton
-    Friend WithEvents rbSQLServer As System.Windows.Forms.RadioButton
-    Friend WithEvents gb_XLSSettings As System.Windows.Forms.GroupBox
-    Friend WithEvents cboAcademicYearID As System.Windows.Forms.ComboBox
-    Friend WithEvents txtXLSFilePathplusFile As System.Windows.Forms.TextBox
-    Friend WithEvents txttimeout As System.Windows.Forms.TextBox
-    Friend WithEvents lblAcYrIDcsv As System.Windows.Forms.Label
-    Friend WithEvents cboAcademicYearIDcsv As System.Windows.Forms.ComboBox
-    Friend WithEvents lblL3VAInfo As System.Windows.Forms.Label
-    Friend WithEvents ImgInformation As System.Windows.Forms.PictureBox
-    Friend WithEvents lblSystemSettingInfo As System.Windows.Forms.Label
-    Friend WithEvents btnSystemSettings As System.Windows.Forms.Button
-    Friend WithEvents rbStaffTeachingGroup As System.Windows.Forms.RadioButton
-    Friend WithEvents rbStaffUser As System.Windows.Forms.RadioButton
-    Friend WithEvents rbStudentUser As System.Windows.Forms.RadioButton
-    Friend WithEvents grpSchedule As System.Windows.Forms.GroupBox
-    Friend WithEvents rbXLS As System.Windows.Forms.RadioButton
-    Friend WithEvents rbDeltaStudentInformationFlags As System.Windows.Forms.RadioButton
-    Friend WithEvents rbDeltaStudentInterventions As System.Windows.Forms.RadioButton
-    Friend WithEvents rbDeltaEnrolmentInformation As System.Windows.Forms.RadioButton
-    Friend WithEvents rbDeltaStudentValues As System.Windows.Forms.RadioButton
-    Friend WithEvents lblWeekNo As System.Windows.Forms.Label
-    Friend WithEvents txtImportDateWeekNo As System.Windows.Forms.TextBox
-    Friend WithEvents txtImportDateAcYr As System.Windows.Forms.TextBox
-    Friend WithEvents rbStudentAttendanceByCourse As System.Windows.Forms.RadioButton
-    Friend WithEvents rbStudentAttendanceByRegister As System.Windows.Forms.RadioButton
-    Friend WithEvents rbStudentImage As System.Windows.Forms.RadioButton
-    Friend WithEvents gb_FolderSettings As GroupBox
-    Friend WithEvents txtFolderLocation As TextBox
-    Friend WithEvents rbFolder As RadioButton
 
     Private Sub rb_ImportCheckChanged(ByVal sender As Object, ByVal e As EventArgs)
 

@@ -1,5 +1,5 @@
 Imports OneGrade
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class EngMatInYearAnalysis
     Inherits System.Windows.Forms.Form
@@ -63,7 +63,7 @@ Partial Class EngMatInYearAnalysis
         Me.cboStartPointsOptions = New System.Windows.Forms.ComboBox()
         Me.Label6 = New System.Windows.Forms.Label()
         Me.ToolTipSummarise = New System.Windows.Forms.ToolTip(Me.components)
-        Me.ExtendedDataGridView1 = New QuavaRo.ExtendedDataGridView()
+        Me.ExtendedDataGridView1 = New OneGrade.ExtendedDataGridView()
         Me.Panel1.SuspendLayout()
         CType(Me.ImgInformation, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()

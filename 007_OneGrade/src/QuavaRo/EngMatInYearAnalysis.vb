@@ -1,7 +1,7 @@
 Imports OneGrade
 Imports System.Data.SqlClient
 
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 ''' <summary>
 ''' This is the in-year English or maths progress screen. The grid is rebuilt from the chosen year,
 ''' subject, start point basis and column options each time Show, Add or Remove is used.

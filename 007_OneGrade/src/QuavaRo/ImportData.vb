@@ -1,17 +1,9 @@
 Imports OneGrade
 Imports System.Data.SqlClient
 
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 Partial Public Class ImportData
     Inherits System.Windows.Forms.Form
-
-    'AY 21-22 Change Group membership
-    Dim m_str_CheckGroups_ReturnText As String
-    'AY 21-22 Change Group membership
-    Dim m_bln_CheckGroups_StopImport As Boolean
-
-    'AY 21-22 Change Group membership
-    Dim m_dt_CheckGroups_GroupsWithMorethanOneCourse As DataTable
 
 
     ''' <summary>

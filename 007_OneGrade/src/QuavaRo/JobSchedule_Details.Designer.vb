@@ -1,5 +1,5 @@
 Imports OneGrade
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class JobSchedule_Details
     Inherits System.Windows.Forms.Form

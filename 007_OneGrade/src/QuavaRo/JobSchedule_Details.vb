@@ -4,7 +4,7 @@ Imports System.ComponentModel
 Imports ValnoRa
 
 
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 Public Class JobSchedule_Details
 
     Private m_ExtendedDataGridSelectedValue As Integer = 0
@@ -298,7 +298,7 @@ Public Class JobSchedule_Details
     Private Sub btnBack_Click(sender As Object, e As EventArgs) Handles btnBack.Click
         Try
 
-            Dim intCurrentRowIndex = JobSchedule.ExtendedDataGridView1(ID)
+            Dim intCurrentRowIndex = JobSchedule.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim Result As Integer = DataAction_Update()
             Select Case Result
@@ -324,7 +324,7 @@ Public Class JobSchedule_Details
 
                     ' The grid was refreshed after the save, so the record's position is compared
                     ' with its position before the save, and the move is adjusted to match.
-                    If JobSchedule.ExtendedDataGridView1(ID) < intCurrentRowIndex Then
+                    If JobSchedule.ExtendedDataGridView1.GetRowIndex(ID) < intCurrentRowIndex Then
                         JobSchedule.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         JobSchedule.ExtendedDataGridView1.MoveBackRecord(True)
@@ -346,7 +346,7 @@ Public Class JobSchedule_Details
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
         Try
 
-            Dim intCurrentRowIndex = JobSchedule.ExtendedDataGridView1(ID)
+            Dim intCurrentRowIndex = JobSchedule.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim Result As Integer = DataAction_Update()
             Select Case Result
@@ -368,7 +368,7 @@ Public Class JobSchedule_Details
 
                     JobSchedule.ExtendedDataGridView1.RefreshRow(intCurrentRowIndex)
 
-                    If JobSchedule.ExtendedDataGridView1(ID) > intCurrentRowIndex Then
+                    If JobSchedule.ExtendedDataGridView1.GetRowIndex(ID) > intCurrentRowIndex Then
                         JobSchedule.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         JobSchedule.ExtendedDataGridView1.MoveNextRecord(True)

@@ -1,5 +1,5 @@
 Imports OneGrade
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class OGPErrorLog
     Inherits System.Windows.Forms.Form
@@ -24,7 +24,7 @@ Partial Class OGPErrorLog
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.ExtendedDataGridView1 = New QuavaRo.ExtendedDataGridView()
+        Me.ExtendedDataGridView1 = New OneGrade.ExtendedDataGridView()
         Me.SuspendLayout()
         '
         'ExtendedDataGridView1
@@ -68,6 +68,6 @@ Partial Class OGPErrorLog
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents ExtendedDataGridView1 As QuavaRo.ExtendedDataGridView
+    Friend WithEvents ExtendedDataGridView1 As OneGrade.ExtendedDataGridView
 End Class
 End Namespace

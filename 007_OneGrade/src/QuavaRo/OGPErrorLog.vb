@@ -1,5 +1,5 @@
 Imports OneGrade
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 Public Class OGPErrorLog
     Public Sub New()
         InitializeComponent()

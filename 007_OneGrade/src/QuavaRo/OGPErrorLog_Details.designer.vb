@@ -1,5 +1,5 @@
 Imports OneGrade
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class OGPErrorLog_Details
     Inherits System.Windows.Forms.Form

@@ -1,6 +1,6 @@
 Imports OneGrade
 Imports System.Data.SqlClient
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 Public Class OGPErrorLog_Details
 
     Private SelectedRecordID As Integer = 0

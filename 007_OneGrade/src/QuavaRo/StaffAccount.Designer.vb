@@ -1,5 +1,5 @@
 Imports OneGrade
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class StaffAccount
     Inherits System.Windows.Forms.Form
@@ -27,7 +27,7 @@ Partial Class StaffAccount
         Me.btnNew = New System.Windows.Forms.Button()
         Me.btnDelete = New System.Windows.Forms.Button()
         Me.lblSaveInfo = New System.Windows.Forms.Label()
-        Me.ExtendedDataGridView1 = New QuavaRo.ExtendedDataGridView()
+        Me.ExtendedDataGridView1 = New OneGrade.ExtendedDataGridView()
         Me.SuspendLayout()
         '
         'btnNew

@@ -1,8 +1,7 @@
 Imports OneGrade
 Imports System.ComponentModel
-Imports QuavaRo
 
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 Public Class StaffAccount
     Private mFormMode As Integer
 
@@ -157,5 +156,8 @@ Public Class StaffAccount
         lblSaveInfo.Visible = False
     End Sub
 
+    Private Enum FormModes
+        AddNew = 1
+    End Enum
 End Class
 End Namespace

@@ -1,7 +1,7 @@
 Imports OneGrade
 Imports System.Data.SqlClient
 
-Namespace Global.QuavaRo
+Namespace Global.OneGrade
 Public Class StaffAccount_Details
     Private m_ExtendedDataGridSelectedValue As Integer = 0
     Private SelectedRowIndex As Integer
@@ -227,7 +227,7 @@ Public Class StaffAccount_Details
         Try
             ' The position is taken before saving so it can be compared with the row's position
             ' after RefreshRow. A save can change the sort key and move the row.
-            Dim CurrentPosition As Integer = StaffAccount.ExtendedDataGridView1.Item(ID)
+            Dim CurrentPosition As Integer = StaffAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim DataAction_Update_Result As Integer = DataAction_Update()
             ' Only a validation failure (1) keeps the form on the current record. Every other
             ' result reaches the reload below. For 2 the grid is not moved first.
@@ -240,7 +240,7 @@ Public Class StaffAccount_Details
                     StaffAccount.ExtendedDataGridView1.RefreshRow(CurrentPosition)
                     ' The flag passed depends on whether the saved row now sits before its old
                     ' position.
-                    If StaffAccount.ExtendedDataGridView1.Item(ID) < CurrentPosition Then
+                    If StaffAccount.ExtendedDataGridView1.GetRowIndex(ID) < CurrentPosition Then
                         StaffAccount.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         StaffAccount.ExtendedDataGridView1.MoveBackRecord(True)
@@ -276,7 +276,7 @@ Public Class StaffAccount_Details
         Try
             ' The position is taken before saving so it can be compared with the row's position
             ' after RefreshRow.
-            Dim CurrentPosition As Integer = StaffAccount.ExtendedDataGridView1.Item(ID)
+            Dim CurrentPosition As Integer = StaffAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim DataAction_Update_Result As Integer = DataAction_Update()
             If DataAction_Update_Result <> 1 Then
                 If DataAction_Update_Result = 3 Then
@@ -287,7 +287,7 @@ Public Class StaffAccount_Details
                     StaffAccount.ExtendedDataGridView1.RefreshRow(CurrentPosition)
                     ' The flag passed depends on whether the saved row now sits after its old
                     ' position.
-                    If StaffAccount.ExtendedDataGridView1.Item(ID) > CurrentPosition Then
+                    If StaffAccount.ExtendedDataGridView1.GetRowIndex(ID) > CurrentPosition Then
                         StaffAccount.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         StaffAccount.ExtendedDataGridView1.MoveNextRecord(True)
