@@ -42,6 +42,7 @@ namespace Installer
             this.tabAgreement = new System.Windows.Forms.TabPage();
             this.pictureBox1 = new System.Windows.Forms.PictureBox();
             this.chkLicenceAgreement = new System.Windows.Forms.CheckBox();
+            this.lnkAgreemnt = new System.Windows.Forms.LinkLabel();
             this.tabComponent = new System.Windows.Forms.TabPage();
             this.chkComponentProcessAgent = new System.Windows.Forms.CheckBox();
             this.grpComponent = new System.Windows.Forms.GroupBox();
@@ -167,6 +168,7 @@ namespace Installer
             this.tabAgreement.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this.tabAgreement.Controls.Add(this.pictureBox1);
             this.tabAgreement.Controls.Add(this.chkLicenceAgreement);
+            this.tabAgreement.Controls.Add(this.lnkAgreemnt);
             this.tabAgreement.Controls.Add(this.lblAgreementHeader);
             this.tabAgreement.Location = new System.Drawing.Point(4, 25);
             this.tabAgreement.Name = "tabAgreement";
@@ -197,6 +199,16 @@ namespace Installer
             this.chkLicenceAgreement.Text = resources.GetString("chkLicenceAgreement.Text");
             this.chkLicenceAgreement.TextAlign = System.Drawing.ContentAlignment.TopLeft;
             this.chkLicenceAgreement.UseVisualStyleBackColor = true;
+            // 
+            // lnkAgreemnt
+            // 
+            this.lnkAgreemnt.AutoSize = true;
+            this.lnkAgreemnt.Location = new System.Drawing.Point(27, 190);
+            this.lnkAgreemnt.Name = "lnkAgreemnt";
+            this.lnkAgreemnt.TabIndex = 3;
+            this.lnkAgreemnt.TabStop = true;
+            this.lnkAgreemnt.Text = "Terms and Conditions";
+            this.lnkAgreemnt.LinkClicked += new System.Windows.Forms.LinkLabelLinkClickedEventHandler(this.lnkAgreemnt_LinkClicked);
             // 
             // tabComponent
             // 
@@ -994,6 +1006,7 @@ namespace Installer
         private TextBox txtProcessAgentFilePath;
         private Label label12;
         private LinkLabel lnkAgreement;
+        private LinkLabel lnkAgreemnt;
         private LinkLabel lnkComponent;
         private LinkLabel lnkInstallationOption;
         private LinkLabel lnkServerDetail;

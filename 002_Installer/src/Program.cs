@@ -1,8 +1,20 @@
 using System;
 using System.Configuration;
+using System.Windows.Forms;
 
 namespace Installer
 {
+    static class Program
+    {
+        [STAThread]
+        static void Main()
+        {
+            Application.EnableVisualStyles();
+            Application.SetCompatibleTextRenderingDefault(false);
+            Application.Run(new FormInstaller());
+        }
+    }
+
     /// <summary>
     /// Each read goes to ConfigurationManager.AppSettings, so a value missing from the
     /// configuration file comes back as null rather than throwing.

@@ -139,12 +139,12 @@ public class LicenceKeyQuavaRo
 
             if (vProduct != mProduct)
             {
-                licenceValidity = SELDEVEX.LicenceKey.LicenceValidity.Invalid;
+                return SELDEVEX.LicenceKey.LicenceValidity.Invalid;
             }
 
             if (vOrganisationCode != mOrganisationCode)
             {
-                licenceValidity = SELDEVEX.LicenceKey.LicenceValidity.Invalid;
+                return SELDEVEX.LicenceKey.LicenceValidity.Invalid;
             }
 
             if (!CodeLibrary.IsNumeric(vExpiry))

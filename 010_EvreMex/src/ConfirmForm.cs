@@ -620,6 +620,37 @@ namespace EvreMex
                     Msg = ex3.Message;
                 }
 
+                // With the service stopped, its files are replaced as for a website upgrade: the
+                // config is kept aside, put back, its password encrypted, and the service started.
+                if (string.IsNullOrEmpty(Msg))
+                {
+                    Msg = InstallActions.MakeCopyServiceConfig();
+                }
+                if (string.IsNullOrEmpty(Msg))
+                {
+                    Msg = InstallActions.DeleteServiceFiles(Global.ServiceConfigCopyFile);
+                }
+                if (string.IsNullOrEmpty(Msg))
+                {
+                    Msg = InstallActions.CopyFolder(InstallActions.GetSourceFilesPathImportService(), Global.ImportServicePath);
+                }
+                if (string.IsNullOrEmpty(Msg))
+                {
+                    Msg = InstallActions.ReinstateServiceConfig();
+                }
+                if (string.IsNullOrEmpty(Msg))
+                {
+                    Msg = InstallActions.EncryptPasswordServiceConfig();
+                }
+                if (string.IsNullOrEmpty(Msg))
+                {
+                    Msg = InstallActions.WriteImportServiceSuffixToFile(Global.ImportServicePath, Global.ImportServiceSuffix);
+                }
+                if (string.IsNullOrEmpty(Msg))
+                {
+                    Msg = ImportServiceActions.StartService();
+                }
+
 
                 if (string.IsNullOrEmpty(Msg))
                 {

@@ -1,6 +1,5 @@
 using System;
 using System.Web;
-using TC.DAL.Enums;
 
 namespace TC.DAL.DTO
 {

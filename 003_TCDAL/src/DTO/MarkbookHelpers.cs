@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
-using TC.DAL.DataMGT.ReportingMGR;
-using TC.DAL.DataMGT.TcUserMGR;
+using static TC.DAL.DataMGT.ReportingMGR;
 
 namespace TC.DAL.DTO
 {

@@ -4,7 +4,7 @@ using System.Threading.Tasks;
 using System.Data;
 using System.Data.SqlClient;
 using TC.DAL.DataMGT.DTO;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 using TC.DAL.Utils;
 using TC.DAL.Extensions;
 

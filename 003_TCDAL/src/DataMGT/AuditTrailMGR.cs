@@ -3,15 +3,12 @@ using System.Collections.Generic;
 using System.Data.Odbc;
 using System.Data;
 using System.Text;
-using TC.BO;
 using System.Data.SqlClient;
 using Newtonsoft.Json;
 using TC.DAL.DataMGT.DTO;
 using System.Security.Cryptography;
 using System.Text.RegularExpressions;
 using System.Linq;
-using TC.DAL.BusinessConfigMGT;
-using TC.BO.BusinessConfiguration;
 using static TC.DAL.DataMGT.AuditTrailMGR;
 
 namespace TC.DAL.DataMGT
@@ -127,7 +124,8 @@ namespace TC.DAL.DataMGT
 
         public enum AuditChange
         {
-            UPDATE, INSERT, DELETE
+            UPDATE, INSERT, DELETE,
+            Update = UPDATE, Insert = INSERT, Add = INSERT, Delete = DELETE, Deleted = DELETE
         }
 
 

@@ -4,10 +4,9 @@ using System.Linq;
 using System.Net.NetworkInformation;
 using System.Web;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Enums;
 using TC.DAL.Utils;
 using Newtonsoft.Json;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 
 namespace TC.DAL.DataMGT
 {

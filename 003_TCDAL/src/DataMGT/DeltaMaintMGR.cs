@@ -1,11 +1,9 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
-using TC.DAL.DataMGT.DbHelpers;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Utils;
-using TC.DALHelpers.Common;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 
 namespace TC.DAL.DataMGT
 {

@@ -4,7 +4,6 @@ using System.Data.SqlClient;
 using System.Reflection;
 //
 using TC.DAL.Utils;
-using TC.DAL.DALHelpers;
 using TC.DAL.DataMGT.DTO;
 //
 namespace TC.DAL.DataMGT
@@ -14,7 +13,7 @@ namespace TC.DAL.DataMGT
     /// connection, reports failure through the returned DTO instead of throwing, and traces SQL
     /// errors with the session and user.
     /// </summary>
-    public class DepartmentMGR : DAL.DALHelpers.BaseMGR
+    public class DepartmentMGR : BaseMGR
     {
 
         #region constructor

@@ -6,19 +6,13 @@ using System.Reflection;
 
 using TC.DAL.Utils;
 using TC.DAL.DataMGT.DTO;
-using TC.DALHelpers.MGRHelper;
-using TC.DAL.Staging;
+using TC.DALHelpers;
+using static TC.DALHelpers.MGRHelper;
 
 namespace TC.DAL.DataMGT
 {
-     public class ILPMaintMGR : BaseMGR
+     public partial class ILPMaintMGR : BaseMGR
     {
-        private static String _ClassName = "TC.DAL.DataMGT.ILPMaintMGR";
-        private static String _SelectMaintDataSP = "dbo.ILPMaint_SelectMaintData";
-        private static String _UpdatePageSP = "dbo.ILPMaint_UpdatePage"; 
-        private static String _DeletePageSP = "dbo.ILPMaint_DeletePage"; 
-        private static String _UpdateFixedPageSP = "dbo.ILPMaint_UpdateFixedPage";
-        private static String _UpdateCategorySP = "dbo.ILPMaint_UpdateCategory";
 
         public ILPMaintMGR(MGRHelper.SessionParams sessionParams) 
             :base(sessionParams)

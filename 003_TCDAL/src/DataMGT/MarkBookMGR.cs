@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Text;
@@ -7,7 +8,7 @@ using System.Threading.Tasks;
 using System.Web;
 using TC.DAL.DTO;
 using TC.DAL.DTO.Markbook;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 
 namespace TC.DAL.DataMGT
 {
@@ -1093,7 +1094,9 @@ namespace TC.DAL.DataMGT
             complete, grade, points, comment, datesubmitted, dateexpected, datemarked, dateresub, dateresubmarked, dateset, userdefineddate1, userdefineddate2,
             userdefinedstringshort1, userdefinedstringshort2, userdefinedstringlong1, userdefinedstringlong2, userdefinedcheck1, userdefinedcheck2,
             userdefinednumeric1, userdefinednumeric2,
-            feedbackstudentdateupdated, feedbackstudent
+            feedbackstudentdateupdated, feedbackstudent,
+            // Names the web app's save check uses: kinds no grid column sends, then aliases.
+            Status, Feedback, Number, PointsNotRequired, Points = points, FeedbackStudent = feedbackstudent
         }
 
         // Evaluates dynamic criteria and applies unit/assessment-level grade and completion logic.

@@ -4,7 +4,6 @@ using System.Data.Sql;
 using System.Data.SqlClient;
 using TC.DAL.Utils;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.DataMGT.UTIL;
 using System.Reflection;
 
 namespace TC.DAL.DataMGT

@@ -7,7 +7,6 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Reflection;
 using System.Text.RegularExpressions;
-using TC.DAL.Apps;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Extensions;
 using TC.DAL.Utils;

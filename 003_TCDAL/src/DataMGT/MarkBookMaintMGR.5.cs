@@ -2,9 +2,7 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Linq;
-using TC.Common.TCServices;
 using TC.DAL.Utils;
-using TC.DTO.DataMGT;
 
 namespace TC.DAL.DataMGT
 {
@@ -15,34 +13,8 @@ namespace TC.DAL.DataMGT
     /// the row ID was not found, -2 means the staff ID was not found, and any other negative value
     /// gets a generic failure message.
     /// </summary>
-    public class MarkBookMaintMGR : BaseMGR
+    public partial class MarkBookMaintMGR : BaseMGR
     {
-        /// <summary>
-        /// This is the prefix of every traced path and message, for example
-        /// "MarkBookMgr.SaveCategoryData". It does not match the class name, so search logs for
-        /// this string.
-        /// </summary>
-        private static string _ClassName = "MarkBookMgr";
-        /// <summary>
-        /// The field-name procedure only saves; this class has no delete method for field names.
-        /// </summary>
-        private static string _UpdateFieldNameSP = "[MarkbookV2].[SaveFieldNameName]";
-        /// <summary>
-        /// This procedure is shared by SaveElementLevelData and DeleteElementLevelData. The delete
-        /// reaches it with a negated ID.
-        /// </summary>
-        private static string _UpdateElementLevelFieldSP = "[MarkbookV2].[SaveElementLevel]";
-        /// <summary>
-        /// This procedure is shared by SaveGradeColourData and DeleteGradeColourData. The delete
-        /// reaches it with a negated ID.
-        /// </summary>
-        private static string _UpdateGradeColourSP = "[MarkbookV2].[SaveGradeColour]";
-        /// <summary>
-        /// This procedure is shared by SaveCategoryData and DeleteCategoryData. The delete reaches
-        /// it with a negated ID.
-        /// </summary>
-        private static string _UpdateCategorySP = "[MarkbookV2].[SaveCategory]";
-        private static string _UpdateCourseElementSP = "[MarkbookV2].[SaveCourseElement]";
 
         #region Maintenance
             

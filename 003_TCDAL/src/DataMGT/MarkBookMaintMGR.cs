@@ -2,8 +2,7 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Reflection;
-using TC.DALHelpers.DTO;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Utils;
 

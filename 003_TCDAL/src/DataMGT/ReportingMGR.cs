@@ -4,7 +4,6 @@ using System.Data.SqlClient;
 using System.Linq;
 using System.Reflection;
 using System.Diagnostics;
-using TC.DAL.DataTransferObjects;
 using TC.DAL.Utils;
 using TC.DAL.Extensions;
 using TC.DALHelpers;

@@ -12,7 +12,6 @@ using TC.DAL.DataMGT.DTO;
 using TC.DALHelpers;
 using TC.DAL.Helpers;
 using TC.DAL;
-using TC.DAL.DTO.Login;
 using Trace = TC.DAL.Utils.Trace;
 
 namespace TC.DAL.DataMGT
@@ -882,7 +881,7 @@ namespace TC.DAL.DataMGT
         /// </summary>
         /// <param name="gridTypeName"></param>
         /// <returns></returns>
-        public List<ColTitleDTO> LoadTableColumns(string gridTypeName)
+        public ColTitleDTO[] LoadTableColumns(string gridTypeName)
         {
             string callingRoutine =
                 StringUtils.ShortenFullNamespace(MethodBase.GetCurrentMethod().Name);
@@ -962,7 +961,7 @@ namespace TC.DAL.DataMGT
             }
 
 
-            return workingList;
+            return workingList.ToArray();
         }
 
         /// <summary>

@@ -6,7 +6,7 @@ namespace TC.DAL.DataMGT
     using System.Data.SqlClient;
     using System.Diagnostics;
     using System.Reflection;
-    using TC.DALHelpers.MGRHelper;
+    using static TC.DALHelpers.MGRHelper;
     using TC.DAL.DataMGT.DTO;
     using TC.DAL.Utils;
     using Trace = TC.DAL.Utils.Trace;

@@ -71,6 +71,8 @@ namespace TC.DAL.Extensions
             return _return;
         }
 
+        public static string ToQuavaroDateString(this DateTime value) => value.ToOnegradeDateString();
+
         public static string ToOnegradeDateTimeString(this DateTime value)
         {
             string _return = "";

@@ -3,7 +3,7 @@ using Newtonsoft.Json.Linq;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using TC.DAL.DataMGT.ReportingMGR;
+using static TC.DAL.DataMGT.ReportingMGR;
 using TC.DAL.DTO;
 
 namespace TC.DAL.Helpers
@@ -55,7 +55,8 @@ namespace TC.DAL.Helpers
             labelUnderline = 9,
             controlWidth = 10,
             dateFormat = 11,
-            timeFormat = 12
+            timeFormat = 12,
+            IsNewLine = 13
         }
 
         public PropertyType ValueTypeDef { get; set; }
@@ -94,7 +95,8 @@ namespace TC.DAL.Helpers
                 new ControlPropertyJSON { Name = Types.labelUnderline, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.String, ControlTypesAllowed = null },
                 new ControlPropertyJSON { Name = Types.controlWidth, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.String, ControlTypesAllowed = null },
                 new ControlPropertyJSON { Name = Types.dateFormat, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.String, ControlTypesAllowed = new[] { ControlKindType.TextboxDate } },
-                new ControlPropertyJSON { Name = Types.timeFormat, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.String, ControlTypesAllowed = new[] { ControlKindType.TextboxTime } }
+                new ControlPropertyJSON { Name = Types.timeFormat, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.String, ControlTypesAllowed = new[] { ControlKindType.TextboxTime } },
+                new ControlPropertyJSON { Name = Types.IsNewLine, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.Bool, ControlTypesAllowed = null }
             };
         }
 

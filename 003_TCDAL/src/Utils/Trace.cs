@@ -13,7 +13,6 @@ namespace TC.DAL.Utils
     using System.Security.Principal;
 
     using TC.DAL.DataMGT;
-    using TC.DAL.DataUtils;
     using TC.DAL.Extensions;
     using TC.DALHelpers;
 
@@ -300,7 +299,7 @@ namespace TC.DAL.Utils
             }
         }
 
-        public static void TraceTimeDifference(string sessionId, string classprocName, BaseDTO dto, long startTime, long endTime, string additionalInfo = "")
+        public static void TraceTimeDifference(string sessionId, string classprocName, BaseDTO dto, long startTime, long endTime, string additionalInfo)
         {
             TraceTimeDifference(sessionId, classprocName, dto, startTime, endTime, additionalInfo, "");
         }

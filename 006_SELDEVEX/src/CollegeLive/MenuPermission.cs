@@ -31,7 +31,7 @@ namespace CollegeLive
             {
                 CacheUserPermission cacheUserPermission = new CacheUserPermission();
 
-                CollegeStructure = cacheUserPermission.HasPermission(Permission.PermissionCategory.Page, Permission.PermissionType.Open, "College Structure Selection") && QuavaRoWeb.CollegeStructureHelper.CollegeStructureEnabled();
+                CollegeStructure = cacheUserPermission.HasPermission(Permission.PermissionCategory.Page, Permission.PermissionType.Open, "College Structure Selection") && OneGradeWeb.CollegeStructureHelper.CollegeStructureEnabled();
                 LearningAim = cacheUserPermission.HasPermission(Permission.PermissionCategory.Page, Permission.PermissionType.Open, "Learning Aim Selection");
                 Course = cacheUserPermission.HasPermission(Permission.PermissionCategory.Page, Permission.PermissionType.Open, "Course Selection");
                 Group = cacheUserPermission.HasPermission(Permission.PermissionCategory.Page, Permission.PermissionType.Open, "Group Selection");

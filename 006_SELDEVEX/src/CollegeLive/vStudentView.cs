@@ -1,8 +1,6 @@
 using System;
 using System.ComponentModel.DataAnnotations;
 using System.ComponentModel.DataAnnotations.Schema;
-using SELDEVEX.ModelExtensions;
-using SELDEVEX.DBTable;
 using SELDEVEX;
 
 namespace CollegeLive {

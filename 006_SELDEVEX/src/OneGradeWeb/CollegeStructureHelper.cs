@@ -1,8 +1,6 @@
 using System;
 using System.Web;
 using SELDEVEX;
-using SELDEVEX.DBTable;
-using SELDEVEX.ModelExtensions;
 
 namespace OneGradeWeb
 {

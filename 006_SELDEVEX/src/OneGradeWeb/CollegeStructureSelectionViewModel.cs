@@ -1,6 +1,7 @@
 using System.Collections.Generic;
 using OneGradeEnum;
 using SELDEVEX;
+using static SELDEVEX.Permission;
 
 namespace OneGradeWeb
 {

@@ -2,6 +2,7 @@ using System;
 using System.Web.Mvc;
 using OneGradeEnum;
 using SELDEVEX;
+using static SELDEVEX.Permission;
 
 namespace OneGradeWeb
 {

@@ -56,7 +56,7 @@ namespace OneGradeWeb
         "InYearProgressDetailMaths"
             };
             CoreEngMat? coreEngMat = this.CoreEngMat;
-            CoreEngMat coreEngMat1 = CoreEngMat.Core;
+            CoreEngMat coreEngMat1 = OneGradeEnum.CoreEngMat.Core;
             // A nullable comparison written as GetValueOrDefault() == X & HasValue is true only
             // when CoreEngMat is set and equals X. A null value fails all three branches and
             // reaches the return below.
@@ -83,7 +83,7 @@ namespace OneGradeWeb
             else
             {
                 CoreEngMat? nullable = this.CoreEngMat;
-                CoreEngMat english = CoreEngMat.English;
+                CoreEngMat english = OneGradeEnum.CoreEngMat.English;
                 if (nullable.GetValueOrDefault() == english & nullable.HasValue)
                 {
                     if (requestValue == "Report")
@@ -105,7 +105,7 @@ namespace OneGradeWeb
                 else
                 {
                     CoreEngMat? coreEngMat2 = this.CoreEngMat;
-                    CoreEngMat maths = CoreEngMat.Maths;
+                    CoreEngMat maths = OneGradeEnum.CoreEngMat.Maths;
                     // If CoreEngMat is null or any other value, the method returns here and Tab
                     // keeps whatever the request passed in, unchecked.
                     if (!(coreEngMat2.GetValueOrDefault() == maths & coreEngMat2.HasValue))
@@ -156,7 +156,7 @@ namespace OneGradeWeb
             else
                 this.CoreEngMat = new CoreEngMat?((CoreEngMat)Enum.Parse(typeof(CoreEngMat), this.CourseView.CoreEngMat));
             CoreEngMat? coreEngMat = this.CoreEngMat;
-            CoreEngMat coreEngMat1 = CoreEngMat.Core;
+            CoreEngMat coreEngMat1 = OneGradeEnum.CoreEngMat.Core;
             if (coreEngMat.GetValueOrDefault() == coreEngMat1 & coreEngMat.HasValue)
             {
                 dataHelper.SQLQuery = str2;
@@ -164,8 +164,8 @@ namespace OneGradeWeb
             else
             {
                 coreEngMat = this.CoreEngMat;
-                CoreEngMat coreEngMat2 = CoreEngMat.English;
-                CoreEngMat maths = CoreEngMat.Maths;
+                CoreEngMat coreEngMat2 = OneGradeEnum.CoreEngMat.English;
+                CoreEngMat maths = OneGradeEnum.CoreEngMat.Maths;
                 if ((coreEngMat.GetValueOrDefault() == coreEngMat2 & coreEngMat.HasValue) || (coreEngMat.GetValueOrDefault() == maths & coreEngMat.HasValue))
                     dataHelper.SQLQuery = str1;
                 else if (!coreEngMat.HasValue)

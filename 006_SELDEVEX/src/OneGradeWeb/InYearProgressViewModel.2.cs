@@ -1,7 +1,7 @@
 using Elmah;
 using SELDEVEX;
-using SELDEVEX.PageBuilderEnum;
-using SELDEVEX.Permission;
+using static SELDEVEX.PageBuilderEnum;
+using static SELDEVEX.Permission;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -1868,7 +1868,7 @@ namespace OneGradeWeb
         /// and can span years. Other types read the QoE summary, which is always limited to the
         /// viewed year, and ignore ShowAll.
         /// </summary>
-        public static Grid CreateGridInYearProgressQoE(string StudentRef, OneGradeEnum.GradeType GradeType, bool ShowAll)
+        public static Grid CreateGridInYearProgressQoE(string StudentRef, OneGradeEnum.GradeType GradeType, bool ShowAll = false)
         {
             //Create columns
             List<GridColumn> Columns = new List<GridColumn>();

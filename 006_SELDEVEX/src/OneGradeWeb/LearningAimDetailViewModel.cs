@@ -1,4 +1,3 @@
-using OneGradeMVC.Utility.Extensions;
 using SELDEVEX;
 using System;
 using System.Collections.Generic;

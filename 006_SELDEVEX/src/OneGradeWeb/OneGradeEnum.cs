@@ -1,12 +1,8 @@
 using System.Web;
 using SELDEVEX;
-using SELDEVEX.DBTable;
-using SELDEVEX.ModelExtensions;
 
-namespace OneGradeWeb
+namespace OneGradeEnum
 {
-    public class OneGradeEnum
-    {
         public enum CoreEngMat
         {
             Core,
@@ -22,7 +18,8 @@ namespace OneGradeWeb
             OfqualGraded,
             NoGrade,
             Maths,
-            English
+            English,
+            QUAL
         }
 
         public enum StaffGroupingAssociation
@@ -47,7 +44,5 @@ namespace OneGradeWeb
             pink = 7,
             brown = 8
         }
-
-    }
 
 }

@@ -1,4 +1,3 @@
-using dotless.Core.Parser.Infrastructure.Nodes;
 using Elmah;
 using Microsoft.SqlServer.Management.Sdk.Sfc;
 using Newtonsoft.Json;
@@ -10,26 +9,9 @@ using System.IO.Ports;
 using System.Web;
 using System.Web.Mvc;
 using System.Web.UI.WebControls;
-using static OneGradeEnum.Common;
-using static OneGradeEnum.GradingSource;
-using static OneGradeEnum.LearningAimType;
-using static OneGradeEnum.SourceSettingType;
 using static OneGradeEnum.StaffGroupingAssociation;
-using static OneGradeWeb.SchemeDetailViewModel;
-using static OneGradeWeb.SystemDataViewModel;
-using static SELDEVEX.ApplicationError;
-using static SELDEVEX.CommonData;
-using static SELDEVEX.DBCreateTableHelper;
-using static SELDEVEX.DBManipulation;
-using static SELDEVEX.DBManipulationReporting;
-using static SELDEVEX.DBManipulationRun;
-using static SELDEVEX.DownloadHelper;
-using static SELDEVEX.Export;
-using static SELDEVEX.Identity;
 using static SELDEVEX.LicenceKey;
-using static SELDEVEX.NormalisationHelper;
 using static SELDEVEX.Permission;
-using static SELDEVEX.Upload;
 using static SELDEVEX.URLHelper;
 
 namespace OneGradeWeb

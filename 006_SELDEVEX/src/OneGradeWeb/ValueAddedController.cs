@@ -1,6 +1,7 @@
 using System.Web.Mvc;
 using OneGradeEnum;
 using SELDEVEX;
+using static SELDEVEX.Permission;
 
 namespace OneGradeWeb
 {

@@ -78,7 +78,7 @@ namespace SELDEVEX
 
             foreach (OneGradeWeb.SystemLicenceKeyView row in db.CreateList<OneGradeWeb.SystemLicenceKeyView>())
             {
-                LicenceKeyOneGrade licenceKey = new LicenceKeyOneGrade();
+                LicenceKeyQuavaRo licenceKey = new LicenceKeyQuavaRo();
                 licenceKey.Product = row.ProductCode;
                 licenceKey.OrganisationCode = row.OrganisationCode;
                 licenceKey.LicenceKey = row.LicenceKey;

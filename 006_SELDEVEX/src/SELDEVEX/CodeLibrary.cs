@@ -64,6 +64,11 @@ namespace SELDEVEX
             }
         }
 
+        public static T NZ<T>(T Value, T ValueIfNull)
+        {
+            return Value == null ? ValueIfNull : Value;
+        }
+
         /// <summary>
         /// Enumerate values from an enum class
         /// </summary>

@@ -51,7 +51,7 @@ namespace SELDEVEX
         ///<param name="FolderPath">The folder to be removed</param>
         ///<param name="IgnoreFiles">Used to ignore individual files</param>
         ///<param name="IgnoreFolders">Used to ignore a whole folder and all of it's content</param>
-        public static void DeleteAllFilesFromFolder(string FolderPath, string[] IgnoreFiles, string[] IgnoreFolders)
+        public static void DeleteAllFilesFromFolder(string FolderPath, string[] IgnoreFiles, string[] IgnoreFolders = null)
         {
             //Get all files from folder path and then delete each of them.
             if (!Directory.Exists(FolderPath))
@@ -134,7 +134,7 @@ namespace SELDEVEX
         ///<param name="TargetPath">The folder destination to copy the contents and sub folders to</param>
         ///<param name="IgnoreFiles">Used to ignore individual files</param>
         ///<param name="IgnoreFolders">Used to ignore a whole folder and all of it's content</param>
-        public static void CopyAllFilesAndFolders(string SourcePath, string TargetPath, string[] IgnoreFiles, string[] IgnoreFolders)
+        public static void CopyAllFilesAndFolders(string SourcePath, string TargetPath, string[] IgnoreFiles, string[] IgnoreFolders = null)
         {
             //Create the target directory
             Directory.CreateDirectory(TargetPath);

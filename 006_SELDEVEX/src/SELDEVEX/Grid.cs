@@ -7,7 +7,7 @@ using System.Linq;
 using System.Text.RegularExpressions;
 using System.Web;
 using System.Web.Mvc;
-using PageBuilderEnum;
+using static SELDEVEX.PageBuilderEnum;
 
 #endregion
 

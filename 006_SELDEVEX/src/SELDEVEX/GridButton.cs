@@ -26,6 +26,10 @@ namespace SELDEVEX
             Add,
             Email
         }
+        public enum commandName
+        {
+            Delete
+        }
         public buttonType ButtonType { get; set; }
         public string CommandName { get; set; }
         public string URL { get; set; }

@@ -1,5 +1,3 @@
-using IXVETIX.UserPermission;
-using LanteVan;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -177,7 +175,7 @@ namespace SELDEVEX
         public PartialViewResult DashboardSectionEditSave(SELDEVEX.DashboardSectionEdit model)
         {
 
-            MessageViewerView lMsg = model.SaveData();           
+            MessageViewer lMsg = model.SaveData();           
             return PartialView("MessageViewer", lMsg);
         }
 
@@ -243,7 +241,7 @@ namespace SELDEVEX
         //Dashboard Edit - Delete Section
         public PartialViewResult DashboardSectionDelete(int DashboardSectionID)
         {
-            SELDEVEX.MessageViewerView lView = SELDEVEX.DashboardSection.DashboardSectionDelete(DashboardSectionID);
+            SELDEVEX.MessageViewer lView = SELDEVEX.DashboardSection.DashboardSectionDelete(DashboardSectionID);
             return PartialView("MessageViewer", lView);
         }
 
@@ -251,7 +249,7 @@ namespace SELDEVEX
         //Dashboard Edit - Move the dashboard section down one order position
         public PartialViewResult DashboardSectionMoveDown(int DashboardSectionID)
         {
-            SELDEVEX.MessageViewerView lView = SELDEVEX.DashboardSection.DashboardSectionMoveDown(DashboardSectionID);
+            SELDEVEX.MessageViewer lView = SELDEVEX.DashboardSection.DashboardSectionMoveDown(DashboardSectionID);
             return PartialView("MessageViewer", lView);
         }
 
@@ -259,7 +257,7 @@ namespace SELDEVEX
         //Dashboard Edit - Move the section up one order position
         public PartialViewResult DashboardSectionMoveUp(int DashboardSectionID)
         {
-            SELDEVEX.MessageViewerView lView = SELDEVEX.DashboardSection.DashboardSectionMoveUp(DashboardSectionID);
+            SELDEVEX.MessageViewer lView = SELDEVEX.DashboardSection.DashboardSectionMoveUp(DashboardSectionID);
             return PartialView("MessageViewer", lView);
         }
         //Summary End //DashboardSection End
@@ -270,7 +268,7 @@ namespace SELDEVEX
         //Dashboard Edit - Refresh Column
         public PartialViewResult DashboardRefreshColumn(int DashboardSectionID)
         {
-            SELDEVEX.MessageViewerView lView = SELDEVEX.DashboardSectionEditTabDetail.DashboardRefreshColumn(DashboardSectionID);
+            SELDEVEX.MessageViewer lView = SELDEVEX.DashboardSectionEditTabDetail.DashboardRefreshColumn(DashboardSectionID);
 
             return PartialView("MessageViewer", lView);
         }
@@ -304,7 +302,7 @@ namespace SELDEVEX
         //Dashboard Edit - Copy Section - Save
         public PartialViewResult DashboardCopyIntoSave(SELDEVEX.DashboardSectionView model)
         {
-            SELDEVEX.MessageViewerView lView = SELDEVEX.Dashboard.DashboardCopyIntoSave(model);
+            SELDEVEX.MessageViewer lView = SELDEVEX.Dashboard.DashboardCopyIntoSave(model);
 
             return PartialView("MessageViewer", lView);
         }
@@ -332,7 +330,7 @@ namespace SELDEVEX
         public PartialViewResult DashboardImport(DashboardSectionView model)
         {
             // The bound model is not passed on; the import reads its input on its own.
-            SELDEVEX.MessageViewerView lView = SELDEVEX.Dashboard.DashboardImport();
+            SELDEVEX.MessageViewer lView = SELDEVEX.Dashboard.DashboardImport();
 
             return PartialView("MessageViewer", lView);
         }

@@ -17,7 +17,7 @@ namespace SELDEVEX
             try
             {
                 U = DH.CreateList<UserView>()[0]; 
-                if (Password == EncryptionOneGrade.Decrypt(U.Password))
+                if (Password == EncryptionQuavaRo.Decrypt(U.Password))
                 {
                     return true;
                 }
@@ -88,12 +88,12 @@ namespace SELDEVEX
 
         public static string EncrytPassword(string Password)
         {
-            return EncryptionOneGrade.Encrypt(Password);
+            return EncryptionQuavaRo.Encrypt(Password);
         }
 
         public static string DecrytPassword(string EncryptedPassword)
         {
-            return EncryptionOneGrade.Decrypt(EncryptedPassword);
+            return EncryptionQuavaRo.Decrypt(EncryptedPassword);
         }
 
         private static System.Security.Cryptography.RandomNumberGenerator rd { get; set; }

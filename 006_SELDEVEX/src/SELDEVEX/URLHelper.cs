@@ -15,7 +15,7 @@ namespace SELDEVEX
             RecordID,
         }
 
-        public static string AddParameter(string url, URLParameter[] URLParameters)
+        public static string AddParameter(string url, params URLParameter[] URLParameters)
         {
             foreach (var param in URLParameters)
             {

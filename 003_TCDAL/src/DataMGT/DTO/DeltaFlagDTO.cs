@@ -2,7 +2,6 @@ namespace TC.DAL.DataMGT.DTO
 {
     using System;
     using System.Collections.Generic;
-    using TC.DAL.ORM;
 
     /// <summary>
     /// A student flag with its weighting and taper. Rows are found by SystemName rather than by

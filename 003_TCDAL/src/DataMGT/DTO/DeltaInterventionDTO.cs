@@ -2,7 +2,6 @@ namespace TC.DAL.DataMGT.DTO
 {
     using System;
     using System.Collections.Generic;
-    using TC.DAL.ORM;
 
     /// <summary>
     /// An intervention on a course, with its date and week number.

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using TC.DAL.ORM;
 
 namespace TC.DAL.DataMGT.DTO
 {

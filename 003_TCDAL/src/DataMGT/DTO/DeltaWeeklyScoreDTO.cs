@@ -2,7 +2,6 @@ namespace TC.DAL.DataMGT.DTO
 {
     using System;
     using System.Collections.Generic;
-    using TC.DAL.ORM;
 
     /// <summary>
     /// One weekly score value. WeekSeq gives the order used for sorting and plotting.

@@ -1,4 +1,3 @@
-using TC.DAL.ORM;
 using System.Collections.Generic;
 
 namespace TC.DAL.DataMGT.DTO

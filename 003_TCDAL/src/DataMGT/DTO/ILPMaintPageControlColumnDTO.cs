@@ -1,7 +1,6 @@
 namespace TC.DAL.DataMGT.DTO
 {
     using System.Collections.Generic;
-    using TC.DAL.ORM;
 
     /// <summary>
     /// One column of a control that has columns. It repeats the control's own data-source fields so

@@ -1,6 +1,5 @@
 namespace TC.DAL.DataMGT.DTO
 {
-    using TC.DAL.ORM;
 
     /// <summary>
     /// Carries one control on a configurable learner-plan page, together with its layout, styling

@@ -1,6 +1,5 @@
 namespace TC.DAL.DataMGT.DTO
 {
-    using TC.DAL.ORM;
 
     /// <summary>
     /// One column of a data source, with its display width, heading and sort direction.

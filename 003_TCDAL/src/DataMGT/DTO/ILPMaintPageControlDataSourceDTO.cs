@@ -1,7 +1,6 @@
 namespace TC.DAL.DataMGT.DTO
 {
     using System.Collections.Generic;
-    using TC.DAL.ORM;
 
     /// <summary>
     /// A data-source definition. ColumnList, OrderList and FilterList all start empty, so callers

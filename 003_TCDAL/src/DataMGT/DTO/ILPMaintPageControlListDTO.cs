@@ -1,7 +1,6 @@
 namespace TC.DAL.DataMGT.DTO
 {
     using System.Collections.Generic;
-    using TC.DAL.ORM;
 
     /// <summary>
     /// Holds the controls of a page. The list starts empty, so it is not null unless it is

@@ -1,7 +1,6 @@
 namespace TC.DAL.DataMGT.DTO
 {
     using System.Collections.Generic;
-    using TC.DAL.ORM;
 
     /// <summary>
     /// One lookup entry owned by a control.

@@ -1,7 +1,6 @@
 namespace TC.DAL.DataMGT.DTO
 {
     using System.Collections.Generic;
-    using TC.DAL.ORM;
 
     /// <summary>
     /// A permission group together with its group type and active flag.

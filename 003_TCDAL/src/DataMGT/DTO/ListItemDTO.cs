@@ -2,7 +2,6 @@ namespace TC.DAL.DataMGT.DTO
 {
     using System;
     using System.Collections.Generic;
-    using TC.DAL.ORM;
 
     /// <summary>
     /// A general list item. Cargo1 and Cargo2 carry extra values whose meaning is set by each

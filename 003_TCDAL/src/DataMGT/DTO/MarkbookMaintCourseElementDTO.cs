@@ -1,8 +1,6 @@
 using System;
-using TC.DAL.ORM;
 using System.Collections.Generic;
 using System.Web.UI.WebControls;
-using TC.DAL.DataMGT.SQL;
 
 namespace TC.DAL.DataMGT.DTO
 {

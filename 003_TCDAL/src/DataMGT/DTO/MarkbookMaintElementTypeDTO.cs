@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using TC.DAL.ORM;
 using System.Web.UI.WebControls;
 
 namespace TC.DAL.DataMGT.DTO

@@ -1,4 +1,3 @@
-using TC.DAL.ORM;
 
 namespace TC.DAL.DataMGT.DTO
 {

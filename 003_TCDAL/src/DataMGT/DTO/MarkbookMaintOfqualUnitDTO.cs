@@ -1,5 +1,4 @@
 using System;
-using TC.DAL.DataMGT.Interfaces;
 
 namespace TC.DAL.DataMGT.DTO
 {

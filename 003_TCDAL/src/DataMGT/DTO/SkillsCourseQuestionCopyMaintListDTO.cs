@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using TC.DAL.DataMGT.Interfaces;
 
 namespace TC.DAL.DataMGT.DTO
 {

@@ -1,4 +1,3 @@
-using TC.DAL.DataMGT.Interfaces;
 
 namespace TC.DAL.DataMGT.DTO
 {

@@ -4,10 +4,8 @@ using System.Data.SqlClient;
 using System.Data;
 
 
-using TC.DAL.Cube;
 using TC.DAL.Extensions;
 
-using TC.Share.BusinessIntelligence.GradingDashboard;
 
 namespace TC.DAL.DataMGT.DTO
 {
@@ -4195,4 +4193,7 @@ namespace TC.DAL.DataMGT.DTO
 
         #endregion
     }
+
+    // The Delta grid's view radio buttons (1 scores, 2 category values, 3 changes), as DeltaController reads them.
+    public enum DeltaViewOptionValuesEnum { ShowDeltaScores = 1, ShowAllCategoryValues = 2, ShowChanges = 3 }
 }

@@ -1,4 +1,3 @@
-using TC.DAL.Data;
 using System.Data.SqlClient;
 
 namespace TC.DAL.DataMGT.DTO

@@ -1,5 +1,4 @@
 using System.Data.SqlClient;
-using TC.DAL.Data;
 
 namespace TC.DAL.DataMGT.DTO
 {

@@ -1,6 +1,5 @@
 using System;
 using System.Data.SqlClient;
-using TC.DAL.Data;
 
 namespace TC.DAL.DataMGT.DTO
 {

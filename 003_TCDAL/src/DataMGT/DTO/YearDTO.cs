@@ -1,5 +1,4 @@
 using System.Data.SqlClient;
-using TC.DAL.Data;
 using TC.DAL.DTO;
 
 namespace TC.DAL.DataMGT.DTO

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using System.Data.SqlClient;
-using TC.DAL.Data;
 using TC.DAL.DTO;
 
 namespace TC.DAL.DataMGT.DTO

@@ -27,7 +27,7 @@ namespace TC.DALHelpers
             {
                 string methodName = "LegacyEncryptDecrypt.Decrypt";
                 string errMsg = "Error from " + methodName + ": " + ex.Message;
-                Trace.TraceErrorDAL("", methodName, errMsg);
+                Trace.TraceErrorDAL("", methodName, errMsg, "", null);
                 return "";
             }
         }

@@ -3,9 +3,7 @@ using System.Linq;
 using System.Reflection;
 using System.Globalization;
 using TC.DAL.Exceptions;
-using TC.DAL.Security;
 using TC.DAL.DataMGT;
-using TC.DAL.DataUtils;
 using System.Web;
 using Microsoft.VisualBasic;
 
@@ -72,7 +70,7 @@ namespace TC.DALHelpers
         #endregion
         #region Create Licence
 
-        public Boolean VerifyLicenceKey(string connectionString, string primaryLicencekey, Boolean isWebProductKey = false)
+        public Boolean VerifyLicenceKey(string connectionString, string primaryLicencekey, Boolean useIndividual = false)
         {
 
 
@@ -110,7 +108,7 @@ namespace TC.DALHelpers
                 //throw exception, no licence key found, shouldn't happen
                 if (blnMatched == false)
                 {
-                    if (isWebProductKey == true)
+                    if (useIndividual == true)
                     {
                         throw new MissingDataException("VerifyLicenceKey: Missing Licence Key (" + primaryLicencekey + ")");
                     }
@@ -125,6 +123,17 @@ namespace TC.DALHelpers
                 throw new MissingDataException("Error retrieving LicienceKeys (" + dto.FriendlyMsg + ")");
             }
         
+
+            return VerifyLoadedLicenceKey();
+        }
+
+        /// <summary>
+        /// Checks LicenceKey, as loaded by VerifyLicenceKey, against Product and OrganisationCode,
+        /// and sets the product flags, ExpiryDate and IsDateExpired.
+        /// </summary>
+        public Boolean VerifyLoadedLicenceKey()
+        {
+            var blnValidLicenseKey = true;
 
             #region verify licence key
             

@@ -1,9 +1,7 @@
 using System;
 using System.Linq;
 using TC.DAL.Exceptions;
-using TC.DAL.Security;
 using TC.DAL.DataMGT;
-using TC.DAL.DataUtils;
 
 namespace TC.DALHelpers
 {
@@ -32,7 +30,7 @@ namespace TC.DALHelpers
 
 
             }
-            else if (TC.DAL.Security.LegacyEncryptDecrypt.Decrypt(databasePasswordEncrypted) == userEnteredPassowrd)
+            else if (LegacyEncryptDecrypt.Decrypt(databasePasswordEncrypted) == userEnteredPassowrd)
             {
                 blnMatched = true;
 

@@ -1,7 +1,5 @@
 using TC.DAL.Exceptions;
-using TC.DAL.Security;
 using TC.DAL.DataMGT;
-using TC.DAL.DataUtils;
 
 namespace TC.DALHelpers
 {

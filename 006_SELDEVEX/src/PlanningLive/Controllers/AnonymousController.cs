@@ -1,16 +1,10 @@
 using System;
 using System.Web.Mvc;
-using OneGrade.BackEnd;
-using Microsoft.AspNet.Identity;
-using Microsoft.AspNet.Identity.Owin;
-using Microsoft.Owin.Security;
-using OneGrade.BackEnd.UserManagement;
-using OneGradeWeb.Logic;
 using SELDEVEX;
 
 namespace PlanningLive.Controllers
 {
-    public class AnonymousController : Controller
+    public partial class AnonymousController : Controller
     {
         public ActionResult Index()
         {
@@ -27,7 +21,7 @@ namespace PlanningLive.Controllers
         {
             // The cache is cleared only when the sid token decrypts to a time accepted as current;
             // any other value returns without doing anything.
-            if (EncryptionOneGrade.DecryptCurrentTimeIsValid(sid))
+            if (EncryptionQuavaRo.DecryptCurrentTimeIsValid(sid))
                 AdminToolsViewModel.ClearCache();
         }
 

@@ -4,21 +4,17 @@ using System.Diagnostics;
 using SELDEVEX;
 using System.Net.Mail;
 using System.Web.UI;
-using OneGradeWeb.Logic;
-using ServiceControl = SELDEVEX.ServiceControl;
 using System.ServiceProcess;
 using System.Data.SqlClient;
 using System.Data;
 using Microsoft.Web.Administration;
-using iTextSharp.text.pdf;
-using OneGrade.BackEnd;
 using static SELDEVEX.Permission;
 using PlanningLive.Models;
 
 namespace PlanningLive.Controllers
 {
     [Authorize]
-    public class ManageController : baseController
+    public partial class ManageController : baseController
     {
         #region System Settings
 

@@ -4,7 +4,8 @@ namespace SELDEVEX.ProcessAgent
 {
     public class ProcessAgentHelper
     {
-        public enum ProcessAgentTaskEventTypeID { Import = 1, Script = 2, Email = 3, SMS = 4 }
+        public enum ProcessAgentTaskEventTypeID { Import = 1, Script = 2, Email = 3, SMS = 4, ImportHandler = Import, MessageCreator = Email }
+        public enum ProcessAgentTaskQueueStatusID { Queued = 1, Processing = 2 }
         public enum ProcessAgentTaskHistoryStatusID { Failed = 1, Successful = 2, Cancelled = 3 }
         public enum ProcessAgentStatusTypeID { Stopped = 1, Running = 2 }
 

@@ -34,7 +34,7 @@ namespace SELDEVEX.ProcessAgent
             sb.Append(ConfigurationManager.AppSettings["Server"]);
             sb.Append(";Database=");
             sb.Append(ConfigurationManager.AppSettings["Database"]);
-            sb.Append(";Connection TimeOut=30000");
+            sb.Append(";Connection TimeOut=30");
             // Only the exact text "false" selects SQL authentication; any other value, including a
             // missing one, uses Windows authentication.
             if (ConfigurationManager.AppSettings["WindowsAuthentication"] == "false")
@@ -47,7 +47,6 @@ namespace SELDEVEX.ProcessAgent
             else
             {
                 sb.Append(";Integrated Security=True");
-                sb.Append(ConfigurationManager.AppSettings["UserName"]);
             }
             SQLConnectionString = sb.ToString();
         }

@@ -3,13 +3,13 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Diagnostics;
 using System.Reflection;
-using OBDALIA.DAL.DataMGT.DTO;
-using OBDALIA.DAL.DTO;
-using OBDALIA.DAL.Extensions;
-using OBDALIA.DAL.Utils;
-using Trace = OBDALIA.DAL.Utils.Trace;
+using TC.DAL.DataMGT.DTO;
+using TC.DAL.DTO;
+using TC.DAL.Extensions;
+using TC.DAL.Utils;
+using Trace = TC.DAL.Utils.Trace;
 
-namespace OBDALIA.DAL.DataMGT
+namespace TC.DAL.DataMGT
 {
     public partial class ILPMaintMGR : BaseMGR
     {

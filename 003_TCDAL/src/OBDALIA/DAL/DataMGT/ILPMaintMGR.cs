@@ -3,11 +3,11 @@ using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 using System.Reflection;
-using OBDALIA.DAL.DataMGT.DTO;
-using OBDALIA.DAL.Helpers;
-using OBDALIA.DAL.Utils;
+using TC.DAL.DataMGT.DTO;
+using TC.DAL.Helpers;
+using TC.DAL.Utils;
 
-namespace OBDALIA.DAL.DataMGT
+namespace TC.DAL.DataMGT
 {
     public partial class ILPMaintMGR : BaseMGR
     {

@@ -5,12 +5,12 @@ using System.Data.SqlClient;
 using System.Linq;
 
 using System.Reflection;
-using OBDALIA.DAL.Utils;
-using OBDALIA.DAL.DataMGT.DTO;
-using OBDALIA.DALHelpers.MGRHelper;
-using OBDALIA.DAL.Extensions;
+using TC.DAL.Utils;
+using TC.DAL.DataMGT.DTO;
+using static TC.DALHelpers.MGRHelper;
+using TC.DAL.Extensions;
 
-namespace OBDALIA.DAL.DataMGT
+namespace TC.DAL.DataMGT
 {
     public class StudentMGR: BaseMGR 
     {
@@ -63,7 +63,7 @@ namespace OBDALIA.DAL.DataMGT
 
         #region constructors
 
-        public StudentMGR(OBDALIA.DALHelpers.MGRHelper.SessionParams sessionParams)
+        public StudentMGR(TC.DALHelpers.MGRHelper.SessionParams sessionParams)
            : base(sessionParams)
         {
             // The base constructor is expected to fill _ConnectionString from the session

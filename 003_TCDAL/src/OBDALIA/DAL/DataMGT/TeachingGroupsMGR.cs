@@ -3,11 +3,11 @@ using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 using System.Diagnostics;
-using OBDALIA.DAL.DataMGT.DTO;
-using OBDALIA.DAL.Utils;
-using OBDALIA.DALHelpers.MGRHelper;
+using TC.DAL.DataMGT.DTO;
+using TC.DAL.Utils;
+using static TC.DALHelpers.MGRHelper;
 
-namespace OBDALIA.DAL.DataMGT
+namespace TC.DAL.DataMGT
 {
     /// <summary>
     /// Data-access manager for teaching groups, their students, assigned staff and averages. Every
@@ -406,7 +406,7 @@ namespace OBDALIA.DAL.DataMGT
         /// matches the requested sources. With both flags false the list is always empty, yet
         /// Success is still true.
         /// </summary>
-        public TeachingGroupListDTO LoadGroupsAllForProduct(string selectedYear, string product, bool includeImported, bool includeAdhoc)
+        public TeachingGroupListDTO LoadGroupsAllForProduct(string selectedYear, string product, bool includeImported = true, bool includeAdhoc = true)
         {
             string thisMethodName = StringUtils.ShortenFullNamespace(System.Reflection.MethodBase.GetCurrentMethod().Name);
             string thisFnName = _ClassName + "." + thisMethodName;

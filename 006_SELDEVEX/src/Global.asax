@@ -1,0 +1,1 @@
+<%@ Application Inherits="OneGradeWeb.MvcApplication" Language="C#" %>
