@@ -168,7 +168,7 @@ namespace IxdeRex
                         context.HandleResponse();
                         // The message is escaped because it is placed in a query string.
                         var errorMessage = Uri.EscapeDataString(context.Exception.Message);
-                        context.Response.Redirect($"/Error/index?message={errorMessage}");
+                        context.Response.Redirect($"/Error/index?msg={errorMessage}");
                         return Task.CompletedTask;
                     }
                 }

@@ -1,4 +1,3 @@
-using CommonLibNet;
 using BrileDor.Helpers;
 using System.Threading.Tasks;
 using TC.DAL.DataMGT;
@@ -38,7 +37,7 @@ namespace BrileDor.BL
 
             // Gets session parameters through PerformInitFunctions on HttpContext.Current, so this
             // has to run in a request context.
-            HTTPSessionParams sessionParams = SessionHelper.GetSessionParams(
+            MGRHelper.SessionParams sessionParams = SessionHelper.GetSessionParams(
                 SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, "MarkbookData", true, "", ""), MGRHelper.TimeoutTypes.Medium);
 
             MarkBookMGR markBookMGR = new MarkBookMGR(sessionParams);

@@ -1,9 +1,8 @@
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.DTO;
-using TC.DAL.DX.GeoIP;
 using TC.DAL.Extensions;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
@@ -11,10 +10,8 @@ using System.Linq;
 using System.Web;
 using System.IO;
 using System.Web.UI.WebControls;
-using TC.DAL.DataMGT.General;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 using System.Web.Mvc;
-using TC.DAL.DX.GeoIP.DX.Common;
 using BrileDor.Models;
 using BrileDor.Helpers;
 

@@ -15,10 +15,8 @@ using BrileDor.Cache;
 
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Utils.OGWPermission;
-using TC.DAL.DataMGT.Helpers;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DAL.Utils;
-using TC.DAL.Utils.OGWHelpers;
 
 namespace BrileDor.Controllers
 {

@@ -14,7 +14,7 @@ namespace BrileDor.Controllers {
     using System.Web.Mvc;
     using TC.DAL.DataMGT;
     using TC.DAL.DataMGT.DTO;
-    using TC.DAL.Utils.OGWPermission;
+    using static TC.DAL.Utils.OGWPermission;
     using TC.DALHelpers;
 
     public partial class AdminILPController : Controller {

@@ -7,19 +7,12 @@ using System.Linq;
 using System.Web;
 using System.Web.Mvc;
 using BrileDor.BL.Extensions;
-using BrileDor.BL.Statics;
 using BrileDor.Cache;
 using BrileDor.Models;
 using BrileDor.Helpers;
 using BrileDor.BL;
-using TC.Utils;
-using TC.DAL.Utils.OGWPermission;   //Permission-CallType-Products
-using TC.DAL.XYOGWHelpers;          //XYOGWMGR
+using static TC.DAL.Utils.OGWPermission;   //Permission-CallType-Products
 using TC.DAL.DataMGT;               //KeyTablesMGR
-using TC.DAL.FeesMGT;               //FeesMGR
-using TC.DAL.StudentMGT;            //StudentMGR
-using TC.DAL.UtilMGT;
-using TC.DBUtils;                   //DB
 using TimeoutTypes = TC.DALHelpers.MGRHelper.TimeoutTypes;
 
 namespace BrileDor.Controllers
@@ -574,7 +567,7 @@ namespace BrileDor.Controllers
             string className = this.PathPost(_ClassName);
             // showOnlyFirstTime is passed on the update path only. The read actions call the same
             // init without it.
-            HttpContext currentContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, className, showOnlyFirstTime: true);
+            HttpContext currentContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, className);
 
             CallType callType = CallType.Ajax;
 

@@ -8,8 +8,8 @@ using Kendo.Mvc.UI;
 using Kendo.Mvc.Extensions;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Utils.OGWPermission;
-using TC.DALHelpers.MGRHelper;
+using static TC.DAL.Utils.OGWPermission;
+using static TC.DALHelpers.MGRHelper;
 using BrileDor.BL.Extensions;
 using BrileDor.Models;
 using BrileDor.Helpers;
@@ -37,7 +37,7 @@ namespace BrileDor.Controllers
 
 
             string callerPath = this.PathPost(_ClassName);
-            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath, useCache: true, errMsg: "", friendlyMsg: "");
+            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath);
             CallType viewNew = CallType.AddNew;
 
             // Each check returns a script redirect rather than JSON, so the grid must treat a
@@ -325,7 +325,7 @@ namespace BrileDor.Controllers
 
 
             string callerPath = this.PathPost(_ClassName);
-            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath, useCache: true, errMsg: "", friendlyMsg: "");
+            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath);
             CallType viewNew = CallType.AddNew;
 
             if (!SecurityHelper.CheckUserAndPermission(httpContext, this, callerPath, _StaffPermission))
@@ -580,7 +580,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_LoadFixedPageControls_AjaxRead([DataSourceRequest] DataSourceRequest request, int pageID)
         {
             string callerPath = this.PathGet(_ClassName);
-            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath, useCache: true, errMsg: "", friendlyMsg: "");
+            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath);
             CallType viewAll = CallType.AddNew;
 
             if (!SecurityHelper.CheckUserAndPermission(httpContext, this, callerPath, _StaffPermission))
@@ -645,8 +645,8 @@ namespace BrileDor.Controllers
 
             if (model.IsSuccess)
             {
-                // ForList: true asks for the list form of the page controls for this grid.
-                var ret = _ILPMaintMGR.LoadFixedPageControls(ForList: true, PageID: pageID);
+                // The controls of the fixed page for this grid (the DAL ignores the isLive flag).
+                var ret = _ILPMaintMGR.LoadFixedPageControls(true, pageID);
 
                 if (ret.Success)
                 {

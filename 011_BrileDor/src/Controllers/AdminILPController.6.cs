@@ -9,7 +9,7 @@ using BrileDor.Helpers;
 using BrileDor.Models;
 using Kendo.Mvc.UI;
 using Kendo.Mvc.Extensions;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.DataMGT;
 using static TC.DALHelpers.MGRHelper;

@@ -11,38 +11,15 @@ using System.Linq;
 using System.Web;
 using System.Web.Mvc;
 
-using TC.DAL.DataMGT.Reports;
-using TC.DAL.DataMGT.MODELS;
 using TC.DAL.DataMGT;
-using TC.DAL.DataMGT.SchedulerMGR;
-using BrileDor.Utils.FCM;
-using TC.DAL.DataMGT.SND;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Helpers;
-using BrileDor.Models.Common;
-using TC.DAL.MainMGR.MainMGR.Mod_Admissions;
-using TC.DAL.DataMGT.Utils;
-using TC.DAL.Helpers.Pradata;
-using TC.DAL.User_Interface.Calendar;
-using TC.DAL.Helpers.PreSetHelper;
-using TC.DAL.IN.Student.Services.INFLUENCE;
 using Kendo.Mvc;
-using TC.DAL.MainMGR.MainMGR.Mod_Arks;
-using TC.DAL.Custom.Education;
-using TC.DAL.DataMGT.Reports.Chemistry.Models;
-using TC.DAL.DataMGT.Reports.Chemistry;
-using TC.DAL.Helpers.Pradata.Models.Adapters;
 using System.Web.UI;
-using TC.DAL.DataMGT.Security;
-using TC.DAL.DataMGT.Security.Dto;
-using TC.DAL.DataMGT.Security.Dto.Common;
-using TC.DAL.Helpers.Authentication.Membership;
 using System.Web.Security;
 using System.Web.Configuration;
 using static TC.DAL.Helpers.ControlPropertyJSON;
-using BrileDor.Models.Public;
-using TC.DAL.Utils.PermissionManagement;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 
 namespace BrileDor.Controllers
 {
@@ -97,7 +74,7 @@ namespace BrileDor.Controllers
             if (vm.IsSuccess)
             {
                 UserDetsDTO userDtls = SecurityHelper.GetUserLoginDetails(context);
-                int? staffId = userDtls.StaffID;
+                var staffId = userDtls.StaffID;
                 userId = userDtls.UserId;
             }
 
@@ -174,12 +151,12 @@ namespace BrileDor.Controllers
                     // are always written, so the stored JSON always holds them.
                     if (!string.IsNullOrEmpty(dataItem.Fontcolour))
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.FontColour, dataItem.Fontcolour);
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.labelFontColour, dataItem.Fontcolour);
                     }
 
-                    controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.FontIsBold, dataItem.IsBold);
-                    controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.FontIsItalic, dataItem.IsItalic);
-                    controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.FontIsUnderline, dataItem.IsUnderline);
+                    controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.labelBold, dataItem.IsBold);
+                    controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.labelItalic, dataItem.IsItalic);
+                    controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.labelUnderline, dataItem.IsUnderline);
 
                     // Only position 1 starts a new line. Any other value, including 0, stores
                     // false.
@@ -196,56 +173,56 @@ namespace BrileDor.Controllers
                     // no width.
                     if (dataItem.WidthID == 1)
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.WidthPercent, "20%");
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.controlWidth, "20%");
                     }
                     else if (dataItem.WidthID == 2)
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.WidthPercent, "40%");
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.controlWidth, "40%");
                     }
                     else if (dataItem.WidthID == 3)
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.WidthPercent, "60%");
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.controlWidth, "60%");
                     }
                     else if (dataItem.WidthID == 4)
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.WidthPercent, "80%");
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.controlWidth, "80%");
                     }
                     else if (dataItem.WidthID == 5)
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.WidthPercent, "100%");
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.controlWidth, "100%");
                     }
 
 
                     // Fontsize: S = 8px; M = 10px; L = 12px; XL = 14px; XXL = 16px;        
                     if (dataItem.FontsizeID == 1) //S 8px
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.FontSize, "8px");
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.labelFontSize, "8px");
                     }
                     else if(dataItem.FontsizeID == 2)  //M 10px
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.FontSize, "10px");
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.labelFontSize, "10px");
                     }
                     else if (dataItem.FontsizeID == 3)  //L  12px
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.FontSize, "12px");
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.labelFontSize, "12px");
                     }
                     else if (dataItem.FontsizeID == 4) //XL  14px
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.FontSize, "14px");
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.labelFontSize, "14px");
                     }
                     else if (dataItem.FontsizeID == 5)  //XXL  16px
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.FontSize, "16px");
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.labelFontSize, "16px");
                     }
 
                     //Date/Time Format - Date 6, DateTime 20
                     if (dataItem.ControlKindId == 6)    //Date
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.DateFormat, dataItem.DateTimeFormat);
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.dateFormat, dataItem.DateTimeFormat);
                     }
                     else if(dataItem.ControlKindId == 20)    //DateTime
                     {
-                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.DateTimeFormat, dataItem.DateTimeFormat);
+                        controlPropertyItems = ControlPropertyJSON.Upsert(controlPropertyItems, ControlPropertyJSON.Types.timeFormat, dataItem.DateTimeFormat);
                     }
 
 
@@ -748,7 +725,7 @@ namespace BrileDor.Controllers
             if (vm.IsSuccess)
             {
                 UserDetsDTO userDtls = SecurityHelper.GetUserLoginDetails(context);
-                int? staffId = userDtls.StaffID;
+                var staffId = userDtls.StaffID;
                 userId = userDtls.UserId;
             };
 

@@ -5,7 +5,7 @@ using System.Web;
 using System.Web.Mvc;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DALHelpers;
 using Kendo.Mvc.UI;
 using BrileDor.BL.Extensions;
@@ -22,7 +22,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_DeletePageControls_AjaxPost(int pageId, int pageControlId, string controlIdList)
         {
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true, "", "");
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -160,7 +160,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_DiscardPageDraft_AjaxPost(int pageID)
         {
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true, "", "");
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -231,7 +231,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_MakeDraftPageLive_AjaxPost(string pageType, int pageID)
         {
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true, "", "");
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -366,7 +366,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_LoadPropertiesDDL_AjaxPost(string pageType, int pageID, int controlID, bool includeInactive)
         {
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true, "", "");
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -452,7 +452,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_LoadPropertiesGrid_AjaxPost(string pageType, int pageID, int controlID, bool includeInactive)
         {
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true, "", "");
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -555,7 +555,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_LoadPropertiesGridDDL_AjaxPost(int pageControlID, int columnID, bool includeInactive)
         {
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true, "", "");
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {

@@ -12,7 +12,7 @@ namespace BrileDor.Controllers
     using TC.DAL.DataMGT;
     using TC.DAL.DataMGT.DTO;
     using TC.DALHelpers;
-    using TC.DAL.Utils.OGWPermission;
+    using static TC.DAL.Utils.OGWPermission;
     using BrileDor.Cache;
 
     public partial class AdminILPController : Controller
@@ -24,7 +24,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_LoadPropertiesDataSource_AjaxPost(string pageType, int pageID, int controlID)
         {
             string pathGet = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathGet);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathGet);
             CallType callType = CallType.AjaxPOST;
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, pathGet, _StaffPermission))
@@ -103,7 +103,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_LoadDataSourceTableView_AjaxPost([DataSourceRequest] DataSourceRequest request, int dataSourceId, bool tableChecked, bool viewChecked)
         {
             string pathGet = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathGet);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathGet);
             CallType callType = CallType.AjaxGridRead;
             if (!SecurityHelper.CheckUserAndPermission(context, this, pathGet, _StaffPermission))
             {
@@ -203,7 +203,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_LoadDataSourceColumns_AjaxPost([DataSourceRequest] DataSourceRequest request, int dataSourceId, bool tableChecked, bool viewChecked, string tableViewName)
         {
             string pathGet = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathGet);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathGet);
             CallType callType = CallType.AjaxGridRead;
             if (!SecurityHelper.CheckUserAndPermission(context, this, pathGet, _StaffPermission))
             {
@@ -299,7 +299,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_IsDeleteAllowed_AjaxPost(string typeOfData, int id)
         {
             string pathGet = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathGet);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathGet);
             CallType callType = CallType.AjaxGridRead;
             if (!SecurityHelper.CheckUserAndPermission(context, this, pathGet, _StaffPermission))
             {
@@ -369,7 +369,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_GetLastNameSeq_AjaxPost(int draftPageId)
         {
             string pathGet = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathGet);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathGet);
             CallType callType = CallType.AjaxGridRead;
             if (!SecurityHelper.CheckUserAndPermission(context, this, pathGet, _StaffPermission))
             {
@@ -434,7 +434,7 @@ namespace BrileDor.Controllers
         {
             string pathGet = this.PathGet(_ClassName);
 
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathGet, false );
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathGet, false );
 
             string impStudentsRef = "";
             SystemFlagDTO impStudentsRefSetting = SystemSettingsHelper.GetSystemValueByName("WebPlusImpersonateStudentRef");

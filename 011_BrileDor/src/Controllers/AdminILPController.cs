@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Web;
 using System.Web.Mvc;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using BrileDor.Helpers;
 using BrileDor.BL.Extensions;
 using TC.DAL.DataMGT;
@@ -20,7 +20,7 @@ namespace BrileDor.Controllers
             string pathGet = this.PathGet(_ClassName);
 
             //do security check, check we have valid session and appyear list
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathGet);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathGet);
 
             //set the permission object for the call
             CallType callType = CallType.Action;
@@ -135,7 +135,7 @@ namespace BrileDor.Controllers
             string pathGet = this.PathGet(_ClassName);
 
             //do security check, check we have valid session and appyear list
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathGet);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathGet);
 
             //set the permission object for the call
             CallType callType = CallType.Action;

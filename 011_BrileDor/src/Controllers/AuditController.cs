@@ -21,7 +21,7 @@ namespace BrileDor.Controllers
         public ActionResult Audit_General_AjaxRead([DataSourceRequest] DataSourceRequest request, AuditDates auditDates)
         {
             string fullPath = this.PathGet(_ClassName);
-            HttpContext httpContext = SessionHelper.PerformInitFunctions(HttpContext.Current, fullPath, true, "", "");
+            HttpContext httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fullPath, true, "", "");
             OGWPermission.CallType callType = OGWPermission.CallType.FirstLevel;
             if (!SecurityHelper.CheckUserAndPermission(httpContext, this, fullPath, _AdminPermission))
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _AdminPermission, callType));
@@ -47,7 +47,7 @@ namespace BrileDor.Controllers
         public ActionResult Audit_MarkbookStructure_AjaxRead([DataSourceRequest] DataSourceRequest request, AuditDates auditDates)
         {
             string fullPath = this.PathGet(_ClassName);
-            HttpContext httpContext = SessionHelper.PerformInitFunctions(HttpContext.Current, fullPath, true, "", "");
+            HttpContext httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fullPath, true, "", "");
             OGWPermission.CallType callType = OGWPermission.CallType.FirstLevel;
             if (!SecurityHelper.CheckUserAndPermission(httpContext, this, fullPath, _AdminPermission))
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _AdminPermission, callType));
@@ -71,7 +71,7 @@ namespace BrileDor.Controllers
         public ActionResult Audit_ILPStructure_AjaxRead([DataSourceRequest] DataSourceRequest request, AuditDates auditDates)
         {
             string fullPath = this.PathGet(_ClassName);
-            HttpContext httpContext = SessionHelper.PerformInitFunctions(HttpContext.Current, fullPath, true, "", "");
+            HttpContext httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fullPath, true, "", "");
             OGWPermission.CallType callType = OGWPermission.CallType.FirstLevel;
             if (!SecurityHelper.CheckUserAndPermission(httpContext, this, fullPath, _AdminPermission))
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _AdminPermission, callType));

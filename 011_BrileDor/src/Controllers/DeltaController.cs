@@ -15,7 +15,7 @@ using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Extensions;
 using TC.DAL.Utils;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DALHelpers;
 
 namespace BrileDor.Controllers {

@@ -3,11 +3,11 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Web;
 using System.Web.Mvc;
-using TC.DAL.Admin;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Utils;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
+using TC.DALHelpers;
 using BrileDor.Cache;
 using BrileDor.BL.Extensions;
 using BrileDor.Models;
@@ -141,7 +141,7 @@ namespace BrileDor.Controllers
                 }
                 else
                 {
-                    DBParamsHelper sessionParams = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.CommandTimeout_Visualisation);
+                    SessionParams sessionParams = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.CommandTimeout_Visualisation);
 
                     // The staff ID is passed along with the year, and it is used again when the
                     // rows are built into grid view models.
@@ -256,7 +256,7 @@ namespace BrileDor.Controllers
                     BrileDor.Cache.DataCache.Staff.LoadAllStaff(context, selAcademicYear, true, "Please Select Staff...");
 
                     //========================================================
-                    DBParamsHelper sessionParams = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.CommandTimeout_Visualisation);
+                    SessionParams sessionParams = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.CommandTimeout_Visualisation);
                     DepartmentMGR mgr = new DepartmentMGR(sessionParams);
                     TeachingGroupListDTO dto = new TeachingGroupListDTO();
 
@@ -362,7 +362,7 @@ namespace BrileDor.Controllers
             {
                 // This is a write, so it uses the normal command timeout. The grid reads use the
                 // visualisation timeout.
-                DBParamsHelper sesParams = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.CommandTimeout_Normal);
+                SessionParams sesParams = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.CommandTimeout_Normal);
                 DepartmentMGR mgr = new DepartmentMGR(sesParams);
 
                 // The same call both joins and leaves a department for this staff member in the

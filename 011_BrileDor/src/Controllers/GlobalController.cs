@@ -9,11 +9,12 @@ using BrileDor.Cache;
 using BrileDor.Helpers;
 using BrileDor.Models;
 using TC.DAL.DataMGT.DTO;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 
 using TC.DAL.DataMGT;
 using TC.DAL.Utils;
-using TC.DAL.Utils.OGWPermission;
+using TC.DAL.Extensions;
+using static TC.DAL.Utils.OGWPermission;
 
 namespace BrileDor.Controllers
 {
@@ -178,7 +179,7 @@ namespace BrileDor.Controllers
             //Check Result Count
             if (String.IsNullOrEmpty(resultCount))
                 resultCount = "100";
-            else if (!resultCount.IsNumeric())
+            else if (!resultCount.IsStringNumeric())
                 resultCount = "100";
             else if (Convert.ToInt32(resultCount) > 1000)
                 resultCount = "1000";
@@ -340,7 +341,7 @@ namespace BrileDor.Controllers
             //Check Result Count
             if (String.IsNullOrEmpty(resultCount))
                 resultCount = "100";
-            else if (!resultCount.IsNumeric())
+            else if (!resultCount.IsStringNumeric())
                 resultCount = "100";
             else if (Convert.ToInt16(resultCount) > 500)
                 resultCount = "500";
@@ -596,7 +597,7 @@ namespace BrileDor.Controllers
                         {
                             retVal = "Error: StudentUserDefinedString has not been assigned - Please report this to your Administrator";
                         }
-                        else if (fieldIndex.IsNumeric())
+                        else if (fieldIndex.IsStringNumeric())
                         {
                             string tmpFieldIndex = extURLStr.Substring(startIdx, 25);
                             string tmpFind = "{" + tmpFieldIndex + "}";

@@ -9,19 +9,18 @@ using System.Web.Hosting;
 using Newtonsoft.Json;
 
 using TC.DALHelpers;
+using static TC.DALHelpers.MGRHelper;
 using TC.DAL;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.DataMGT.ReportMGT;
 using TC.DAL.Utils;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 
 
 using Kendo.Mvc.UI;
 
 using BrileDor.BL.Extensions; // for use for ContollerExtensions
 using BrileDor.Cache;
-using BrileDor.Lang;
 using BrileDor.Helpers;
 using BrileDor.Models;
 
@@ -29,38 +28,14 @@ using BrileDor.Models;
 
 namespace BrileDor.Controllers
 {
-    public class GroupsController : Controller
+    public partial class GroupsController : Controller
     {
-        private string _MissingAcademicYearMsg = ResCommon.Error_SelAcadYrMissing;
-        private string _MissingStaffIdMsg = ResCommon.Error_StaffIDFindErr;
-        private string _MissingIdMsg = ResCommon.Error_LearningAimIdFindErr;
-
-        // NOTE: _ClassName is the class name above and MUST MATCH
-        private static string _ClassName = "GroupsController";
-
-        private static TC.DAL.Utils.OGWPermission.Permission _StaffPermission
-                          = new TC.DAL.Utils.OGWPermission.Permission();
-
-        private static TC.DAL.Utils.OGWPermission.Permission _NonePermission
-                          = new TC.DAL.Utils.OGWPermission.Permission();
-
-        ///#####///////////////////////////////////
-        /// Form Action Methods
-        ///#####///////////////////////////////////
-      
-        public static string _SessionKeyStudentBeingEditedVA = "StudentBeingEditedVA";
-        /// <summary>
-        /// These session keys are public so the pages that fill the student lists can store them
-        /// under the same names.
-        /// </summary>
-        public static string _SessionKeyStudentBeingEditedEM = "StudentBeingEditedEM";
-
         [ValidateAntiForgeryToken]
         [HttpPost]
         public ActionResult LoadStudentUDFData_AjaxPost(string prodType, int ID)
         {
             string ProcName = this.PathGet(_ClassName);
-            HttpContext curContext = SessionHelper.PerformInitFunctions(HttpContext.Current, ProcName);
+            HttpContext curContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ProcName);
             // This action checks against the none permission, while LoadStudentCounts_AjaxPost
             // requires the staff permission.
             if (!SecurityHelper.CheckUserAndPermission(curContext, this, ProcName, _NonePermission))
@@ -177,7 +152,7 @@ namespace BrileDor.Controllers
         public ActionResult LoadStudentCounts_AjaxPost(string VAorEM)
         {
             string ProcName = this.PathGet(_ClassName);
-            HttpContext curContext = SessionHelper.PerformInitFunctions(HttpContext.Current, ProcName);
+            HttpContext curContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ProcName);
             // On failure the client gets a JavaScript redirect rather than JSON, so callers must
             // handle both response kinds.
             if (!SecurityHelper.CheckUserAndPermission(curContext, this, ProcName, _StaffPermission))
@@ -213,7 +188,7 @@ namespace BrileDor.Controllers
             string mystaffId = "";
             if (result.IsSuccess)
             {
-                LoginUserDTO userLogin = SecurityHelper.GetUserLoginDetails(curContext);
+                UserDetsDTO userLogin = SecurityHelper.GetUserLoginDetails(curContext);
                 mystaffId = userLogin.StaffID;
                 // A login with no StaffID stops here with the missing staff ID message.
                 if (string.IsNullOrEmpty(mystaffId))

@@ -16,7 +16,7 @@ using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Extensions;
 using TC.DAL.Utils;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 
 namespace BrileDor.Controllers 
 {
@@ -35,7 +35,7 @@ namespace BrileDor.Controllers
             string medthodName = this.PathGet(_ClassName); 
             // Session and tracing setup runs before the permission check, so denied calls are
             // traced under the same method name too.
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, medthodName, true, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, medthodName, true, "", "");
 
             // Permission is checked before any academic year or database work, so a user without
             // permission never reaches the data layer.

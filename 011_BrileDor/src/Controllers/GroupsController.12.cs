@@ -12,20 +12,18 @@ namespace BrileDor.Controllers {
 
     using Kendo.Mvc.Extensions;
     using Kendo.Mvc.UI;
-    using Kendo.Mvc.UI.Fluent;
 
     using TC.DAL.DataMGT;
     using TC.DAL.DataMGT.DTO;
     using TC.DAL.Extensions;
-    using TC.DAL.Utils.OGWPermission;
-    using TC.DALHelpers.ExceptionHandling;
-    using TC.DALHelpers.MGRHelper;
+    using static TC.DAL.Utils.OGWPermission;
+    using static TC.DALHelpers.MGRHelper;
+    using TC.DALHelpers;
 
     using BrileDor.Helpers;
     using BrileDor.Models;
     using BrileDor.Cache;
     using BrileDor.BL.Extensions;
-    using BrileDor.Telerik.UI.Component.Controls;
 
     using System.Data;
     using System.Globalization;
@@ -58,7 +56,7 @@ namespace BrileDor.Controllers {
             ) {
 
             string MethodName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, MethodName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, MethodName);
             if (!SecurityHelper.CheckUserAndPermission(context, this, MethodName, _StaffPermission)) {
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission));
             }
@@ -214,7 +212,7 @@ namespace BrileDor.Controllers {
                         if (VAtype.ToUpper().Trim() == "CA") {
                             string qualTypeID = reportMGR.GetQualTypeID(qualType);
                             if (!string.IsNullOrEmpty(qualTypeID)) {
-                                if (qualTypeID.IsNumeric()) {
+                                if (qualTypeID.IsStringNumeric()) {
                                     caQualTypeID = Convert.ToInt32(qualTypeID);
                                 }
                             }
@@ -223,7 +221,7 @@ namespace BrileDor.Controllers {
                             if (VAtype.ToUpper().Trim() == "L3VA") {
                                 string qualID = reportMGR.GetQualID(qualType);
                                 if (!string.IsNullOrEmpty(qualID)) {
-                                    if (qualID.IsNumeric()) {
+                                    if (qualID.IsStringNumeric()) {
                                         l3QualID = Convert.ToInt32(qualID);
                                     }
                                 }
@@ -474,7 +472,7 @@ namespace BrileDor.Controllers {
             int filterID) {
 
             string MethodName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, MethodName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, MethodName);
             if (!SecurityHelper.CheckUserAndPermission(context, this, MethodName, _StaffPermission)) {
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission));
             }
@@ -529,7 +527,7 @@ namespace BrileDor.Controllers {
             int groupID) {
 
             string MethodName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, MethodName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, MethodName);
             if (!SecurityHelper.CheckUserAndPermission(context, this, MethodName, _StaffPermission)) {
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission));
             }
@@ -578,7 +576,7 @@ namespace BrileDor.Controllers {
 
             string staffID = "";
             if (baseViewModel.IsSuccess) {
-                SecurityHelper.UserLogin logonDetails = SecurityHelper.GetUserLoginDetails(context);
+                UserDetsDTO logonDetails = SecurityHelper.GetUserLoginDetails(context);
                 staffID = logonDetails.StaffID;
             }
 
@@ -598,7 +596,7 @@ namespace BrileDor.Controllers {
                 if (baseViewModel.IsSuccess) {
                     // Normally would be loaded by pageload, but if page had been open a long time, then 
                     // maybe cache has expired => so re-load if necessary.
-                    staffViewModelList = DataCache.Staff.LoadAllStaff(context, academicYearID);
+                    staffViewModelList = DataCache.Staff.LoadAllStaff(context, academicYearID, false);
                     if (staffViewModelList == null) {
                         baseViewModel.IsSuccess = false;
                         baseViewModel.FriendlyMsg = baseViewModel.ErrorMsg = "Staff Data is Missing";

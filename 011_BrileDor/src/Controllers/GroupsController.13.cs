@@ -9,8 +9,6 @@ using System.Runtime.Serialization.Json;
 
 using Newtonsoft.Json;
 
-using System.Linq.Dynamic;
-using System.Data.Entity.Validation;
 using System.Web.UI.WebControls;
 using Kendo.Mvc.UI;
 using OfficeOpenXml;
@@ -18,19 +16,16 @@ using OfficeOpenXml.Table;
 using System.Net.Http.Headers;
 using System.Net.Http;
 using Kendo.Mvc.Extensions;
-using Kendo.Mvc.UI.Fluent;
 
 using BrileDor;
 using BrileDor.Helpers;
 using BrileDor.Controllers;
-using BrileDor.Functions;
 using BrileDor.Models;
-using Microsoft.Ajax.Utilities;
 
 
 namespace BrileDor.Controllers
 {
-    public class GroupsController : Controller
+    public partial class GroupsController : Controller
     {
         /// <summary>
         /// Sets the ViewBag.Load* flags that choose which report sections the group page loads.

@@ -13,13 +13,11 @@ using TC.DAL.Utils;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DALHelpers;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 using TC.DAL.Exceptions; 
-using TC.DALHelpers.Settings;
 using BrileDor.Cache;
 using Newtonsoft.Json;
 using BrileDor.BL.Extensions;
-using Kendo.Mvc.Infrastructure;
 
 
 namespace BrileDor.Controllers

@@ -1,7 +1,6 @@
 using BrileDor.BL.Extensions;
 using BrileDor.Cache;
 using BrileDor.Helpers;
-using BrileDor.Helpers.Audit;
 using BrileDor.Models;
 using System.Web;
 using System.Web.Mvc;
@@ -12,14 +11,11 @@ using TC.DAL.DataMGT;
 
 using TC.DAL.Utils;
 using static TC.DAL.DataMGT.AuditTrailMGR;
-using BrileDor.Helpers.BL;
 using TC.DALHelpers;
 using static TC.DAL.Utils.StringUtils;
-using Kendo.Mvc.Export;
 
 using Kendo.Mvc;
-using BrileDor.Helpers.ExceptionLogging;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using static BrileDor.Helpers.SessionHelper;
 
 namespace BrileDor.Controllers

@@ -6,15 +6,12 @@ using System.Web.Mvc;
 using Kendo.Mvc.UI;
 using Kendo.Mvc.Extensions;
 using Newtonsoft.Json;
-using TC.DAL.Entities;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DALHelpers;
-using TC.SecurityMGT;
 
 using BrileDor.BL.Extensions;
-using BrileDor.App_GlobalResources;
 using BrileDor.Helpers;
 using BrileDor.Models;
 using O_SecurityHelper = BrileDor.Helpers.SecurityHelper;

@@ -3,7 +3,6 @@ using System.Web;
 using System.Web.Mvc;
 using TC.DAL.DataMGT;
 using TC.DALHelpers;
-using BrileDor.BL.VM;
 using BrileDor.BL.Extensions;
 using BrileDor.Cache;
 using BrileDor.Helpers;
@@ -21,7 +20,7 @@ namespace BrileDor.Controllers
         public ActionResult VAStudents(string mode, int groupID = -1, string cargoValue = "", string tab = "")
         {
             string memberName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, memberName, false, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, memberName, false, "", "");
 
             while (cargoValue.Contains("TRANSFORMED_AMPERSAND"))
             {
@@ -88,7 +87,7 @@ namespace BrileDor.Controllers
         public ActionResult VAIndividualStudent(string studentRef, string tab = "")
         {
             string memberName = this.PathGet(_ClassName);
-            SessionHelper.PerformInitFunctions(HttpContext.Current, memberName, false, "VAStaffGroups", "");
+            SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, memberName, false, "VAStaffGroups", "");
 
             return this.RedirectToAction("VAStudents", "groups", new { mode = "STUDENT", groupID = -1, cargoValue = studentRef, tab = tab });
         }
@@ -96,7 +95,7 @@ namespace BrileDor.Controllers
         public ActionResult CalcIndividualStudent(string studentRef)
         {
             string memberName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, memberName, false, "VAStaffGroups", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, memberName, false, "VAStaffGroups", "");
 
             if (!string.IsNullOrEmpty(studentRef))
             {
@@ -133,7 +132,7 @@ namespace BrileDor.Controllers
         public ActionResult EMStudents(string engMat, string mode, int groupID = -1, string cargoValue = "", string tab = "")
         {
             string memberName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, memberName, false, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, memberName, false, "", "");
 
             if (string.IsNullOrEmpty(engMat))
             {
@@ -217,7 +216,7 @@ namespace BrileDor.Controllers
         public ActionResult VAStudentMode()
         {
             string memberName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, memberName, false, "VAStaffGroups", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, memberName, false, "VAStaffGroups", "");
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, memberName, _StudentPermission))
             {
@@ -266,7 +265,7 @@ namespace BrileDor.Controllers
         public ActionResult DeltaStudentMode()
         {
             string memberName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, memberName, false, "VAStaffGroups", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, memberName, false, "VAStaffGroups", "");
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, memberName, _StudentPermission))
             {
@@ -295,7 +294,7 @@ namespace BrileDor.Controllers
         public ActionResult EnglishStudentMode()
         {
             string memberName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, memberName, false, "VAStaffGroups", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, memberName, false, "VAStaffGroups", "");
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, memberName, _StudentPermission))
             {
@@ -330,7 +329,7 @@ namespace BrileDor.Controllers
         public ActionResult MathsStudentMode()
         {
             string memberName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, memberName, false, "VAStaffGroups", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, memberName, false, "VAStaffGroups", "");
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, memberName, _StudentPermission))
             {

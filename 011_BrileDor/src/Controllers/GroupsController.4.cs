@@ -9,22 +9,14 @@ using BrileDor.BL.Extensions;
 using BrileDor.Cache;
 using BrileDor.Helpers;
 using BrileDor.Models;
-using TC.DAL.AppSettingsMGT;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Utils;
-using TC.DAL.Utils.Models;
 
 using TC.DALHelpers;
-using TC.DALHelpers.Models;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 using static BrileDor.Helpers.SystemHelper;
-using TC.DALHelpers.Helpers;
-using BrileDor.Helpers.Extensions;
-using BrileDor.BL.Interface;
 using Newtonsoft.Json.Linq;
-using TC.API.Managers;
-using BrileDor.Dependencies;
 
 using Group = TC.DAL.DataMGT.DTO.TeachingGroupDTO;
 
@@ -43,7 +35,7 @@ namespace BrileDor.Controllers
         private ActionResult VAGroupStudents(string mode = "GROUP", int groupID = 0, string cargoValue = "", string tab = "")
         {
             string controllerName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, controllerName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, controllerName);
             string product = "VA";
             // This value is stored under the "PRODUCT" key, but the reuse check further down reads
             // the "PROD" key, which is only ever written with "VA". The two keys are separate

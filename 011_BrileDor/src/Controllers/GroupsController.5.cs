@@ -6,16 +6,11 @@ using System.Web.Mvc;
 using System.Data;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.DataMGT.Log;
-using TC.DAL.DataMGT.Movement.DTO;
-using TC.DAL.DataMGT.SystemU;
-using TC.DAL.DataMGT.Sundries;
-using TC.DAL.DataMGT.UDF;
 using TC.DALHelpers;
 using TC.DAL.Utils;
+using TC.DAL.Extensions;
 using Kendo.Mvc.Extensions;
 using Kendo.Mvc.UI;
-using Kendo.Mvc.UI.Fluent;
 using BrileDor.BL.Extensions;
 using BrileDor.Models;
 using BrileDor.Helpers;
@@ -501,7 +496,7 @@ namespace BrileDor.Controllers
                             else
                             {
                                 // Same as previous result but just refreshes the page - its just been sorted so resend it
-                                studentList = (StudentListDTO)ctx.Session[this._SessionKeyStudentBeingEditedEM];
+                                studentList = (StudentListDTO)ctx.Session[_SessionKeyStudentBeingEditedEM];
                             }
 
                             // The counts cover the whole list, before any grid filter is applied.
@@ -563,7 +558,7 @@ namespace BrileDor.Controllers
                                 dvm.CountOfTransfer = CountTransfer.ToString();
 
                                 // Save this detail list in the session for sorting and other postbacks and deltas
-                                ctx.Session[this._SessionKeyStudentBeingEditedEM] = studentList;
+                                ctx.Session[_SessionKeyStudentBeingEditedEM] = studentList;
 
                                 TraceHelper.TraceNonError(ctx, pcn,
                                  String.Format("Successfully Loaded Students View (Product={0} GroupID={1})",
@@ -653,7 +648,7 @@ namespace BrileDor.Controllers
                                     else
                                     {
                                         // Same as previous result but just refreshes the page - its just been sorted so resend it
-                                        studentList = (StudentListDTO)ctx.Session[this._SessionKeyStudentBeingEditedEM];
+                                        studentList = (StudentListDTO)ctx.Session[_SessionKeyStudentBeingEditedEM];
                                     }
 
                                     if (studentList.Success)
@@ -706,7 +701,7 @@ namespace BrileDor.Controllers
                                         dvm.CountOfTransfer = CountTransfer.ToString();
 
                                         // Save this detail list in the session for sorting and other postbacks and deltas
-                                        ctx.Session[this._SessionKeyStudentBeingEditedEM] = studentList;
+                                        ctx.Session[_SessionKeyStudentBeingEditedEM] = studentList;
 
                                         TraceHelper.TraceNonError(ctx, pcn, String.Format("Successfully Loaded Students View (CourseID={0})", dvm.CourseID));
                                     }
@@ -757,7 +752,7 @@ namespace BrileDor.Controllers
                                         else
                                         {
                                             // Same as previous result but just refreshes the page - its just been sorted so resend it
-                                            studentList = (StudentListDTO)ctx.Session[this._SessionKeyStudentBeingEditedEM];
+                                            studentList = (StudentListDTO)ctx.Session[_SessionKeyStudentBeingEditedEM];
                                         }
 
                                         if (studentList.Success)
@@ -825,7 +820,7 @@ namespace BrileDor.Controllers
                                             dvm.CountOfTransfer = CountTransfer.ToString();
 
                                             // Save this detail list in the session for sorting and other postbacks and deltas
-                                            ctx.Session[this._SessionKeyStudentBeingEditedEM] = studentList;
+                                            ctx.Session[_SessionKeyStudentBeingEditedEM] = studentList;
 
                                             TraceHelper.TraceNonError(ctx, pcn, "Successfully Loaded Students View (LearningAimRef=" + la + ")");
                                         }
@@ -874,7 +869,7 @@ namespace BrileDor.Controllers
                                         else
                                         {
                                             // Same as previous result but just refreshes the page - its just been sorted so resend it
-                                            studentList = (StudentListDTO)ctx.Session[this._SessionKeyStudentBeingEditedEM];
+                                            studentList = (StudentListDTO)ctx.Session[_SessionKeyStudentBeingEditedEM];
                                         }
 
                                         if (studentList.Success)
@@ -927,7 +922,7 @@ namespace BrileDor.Controllers
                                             dvm.CountOfTransfer = CountTransfer.ToString();
 
                                             // Save this detail list in the session for sorting and other postbacks and deltas
-                                            ctx.Session[this._SessionKeyStudentBeingEditedEM] = studentList;
+                                            ctx.Session[_SessionKeyStudentBeingEditedEM] = studentList;
 
                                             TraceHelper.TraceNonError(ctx, pcn, "Successfully Loaded Students View (StudentRef=" + schref + ")");
                                         }
@@ -974,7 +969,7 @@ namespace BrileDor.Controllers
                                                 else
                                                 {
                                                     // Same as previous result but just refreshes the page - its just been sorted so resend it
-                                                    studentList = (StudentListDTO)ctx.Session[this._SessionKeyStudentBeingEditedEM];
+                                                    studentList = (StudentListDTO)ctx.Session[_SessionKeyStudentBeingEditedEM];
                                                 }
 
                                                 if (studentList.Success)
@@ -1029,7 +1024,7 @@ namespace BrileDor.Controllers
                                                     dvm.CountOfTransfer = CountTransfer.ToString();
 
                                                     // Save this detail list in the session for sorting and other postbacks and deltas
-                                                    ctx.Session[this._SessionKeyStudentBeingEditedEM] = studentList;
+                                                    ctx.Session[_SessionKeyStudentBeingEditedEM] = studentList;
 
                                                     TraceHelper.TraceNonError(ctx, pcn, "Successfully Loaded Students View (DepartmentName=" + dname + ")");
                                                 }

@@ -2,7 +2,6 @@ using Kendo.Mvc.Extensions;
 using Kendo.Mvc.UI;
 using BrileDor.BL.Extensions;
 using BrileDor.Cache;
-using BrileDor.Globals;
 using BrileDor.Helpers;
 using BrileDor.Models;
 using System;
@@ -12,8 +11,8 @@ using System.Web;
 using System.Web.Mvc;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Utils.OGWPermission;
-using TC.DALHelpers.MGRHelper;
+using static TC.DAL.Utils.OGWPermission;
+using static TC.DALHelpers.MGRHelper;
 
 namespace BrileDor.Controllers
 {
@@ -31,7 +30,7 @@ namespace BrileDor.Controllers
             string currentProcName = this.PathGet(_ClassName);
 
             // ------- Validates Session + Syslog the start of the test.
-            HttpContext myContext = SessionHelper.PerformInitFunctions(HttpContext.Current, currentProcName, true);
+            HttpContext myContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, currentProcName, true);
 
             // --------- EM version is for both products
             string thisProductType = groupTypeProduct.ToUpper();
@@ -279,7 +278,7 @@ namespace BrileDor.Controllers
             string currentProcName = this.PathPost(_ClassName);
 
             // ------- Validates Session + Syslog the start of the test.
-            HttpContext myContext = SessionHelper.PerformInitFunctions(HttpContext.Current, currentProcName, true);
+            HttpContext myContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, currentProcName, true);
             if (!SecurityHelper.CheckUserAndPermission(myContext, this, currentProcName, _StaffPermission))
             {
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission));
@@ -555,7 +554,7 @@ namespace BrileDor.Controllers
             string currentProcName = this.PathGet(_ClassName);
 
             // ------- Validates Session + Syslog the start of the test.
-            HttpContext myContext = SessionHelper.PerformInitFunctions(HttpContext.Current, currentProcName, true);
+            HttpContext myContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, currentProcName, true);
 
             //------ What mode are we in?  Group or Career?
             object studmode = myContext.Session["STUDENTS_MODE_EMVA"];

@@ -3,8 +3,10 @@ using Kendo.Mvc.UI;
 
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DALHelpers;
+using static TC.DALHelpers.MGRHelper;
+using DTO = TC.DAL.DataMGT.DTO;
 
 using BrileDor.BL.Extensions;
 using BrileDor.Cache;
@@ -38,7 +40,7 @@ namespace BrileDor.Controllers
         {
 
             string procName = ControllerExtensions.PathPost(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
             
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -334,7 +336,7 @@ namespace BrileDor.Controllers
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
 
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
            
             object studentsMode = context.Session["STUDENTS_MODE_EMVA"];
             if (studentsMode == null)
@@ -506,7 +508,7 @@ namespace BrileDor.Controllers
         public ActionResult StudentGrades_AjaxRead(string rowType, string gradeType = "", int ID = -1)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
             
             // 19Nov21: Return Empty row (to tempory fix "Load More" error because there is no record to update
             if (ID > 0)
@@ -531,7 +533,7 @@ namespace BrileDor.Controllers
         public ActionResult StartGrades_AjaxRead()
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
             
             return Json(RetrieveStStartGradesEM(context, true), JsonRequestBehavior.AllowGet);
         }
@@ -545,7 +547,7 @@ namespace BrileDor.Controllers
                                                             string learningAimRef, string deptName)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -692,7 +694,7 @@ namespace BrileDor.Controllers
                                                             string productType, string mode, string editingStudentRef)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _NonePermission))
             {

@@ -1,9 +1,7 @@
 using BrileDor.BL.Extensions;
 using BrileDor.Cache;
 using BrileDor.Helpers;
-using BrileDor.Infrastructure;
 using BrileDor.Models;
-using BrileDor.Models.Logins;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -12,11 +10,9 @@ using System.Web.Mvc;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Utils;
-using TC.DAL.Utils.OGWPermission;
-using TC.DAL.Utils.OGWTrace;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DALHelpers;
-using TC.DALHelpers.MGRHelper;
-using static BrileDor.Models.Reporting.HomeReportsModel;
+using static TC.DALHelpers.MGRHelper;
 using Kendo.Mvc.UI;
 using Kendo.Mvc.Extensions;
 

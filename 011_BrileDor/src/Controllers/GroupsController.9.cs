@@ -12,12 +12,10 @@ namespace BrileDor.Controllers
     using System.Web;
     using System.Web.Mvc;
     using System.Web.Security;
-    using TC.DAL.Admin;
     using TC.DAL.DataMGT;
     using TC.DAL.DataMGT.DTO;
-    using TC.DAL.MYO;
     using TC.DAL.Utils;
-    using TC.DAL.Utils.OGWPermission;
+    using static TC.DAL.Utils.OGWPermission;
     using TC.DALHelpers;
     using Kendo.Mvc.Extensions;
     using Kendo.Mvc.UI;
@@ -36,7 +34,7 @@ namespace BrileDor.Controllers
             // permission checks and all later session reads take the returned context, not the
             // controller's own HttpContext.
             string mf_task = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, mf_task, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, mf_task, true);
 
             // Check permission
             if (SystemHelper.IsStudentMode(mode))
@@ -162,7 +160,7 @@ namespace BrileDor.Controllers
         public ActionResult InYearProgressVsTargetAveragesGridVA_AjaxRead([DataSourceRequestAttribute] DataSourceRequest request, string typeOfData, string mode, string groupCode, string courseCode, string learnAimRef, string deptName, bool completedChecked, bool continuingChecked, bool withdrawnChecked, bool tempWithdrawnChecked, bool transferredChecked)
         {
             string mf_task = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, mf_task, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, mf_task, true);
 
             // Check permissions (User level)
             if (SecurityHelper.CheckUserAndPermission(context, this, mf_task, _StaffPermission) == false)
@@ -446,7 +444,7 @@ namespace BrileDor.Controllers
         public ActionResult InYearProgressVsTargetAveragesGridEM_AjaxRead([DataSourceRequestAttribute] DataSourceRequest request, string typeOfData, string mode, string groupCode, string courseCode, string learnAimRef, string deptName, bool completedChecked, bool continuingChecked, bool withdrawnChecked, bool tempWithdrawnChecked, bool transferredChecked)
         {
             string mf_task = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, mf_task, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, mf_task, true);
 
             // Check permissions (User level)
             if (SecurityHelper.CheckUserAndPermission(context, this, mf_task, _StaffPermission) == false)
@@ -711,7 +709,7 @@ namespace BrileDor.Controllers
         public ActionResult LoadStudentNationalData_AjaxPost(int ID, string yearValue)
         {
             string mf_task = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, mf_task, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, mf_task, true);
 
             // Check permission (User Level)
             if (!SecurityHelper.CheckUserAndPermission(context, this, mf_task, _NonePermission))

@@ -3,7 +3,6 @@ using Kendo.Mvc.Extensions;
 using Newtonsoft.Json;
 using BrileDor.BL.Extensions;
 using BrileDor.Cache;
-using BrileDor.DemoBL;
 using BrileDor.Helpers;
 using BrileDor.Models;
 using System;
@@ -14,9 +13,9 @@ using System.Web.Configuration;
 using System.Web.Mvc;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DALHelpers;
-using TC.DALHelpers.DbPools;
+using static TC.DALHelpers.MGRHelper;
 using static BrileDor.Helpers.SessionHelper;
 
 namespace BrileDor.Controllers
@@ -418,7 +417,7 @@ namespace BrileDor.Controllers
         public JsonResult GroupCourses_AjaxRead(string groupType)
         {
             var thisPath = this.PathGet(GroupsController._ClassName);
-            HttpContext currentHttpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, thisPath, calledDirect: true);
+            HttpContext currentHttpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, thisPath);
 
             string selectedYear = SystemCache.GetSelectedYear();
 
@@ -461,7 +460,7 @@ namespace BrileDor.Controllers
         public JsonResult GroupCoursesQuestions_AjaxRead(string groupType, int excludeCourseID)
         {
             var thisPath = this.PathGet(GroupsController._ClassName);
-            HttpContext currentHttpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, thisPath, calledDirect: true);
+            HttpContext currentHttpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, thisPath);
 
 
             string selectedYear = SystemCache.GetSelectedYear();

@@ -4,7 +4,6 @@ using System.Linq;
 using System.Data.SqlClient;
 using System.Web;
 using System.Web.Mvc;
-using BrileDor.ConfigMgt.Version;
 
 using BrileDor.BL.Extensions;
 using Kendo.Mvc.UI;
@@ -14,7 +13,7 @@ using BrileDor.Cache;
 using System.Web.Routing;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DALHelpers;
 
 namespace BrileDor.Controllers

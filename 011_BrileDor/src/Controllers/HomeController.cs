@@ -19,7 +19,6 @@ using System.Net.Http;
 using System.Linq.Expressions;
 using System.Data;
 using System.Collections.Generic;
-using BrileDor.BL.Helpers;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Converters;
 using System.Dynamic;
@@ -41,7 +40,7 @@ namespace BrileDor.Controllers {
         public ActionResult ImpersonateStudent()
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, false);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, false);
             string studentRef = "";
             SystemFlagDTO dto = SystemSettingsHelper.GetSystemValueByName("WebPlusImpersonateStudentRef");
             if (dto != null)
@@ -99,7 +98,7 @@ namespace BrileDor.Controllers {
         [AllowAnonymous]
         public ActionResult Index() {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, false);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, false);
 
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _NonePermission)) {
@@ -189,7 +188,7 @@ namespace BrileDor.Controllers {
         public ActionResult LogFiles()
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, false);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, false);
 
             ViewBag.Title = "View Error Logs";
 
@@ -223,7 +222,7 @@ namespace BrileDor.Controllers {
         public ActionResult DisplayGroupCode(string academicYear="", string groupCode = "")
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, false);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, false);
             NameValueCollection incQS = base.Request.QueryString;
             string errorMessage = "";
             object sessionQS = context.Session["DISPLAYGROUPCODE_QUERYSTRINGS"];
@@ -357,7 +356,7 @@ namespace BrileDor.Controllers {
         public ActionResult DisplayGroupID(string academicYear = "", int groupID = 0)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, false);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, false);
 
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -392,7 +391,7 @@ namespace BrileDor.Controllers {
             }
 
             if (string.IsNullOrEmpty(errorMessage)) {
-                MGRHelper.SessionParamsDTO Params = SessionHelper.GetSessionParams(context);
+                MGRHelper.SessionParams Params = SessionHelper.GetSessionParams(context);
                 TeachingGroupDTO dto = new TeachingGroupsMGR(Params).LoadGroupForID(academicYear, groupID);
                 if (dto.Success)
                 {
@@ -426,7 +425,7 @@ namespace BrileDor.Controllers {
         [HttpPost]
         public ActionResult LogFiles_Read([DataSourceRequest] DataSourceRequest request, bool includeErrors, bool includeLogs) {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
             OGWPermission.CallType calltype = OGWPermission.CallType.Ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -505,7 +504,7 @@ namespace BrileDor.Controllers {
         public ActionResult DatabaseErrors_Read([DataSourceRequest] DataSourceRequest request)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
             OGWPermission.CallType calltype = OGWPermission.CallType.Ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -547,7 +546,7 @@ namespace BrileDor.Controllers {
         // POST/PERFORMLOADLOGFILES_AJAXPOST: /Home/PerformLoadLogFiles_AjaxPost
         public ActionResult PerformLoadLogFiles_AjaxPost([DataSourceRequest] DataSourceRequest request, string filename) {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
 
             string[] filelist = null;
             if (IsListedLogFile(filename)) {
@@ -578,7 +577,7 @@ namespace BrileDor.Controllers {
         public ActionResult PerformSwitchLoggingOn_AjaxPost([DataSourceRequest] DataSourceRequest request)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
             context.Session["USER_LOGGING_FLAG"] = "ON";
             SessionHelper.AddMsgToSession(context, "Logging has been turned On");
 
@@ -590,7 +589,7 @@ namespace BrileDor.Controllers {
         public ActionResult PerformSwitchLoggingOff_AjaxPost([DataSourceRequest] DataSourceRequest request)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
             context.Session["USER_LOGGING_FLAG"] = "OFF";
             SessionHelper.AddMsgToSession(context, "Logging has been turned Off");
 
@@ -605,7 +604,7 @@ namespace BrileDor.Controllers {
         public ActionResult JobPoll_AjaxRead([DataSourceRequest] DataSourceRequest request)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
             OGWPermission.CallType calltype = OGWPermission.CallType.Ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _AdminPermission))
             {
@@ -624,7 +623,7 @@ namespace BrileDor.Controllers {
                 result.ErrorMsg = result.FriendlyMsg = _MissingAcademicYearMsg;
             }
             else {
-                MGRHelper.SessionParamsDTO Params = SessionHelper.GetSessionParams(context);
+                MGRHelper.SessionParams Params = SessionHelper.GetSessionParams(context);
                 BaseDTO dto = new SystemMGR(Params).LoadJobPoll();
                 if (dto.Success)
                 {
@@ -678,7 +677,7 @@ namespace BrileDor.Controllers {
         public ActionResult JobSchedule_AjaxRead([DataSourceRequest] DataSourceRequest request)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
             OGWPermission.CallType calltype = OGWPermission.CallType.Ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _AdminPermission))
             {
@@ -699,7 +698,7 @@ namespace BrileDor.Controllers {
                 result.ErrorMsg = result.FriendlyMsg = _MissingAcademicYearMsg;
             }
             else {
-                MGRHelper.SessionParamsDTO Params = SessionHelper.GetSessionParams(context);
+                MGRHelper.SessionParams Params = SessionHelper.GetSessionParams(context);
                 BaseDTO dto = new SystemMGR(Params).LoadJobSchedule(jobName);
                 if (dto.Success)
                 {

@@ -8,6 +8,7 @@ using BrileDor.BL.Extensions;
 using BrileDor.Helpers;
 using TC.DAL.DTO.Markbook;
 using TC.DALHelpers;
+using TC.DAL.Extensions;
 
 namespace BrileDor.Controllers
 {

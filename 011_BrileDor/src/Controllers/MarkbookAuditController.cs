@@ -81,7 +81,7 @@ namespace BrileDor.Controllers
         private async Task<(List<MarkbookAuditDto> res, int totalCount)> GetPaginatedMarkbookAuditEntrieData(List<MarkBookMGR.Filter> filters, int page, int take, string orderByField, bool isAscending, DateTime dateFrom, DateTime dateTo)
         {
             string fullPath = this.PathGet(_ClassName);
-            var httpContext = SessionHelper.PerformInitFunctions(HttpContext.Current, fullPath, true, "", "");
+            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fullPath, true, "", "");
             DateTime fromDt = dateFrom;
             DateTime toDt = dateTo;
 
@@ -94,7 +94,7 @@ namespace BrileDor.Controllers
         private async Task<List<MarkBookMGR.GroupDto>> GetGroupsByAcademicYearData(int? groupId)
         {
             string fullPath = this.PathGet(_ClassName);
-            var sessionParams = SessionHelper.GetSessionParams(SessionHelper.PerformInitFunctions(HttpContext.Current, fullPath, true, "", ""));
+            var sessionParams = SessionHelper.GetSessionParams(SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fullPath, true, "", ""));
             string selectedYear = SystemCache.GetSelectedYear();
 
             List<MarkBookMGR.GroupDto> groups = await new MarkBookMGR(sessionParams).GetGroupsByAcademicYear(selectedYear, groupId);

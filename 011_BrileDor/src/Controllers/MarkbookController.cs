@@ -13,8 +13,7 @@ using BrileDor.BL.Extensions;
 using BrileDor.Cache;
 using BrileDor.Helpers;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.DataMGT.MarkBookMGR;
-using TC.DAL.DataMGT.UserManagementMGR;
+using static TC.DAL.DataMGT.MarkBookMGR;
 using TC.DAL.Utils;
 
 namespace BrileDor.Controllers;

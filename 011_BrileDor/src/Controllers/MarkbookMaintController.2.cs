@@ -5,11 +5,9 @@ using System.Web;
 using System.Web.Mvc;
 using System.Web.Security;
 using BrileDor.Helpers;
-using BrileDor.Extensions;
 using BrileDor.BL.Extensions;
 using BrileDor.Models;
 using BrileDor.Cache;
-using BrileDor.Binders;
 using Newtonsoft.Json;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
@@ -18,10 +16,7 @@ using TC.DAL.Utils;
 using System.Data.SqlClient;
 using static BrileDor.Helpers.SessionHelper;
 using Kendo.Mvc.UI;
-using TC.DAL.DataMGT.BackgroundProcess.TemplateProcessor;
-using BrileDor.Models.Widgets;
 using Kendo.Mvc.Extensions;
-using Kendo.Mvc.UI.Fluent;
 using System.Security.Cryptography;
 using System.Web.Mvc.Filters;
 
@@ -63,7 +58,7 @@ namespace BrileDor.Controllers
 
             // This check runs after the permission and licence checks. A failure here returns a
             // plain 403 rather than a JavaScript redirect.
-            if (this.OnlyMarkbookAdministratorsCanCreateMarkbook() == true && isMarkbookAdmin == false)
+            if (OnlyMarkbookAdministratorsCanCreateMarkbook() == true && isMarkbookAdmin == false)
             {
                 return new HttpStatusCodeResult(HttpStatusCode.Forbidden, "Only Markbook Administrators can build a markbook");
             }
@@ -253,7 +248,7 @@ namespace BrileDor.Controllers
                     int SelectedYearIsAfter = GetYearNumber(selectedYear);
 
                     // create a list of years - cannot be greater than the selected year!
-                    List<SystemYear> AcademicYears = DataHelper.LoadAcademicYears(currentContext, addNoneSelectedYear: true, defaultDisplayText: "Select Academic Year...");
+                    List<SystemYear> AcademicYears = DataHelper.LoadAcademicYears(currentContext, addPleaseSelect: true, pleaseSelectCaption: "Select Academic Year...");
                     // Two year lists come from one pass. The specific-group list gets the
                     // placeholder (ID -1) and only years strictly before the selected one. The
                     // other list gets every year up to and including the selected one, but no

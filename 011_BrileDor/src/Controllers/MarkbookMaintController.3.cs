@@ -10,11 +10,11 @@ using BrileDor.Models;
 using Kendo.Mvc.UI;
 using Kendo.Mvc.Extensions;
 using Kendo.Mvc;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using System.Linq;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using OHelpers = BrileDor.Helpers;
 
 namespace BrileDor.Controllers

@@ -7,14 +7,13 @@ using System.Web;
 using System.Web.Mvc;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DALHelpers.MGRHelper;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DALHelpers.MGRHelper;
+using static TC.DAL.Utils.OGWPermission;
 using BrileDor.Cache;
 using BrileDor.BL.Extensions;
 using BrileDor.Helpers;
 using BrileDor.Models;
 using System.ComponentModel;
-using BrileDor.BL.Classes.MarkbookMaintenance;
 using System.Data.SqlTypes;
 using System.Web.UI.WebControls;
 
@@ -37,7 +36,7 @@ namespace BrileDor.Controllers
             string procName = this.PathGet(_ClassName);
             // Grid reads pass suppressMsg true, while the image and type endpoints below pass
             // false.
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, suppressMsg: true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -253,7 +252,7 @@ namespace BrileDor.Controllers
         {
             // common checks
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, suppressMsg: true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -424,7 +423,7 @@ namespace BrileDor.Controllers
         {
             // common checks
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, suppressMsg: true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -558,7 +557,7 @@ namespace BrileDor.Controllers
 
             // common checks
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, suppressMsg: true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -691,7 +690,7 @@ namespace BrileDor.Controllers
         {
             // common checks
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, suppressMsg: false);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -733,7 +732,7 @@ namespace BrileDor.Controllers
             {
                 // The element-type list is fetched on every call; nothing is held between
                 // requests.
-                MarkbookMaintElementTypeListDTO dtos = DataHelper.RetrieveMarkbookStructureLevels(context);
+                MarkBookMaintElementTypeListDTO dtos = DataHelper.RetrieveMarkbookStructureLevels(context);
 
                 foreach (MarkbookMaintElementTypeDTO dto in dtos.DTOlist)
                 {
@@ -764,7 +763,7 @@ namespace BrileDor.Controllers
         {
             // common checks
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, suppressMsg: false);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {

@@ -11,14 +11,11 @@ using System.Text.RegularExpressions;
 using BrileDor.BL.Extensions;
 using TC.DAL.DataMGT;
 using BrileDor.Models;
-using TC.DALHelpers.Extensions;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using BrileDor.Helpers;
 using BrileDor.Cache;
-using TC.DAL.Utils.SSO;
 using System.Web.UI.WebControls;
-using BrileDor.Validation;
 using System.Web;
 
 namespace BrileDor.Controllers

@@ -11,24 +11,21 @@ using System.Web.Security;
 
 using BrileDor.BL;
 using BrileDor.BL.Extensions;
-using BrileDor.BL.Providers;
 
 using BrileDor.Helpers;
 using BrileDor.Models;
 
-using BrileDor.Utils;
 
 using BrileDor.Controllers;
 
 using TC.DAL.Utils;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 
 using TC.DAL.DataMGT;
 
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.DataMGT.BL;
 
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 
 using Kendo.Mvc.Extensions;
 using Kendo.Mvc.UI;
@@ -59,7 +56,7 @@ namespace BrileDor.Controllers
         {
             string pathNameForTrace = ControllerExtensions.PathPost(this, _ClassName);
 
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathNameForTrace, true, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathNameForTrace, true, "", "");
 
             var callType = CallType.Update;
             if (!SecurityHelper.CheckUserAndPermission(context, this, pathNameForTrace, _StaffPermission))
@@ -303,7 +300,7 @@ namespace BrileDor.Controllers
 
             string pathNameForTrace = ControllerExtensions.PathPost(this, _ClassName);
 
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathNameForTrace, true, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathNameForTrace, true, "", "");
 
             var callType = CallType.Delete;
             if (!SecurityHelper.CheckUserAndPermission(context, this, pathNameForTrace, _StaffPermission))
@@ -442,7 +439,7 @@ namespace BrileDor.Controllers
 
             string pathNameForTrace = ControllerExtensions.PathGet(this, _ClassName);
 
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, pathNameForTrace, true, "", "");
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathNameForTrace, true, "", "");
 
             var callType = CallType.Delete;
             if (!SecurityHelper.CheckUserAndPermission(context, this, pathNameForTrace, _StaffPermission))

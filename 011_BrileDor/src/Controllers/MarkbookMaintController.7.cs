@@ -1,6 +1,5 @@
 using Kendo.Mvc.Extensions;
 using Kendo.Mvc.UI;
-using Kendo.Mvc.UI.Fluent;
 using Newtonsoft.Json;
 using BrileDor.BL.Extensions;
 using BrileDor.Cache;
@@ -8,7 +7,7 @@ using BrileDor.Helpers;
 using BrileDor.Models;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;

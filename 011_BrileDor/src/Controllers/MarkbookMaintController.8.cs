@@ -8,16 +8,8 @@ using System.Web.Mvc;
 using TC.DAL;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.DataMGT.LookUps;
-using TC.DAL.Utils.OGWPermission;
-using TC.DAL.Utils.VMO;
-using TC.DAL.VMO;
-using TC.DAL.VMO.EmisVunit;
-using TC.DAL.VMO.EmisVunit.EDIS;
-using TC.DAL.VMO.OGdef;
-using TC.DALHelpers.DataHelpers;
-using TC.DALHelpers.MGRHelper;
-using TC.ExceptionHelpers.TCExceptions;
+using static TC.DAL.Utils.OGWPermission;
+using static TC.DALHelpers.MGRHelper;
 
 using Kendo.Mvc.Extensions;
 using Kendo.Mvc.UI;
@@ -26,16 +18,12 @@ using BrileDor.BL;
 using BrileDor.BL.Extensions;
 using BrileDor.Helpers;
 using BrileDor.Models;
-using BrileDor.Models.Extensions;
-using BrileDor.Models.Report;
-using BrileDor.Models.ViewModels;
 using BrileDor.Cache;
 
 using Newtonsoft.Json.Linq;
 
 using Newtonsoft.Json;
 using System.Web.Configuration;
-using TC.Common.Email.DTO;
 
 namespace BrileDor.Controllers
 {
@@ -51,7 +39,7 @@ namespace BrileDor.Controllers
             bool allocateAllChecked, bool allocateSelectedChecked)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType ct = CallType.AJAXGet;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission, ct));
@@ -264,7 +252,7 @@ namespace BrileDor.Controllers
             bool allocateAllChecked, bool allocateSelectedChecked)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType ct = CallType.AJAXGet;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission, ct));
@@ -580,7 +568,7 @@ namespace BrileDor.Controllers
         public ActionResult MarkbookMaint_SaveReOrder_AjaxPost([DataSourceRequest]DataSourceRequest request, int selectedGroupID, int courseID, string selectedIDs)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType ct = CallType.AJAXPost;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission, ct));
@@ -706,7 +694,7 @@ namespace BrileDor.Controllers
         public ActionResult MarkbookMaint_DataRolloverCopy_AjaxPost([DataSourceRequest]DataSourceRequest request, string copyFromYear, string copyToYear)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType ct = CallType.AJAXPost;
             // Rollover and option changes require the administrator permission. The import, copy
             // and reorder actions use the staff permission.
@@ -778,7 +766,7 @@ namespace BrileDor.Controllers
         public ActionResult MarkbookMaint_SaveOption_AjaxPost([DataSourceRequest]DataSourceRequest request, int groupID, int questionAnswerID, int optionSelected1ID, int optionSelected2ID)
         {
             string procName = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
             CallType ct = CallType.AJAXPost;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _AdminPermission))
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _AdminPermission, ct));

@@ -2,7 +2,6 @@ using System.Web;
 using System.Web.Mvc;
 using BrileDor.Cache;
 using BrileDor.Helpers;
-using BrileDor.Services.Enums;
 
 namespace BrileDor.Controllers
 {

@@ -6,14 +6,13 @@ using System.Web;
 using System.Web.Mvc;
 using Kendo.Mvc.UI;
 using Kendo.Mvc.Extensions;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using BrileDor.Helpers;
 using BrileDor.Models;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using BrileDor.Cache;
-using BrileDor.Annotations;
 
 namespace BrileDor.Controllers
 {

@@ -13,7 +13,6 @@ using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Extensions;
 using TC.DAL.Utils;
-using TCLCommon;
 
 namespace BrileDor.Controllers
 {
@@ -672,7 +671,7 @@ namespace BrileDor.Controllers
                 baseViewModel.IsSuccess = false;
                 baseViewModel.ErrorMsg = baseViewModel.FriendlyMsg = "Please enter the DueDays";
             }
-            else if (!dueDays.IsNumeric())
+            else if (!dueDays.IsStringNumeric())
             {
                 baseViewModel.IsSuccess = false;
                 baseViewModel.ErrorMsg = baseViewModel.FriendlyMsg = "DueDays must be a Number";
@@ -691,7 +690,7 @@ namespace BrileDor.Controllers
                 }
                 else if (mode.ToUpper() == "COURSE")
                 {
-                    if (modeID.IsNumeric())
+                    if (modeID.IsStringNumeric())
                     {
                         int courseId = Convert.ToInt32(modeID);
                         var course = courseMgr.LoadCourseForID(academicYear, courseId);

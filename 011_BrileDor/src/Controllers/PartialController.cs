@@ -4,16 +4,11 @@ using System.Diagnostics;
 using System.Web;
 using System.Web.Mvc;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.DataMGT.Utils;
 using TC.DAL.Utils;
-using BrileDor.BL.AppService;
 using BrileDor.BL.Extensions;
-using BrileDor.BL.Controllers;
-using BrileDor.BL.Managers;
 using BrileDor.Cache;
 using BrileDor.Helpers;
 using BrileDor.Models;
-using BrileDor.Exception;
 
 namespace BrileDor.Controllers
 {
@@ -30,7 +25,7 @@ namespace BrileDor.Controllers
         public PartialViewResult StudentsSkillsCoursePeriod()
         {
             string swId = this.PathGet(_ClassName);
-            HttpContext ctx = SessionHelper.PerformInitFunctions(HttpContext.Current, swId, true, "", "");
+            HttpContext ctx = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, swId, true, "", "");
 
             // Add/Remove appropriate SkillsPeriods elements in Session:
             string reportingYear = SystemCache.GetSelectedYear();

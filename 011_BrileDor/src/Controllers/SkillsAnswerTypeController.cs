@@ -10,11 +10,11 @@ using Kendo.Mvc.Extensions;
 using BrileDor.BL.Extensions;
 using BrileDor.Helpers;
 using BrileDor.Models;
-using ProfilerProxy;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Utils;
-using TC.DAL.Utils.OGWPermission;
-using TC.DALHelpers.MGRHelper;
+using static TC.DAL.Utils.OGWPermission;
+using static TC.DALHelpers.MGRHelper;
+using TC.DALHelpers;
 using TC.DAL.DataMGT;
 using Permission = TC.DAL.Utils.OGWPermission.Permission;
 using HttpContext = System.Web.HttpContext;
@@ -201,7 +201,7 @@ namespace BrileDor.Controllers
             {
                 var procName = ControllerExtensions.PathGet(this, _ClassName);
 
-                var currentHttpContext = HttpContext.Current;
+                var currentHttpContext = System.Web.HttpContext.Current;
                 var sessionParams = SessionHelper.GetSessionParams(currentHttpContext, MGRHelper.TimeoutTypes.Short);
 
                 var _skillsAnswerTypeMgr = new SkillsAnswerTypeMgr(sessionParams);
@@ -283,7 +283,7 @@ namespace BrileDor.Controllers
         public ActionResult SkillsAnswerType_Delete(int id)
         {
             BaseViewModel model = new BaseViewModel();
-            var currentHttpContext = HttpContext.Current;
+            var currentHttpContext = System.Web.HttpContext.Current;
             var procName = ControllerExtensions.PathGet(this, _ClassName);
             // Stays 0 when an exception is thrown, so every failure path ends in the not-deleted
             // branch.

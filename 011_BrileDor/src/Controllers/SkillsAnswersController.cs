@@ -42,7 +42,7 @@ namespace BrileDor.Controllers
 
             // Session init runs before the permission check, because the check reads the context
             // that it returns.
-            HttpContext Context = SessionHelper.PerformInitFunctions(HttpContext.Current, ThisMethodName, true);
+            HttpContext Context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ThisMethodName, true);
 
             SkillsAnswerMgr skillsAnswerManager = new SkillsAnswerMgr(SessionHelper.GetSessionParams(Context));
 
@@ -108,7 +108,7 @@ namespace BrileDor.Controllers
         {
             String ThisMethodName = this.PathGet(_ClassName);
 
-            HttpContext Context = SessionHelper.PerformInitFunctions(HttpContext.Current, ThisMethodName, true);
+            HttpContext Context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ThisMethodName, true);
 
             //Check Security
             if (!SecurityHelper.CheckUserAndPermission(Context, this, ThisMethodName, TC.DAL.Utils.OGWPermission.Permission.U))
@@ -218,7 +218,7 @@ namespace BrileDor.Controllers
         {
             String ThisMethodName = this.PathGet(_ClassName);
 
-            HttpContext Context = SessionHelper.PerformInitFunctions(HttpContext.Current, ThisMethodName, true);
+            HttpContext Context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ThisMethodName, true);
 
             //Check Security
             if (!SecurityHelper.CheckUserAndPermission(Context, this, ThisMethodName, TC.DAL.Utils.OGWPermission.Permission.U))
@@ -329,7 +329,7 @@ namespace BrileDor.Controllers
 
             String ThisMethodName = this.PathGet(_ClassName);
 
-            HttpContext Context = SessionHelper.PerformInitFunctions(HttpContext.Current, ThisMethodName, true);
+            HttpContext Context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ThisMethodName, true);
 
             bool deleted = false;
 

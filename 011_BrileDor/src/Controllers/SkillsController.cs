@@ -4,22 +4,16 @@ using System.Linq;
 using System.Web.Mvc;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.DataMGT.DTO.User;
-using TC.DAL.DataMGT.DTO.New;
-using TC.DAL.DataMGT.Interfaces;
 using BrileDor.Models;
 using System.Web;
 using Kendo.Mvc.UI;
 using Kendo.Mvc.Extensions;
-using TC.DAL.DataMGT.DTO.Filters;
 using TC.DAL.Exceptions;
-using BrileDor.Models.Filters;
 using TC.DAL.Utils;
 using TC.DAL;
 using TC.DAL.Extensions;
 using TC.DALHelpers;
 using BrileDor.BL.Extensions;
-using BrileDor.Exceptions;
 using System.Diagnostics;
 
 namespace BrileDor.Controllers

@@ -12,7 +12,7 @@ using TC.DAL.DTO;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Utils;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DALHelpers;
 using static TC.DAL.DataMGT.AuditTrailMGR;
 using static TC.DALHelpers.MGRHelper;
@@ -45,7 +45,7 @@ namespace BrileDor.Controllers
             string className = this.PathGet(_ClassName);
 
             HttpContext context = SessionHelper.PerformInitFunctions(
-                HttpContext.Current, className, true);
+                System.Web.HttpContext.Current, className, true);
 
             SkillsCourseQuestionMaintMgr mgr = new SkillsCourseQuestionMaintMgr(
                 SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.READ));
@@ -111,7 +111,7 @@ namespace BrileDor.Controllers
             string className = this.PathGet(_ClassName);
 
             HttpContext context = SessionHelper.PerformInitFunctions(
-                HttpContext.Current, className, true);
+                System.Web.HttpContext.Current, className, true);
 
             SkillsCourseQuestionMaintMgr mgr = new SkillsCourseQuestionMaintMgr(
                 SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.READ));
@@ -181,7 +181,7 @@ namespace BrileDor.Controllers
             string className = this.PathGet(_ClassName);
 
             HttpContext context = SessionHelper.PerformInitFunctions
-                (HttpContext.Current, className, log: true);
+                (System.Web.HttpContext.Current, className);
 
             //check page access permission
             if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))
@@ -279,7 +279,7 @@ namespace BrileDor.Controllers
             string className = this.PathGet(_ClassName);
 
             HttpContext context = SessionHelper.PerformInitFunctions
-                (HttpContext.Current, className, log: true);
+                (System.Web.HttpContext.Current, className);
 
             //check page access permission
             if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))
@@ -375,7 +375,7 @@ namespace BrileDor.Controllers
         {
             string className = this.PathGet(_ClassName);
             HttpContext context = SessionHelper.PerformInitFunctions(
-                HttpContext.Current, className, true);
+                System.Web.HttpContext.Current, className, true);
             if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this,
                    Permission.READ, CallType.READ));
@@ -429,7 +429,7 @@ namespace BrileDor.Controllers
             {
                 string className = this.PathGet(_ClassName);
                 HttpContext context = SessionHelper.PerformInitFunctions
-                    (HttpContext.Current, className, log: true);
+                    (System.Web.HttpContext.Current, className);
 
                 //check page access permission
                 if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))
@@ -468,7 +468,7 @@ namespace BrileDor.Controllers
             string className = this.PathGet(_ClassName);
 
             HttpContext context = SessionHelper.PerformInitFunctions(
-                HttpContext.Current, className, true);
+                System.Web.HttpContext.Current, className, true);
 
             SkillsCourseQuestionMaintMgr mgr = new SkillsCourseQuestionMaintMgr(
                 SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.READ));
@@ -525,7 +525,7 @@ namespace BrileDor.Controllers
         {
             string className = this.PathGet(_ClassName);
 
-            HttpContext context = SessionHelper.PerformInitFunctions(HttpContext.Current, className, true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, className, true);
 
             //check page access permission
             if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))

@@ -1,6 +1,5 @@
 using BrileDor.BL.Extensions;
 using BrileDor.Cache;
-using BrileDor.Helpers.BL;
 using BrileDor.Models;
 using System;
 using System.Collections.Generic;
@@ -12,7 +11,6 @@ using Kendo.Mvc.UI;
 using Kendo.Mvc.Extensions;
 using BrileDor.Helpers;
 using TC.DAL.DataMGT.DTO;
-using BrileDor.Helpers.Audit;
 using static TC.DAL.Utils.StringUtils;
 using System.Diagnostics;
 using TC.DAL.DataMGT;

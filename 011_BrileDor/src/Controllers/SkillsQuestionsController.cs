@@ -13,7 +13,7 @@ using System.Web.Mvc;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Utils;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using static TC.DAL.DataMGT.AuditTrailMGR;
 using static TC.DALHelpers.MGRHelper;
 

@@ -3,7 +3,6 @@ using Kendo.Mvc.Extensions;
 using Kendo.Mvc.UI;
 using BrileDor.BL;
 using BrileDor.BL.Extensions;
-using BrileDor.BL.MappersOut;
 using BrileDor.Helpers;
 using BrileDor.Models;
 using System;
@@ -15,10 +14,9 @@ using System.Web.Configuration;
 using System.Web.Mvc;
 using TC.DAL.DataMGT;
 using TC.DAL.Utils;
-using TC.DAL.Utils.OGWPermission;
+using static TC.DAL.Utils.OGWPermission;
 using TC.DAL.DataMGT.DTO;
 using TC.DALHelpers;
-using TC.DAL.DB;
 using BrileDor.Cache;
 using System.Security.Principal;
 
@@ -289,7 +287,7 @@ namespace BrileDor.Controllers
         {
             // Set up what we need to use and log.
             String ThisControllerName = this.PathGet(_ClassName);
-            HttpContext AppContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ThisControllerName, ValidateSession: true);
+            HttpContext AppContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ThisControllerName);
 
             BaseViewModel ErrorHandler = new BaseViewModel();
             Object Dont = AppContext.Session["SELECTED_STAFFGROUPS_TYPE"];
@@ -305,8 +303,8 @@ namespace BrileDor.Controllers
             // this may differ depending on their role (E.G. Admin, StaffMember, Student)
             // and Filter (QualWise Staff, OneGrade Staff etc).
             UserDetsDTO LogonDTO = SecurityHelper.GetUserLoginDetails(AppContext);
-            int StaffID = LogonDTO.StaffID;
-            int IsAdmin = LogonDTO.IsAdmin;
+            var StaffID = LogonDTO.StaffID;
+            var IsAdmin = LogonDTO.IsAdmin;
 
             // Who are we? What year is it? 
             String AcademicYear = SystemCache.GetSelectedYear();

@@ -92,7 +92,7 @@ namespace BrileDor.Controllers
         public async Task<ActionResult> SendEmail_AjaxPost(string emailAddress, string subject, string bodyText)
         {
             string fqProcName = this.PathPost(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fqProcName, bIsAjax: true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fqProcName, ajaxCall: true);
             BaseViewModel permissionResult = CheckAjaxPermissions(context, fqProcName);
             if (permissionResult != null)
             {
@@ -152,7 +152,7 @@ namespace BrileDor.Controllers
         public async Task<ActionResult> SendSms_AjaxPost(string toMsisdn, string messageText)
         {
             string fqProcName = this.PathPost(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fqProcName, bIsAjax: true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fqProcName, ajaxCall: true);
             BaseViewModel permissionResult = CheckAjaxPermissions(context, fqProcName);
             if (permissionResult != null)
             {
@@ -227,7 +227,7 @@ namespace BrileDor.Controllers
         private ActionResult EmailGridRead(DataSourceRequest request, bool queue)
         {
             string fqProcName = this.PathPost(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fqProcName, bIsAjax: true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fqProcName, ajaxCall: true);
             ActionResult permissionResult = CheckGridPermissions(context, fqProcName);
             if (permissionResult != null)
             {
@@ -254,7 +254,7 @@ namespace BrileDor.Controllers
         private ActionResult SmsGridRead(DataSourceRequest request, bool queue)
         {
             string fqProcName = this.PathPost(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fqProcName, bIsAjax: true);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fqProcName, ajaxCall: true);
             ActionResult permissionResult = CheckGridPermissions(context, fqProcName);
             if (permissionResult != null)
             {

@@ -5,7 +5,6 @@ using System.Web;
 using System.Web.Caching;
 using Microsoft.Win32;
 using BrileDor.BL;
-using TC.DALHelpers.DALHelper;
 using TC.DAL;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;

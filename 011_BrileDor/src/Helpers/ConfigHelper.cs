@@ -8,7 +8,7 @@ using TC.DAL.DataMGT;
 using TC.DAL.Exceptions;
 using TC.DAL.Utils;
 using TC.DALHelpers;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 
 namespace BrileDor.Helpers
 {

@@ -7,7 +7,7 @@ using BrileDor.Models;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Extensions;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 
 namespace BrileDor.Helpers
 {

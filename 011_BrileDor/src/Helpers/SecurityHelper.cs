@@ -27,7 +27,7 @@ namespace BrileDor.Helpers
         /// <param name="callingRoutine"></param>
         /// <param name="requiredPermission"></param>
         /// <returns></returns>
-        public static bool CheckUserAndPermission(HttpContext context, Controller ctrl, string callingRoutine, OGWPermission.Permission requiredPermission  )
+        public static bool CheckUserAndPermission(HttpContext context, Controller ctrl, string callingRoutine, OGWPermission.Permission requiredPermission = OGWPermission.Permission.NONE)
         {
             bool res = false;
 
@@ -128,13 +128,13 @@ namespace BrileDor.Helpers
         /// The return depends on the call type: a JavaScript redirect statement, the plain message
         /// for Ajax, or the bare URL otherwise.
         /// </summary>
-        public static string LicenceRedirectURL(Controller controller, OGWPermission.Products productCode, OGWPermission.CallType callType)
+        public static string LicenceRedirectURL(Controller controller, OGWPermission.Products productCode, OGWPermission.CallType callType = OGWPermission.CallType.NotSet)
         {
             string scriptText;
 
             string unauthLogonError = string.Format("You do not have the required Licence ({0})", productCode);
-            // The message travels as the errtext query value, which Url.Action encodes.
-            var actionUrl = controller.Url.Action("Unauthorised", "Error", new { errtext = unauthLogonError });
+            // The message travels as the msg query value, which Url.Action encodes.
+            var actionUrl = controller.Url.Action("Unauthorised", "Error", new { msg = unauthLogonError });
             if (callType == OGWPermission.CallType.FromJavaScript)
                 scriptText = "window.location = '" + actionUrl + "'";
             else if (callType == OGWPermission.CallType.FromAjax)
@@ -145,10 +145,10 @@ namespace BrileDor.Helpers
             return scriptText;
         }
 
-        public static string PermissionRedirectURL(Controller controller, OGWPermission.Permission requiredPermission, OGWPermission.CallType callType)
+        public static string PermissionRedirectURL(Controller controller, OGWPermission.Permission requiredPermission = OGWPermission.Permission.NONE, OGWPermission.CallType callType = OGWPermission.CallType.FromJavaScript)
         {
             string unauthLogonError = string.Format("You do not have the required Permission ({0})", requiredPermission);
-            var actionUrl = controller.Url.Action("Unauthorised", "Error", new { errtext = unauthLogonError });
+            var actionUrl = controller.Url.Action("Unauthorised", "Error", new { msg = unauthLogonError });
 
             string scriptText;
 
@@ -168,7 +168,7 @@ namespace BrileDor.Helpers
         public static string AdminOrGroupPermissionRedirectURL(Controller controller, OGWPermission.CallType callType)
         {
             string unauthLogonError = "You must be an Administrator or Allocated to the Group in order to modify details";
-            var actionUrl = controller.Url.Action("Unauthorised", "Error", new { errtext = unauthLogonError });
+            var actionUrl = controller.Url.Action("Unauthorised", "Error", new { msg = unauthLogonError });
 
             string scriptText;
 
@@ -580,7 +580,7 @@ namespace BrileDor.Helpers
                     "Not Licenced for " + productCodeStr );
 
                 string unauthLogonError = string.Format("You do not have the required Licence ({0})", productCode);
-                var actionUrl = ctrler.Url.Action("Unauthorised", "Error", new { errtext = unauthLogonError });
+                var actionUrl = ctrler.Url.Action("Unauthorised", "Error", new { msg = unauthLogonError });
 
                 // An empty result means licensed; otherwise the caller gets a JavaScript redirect
                 // statement.

@@ -4,11 +4,11 @@ using System.Linq;
 using System.Web;
 using System.Web.Caching;
 using BrileDor.BL.Extensions;
-using TC.DALHelpers.DALHelper;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.DataMGT;
 using TC.DAL.Utils;
+using TC.DAL.Extensions;
 
 namespace BrileDor.Helpers
 {
@@ -399,7 +399,7 @@ namespace BrileDor.Helpers
 
                     if (modeID != null)
                     {
-                        if (StringExtensions.IsNumeric(modeID.ToString()))
+                        if (StringExtensions.IsStringNumeric(modeID.ToString()))
                         {
                             retval = Convert.ToInt32(modeID);
                         }
@@ -428,7 +428,7 @@ namespace BrileDor.Helpers
 
                 if (modeUpper == "COURSE")
                 {
-                    if (StringExtensions.IsNumeric(modeID.ToString()))
+                    if (StringExtensions.IsStringNumeric(modeID.ToString()))
                     {
                         retval = Convert.ToInt32(modeID);
                     }
@@ -521,7 +521,7 @@ namespace BrileDor.Helpers
         /// </summary>
         public static SessionParams GetSessionParams(
             HttpContext context, 
-            TimeoutTypes timeoutType
+            TimeoutTypes timeoutType = TimeoutTypes.DataLoad
         )
         {
             SessionParams retval = new SessionParams();

@@ -6,7 +6,7 @@ using TC.DAL;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Exceptions;
-using TC.DALHelpers.MGRHelper;
+using static TC.DALHelpers.MGRHelper;
 using BrileDor.Helpers;
 
 namespace BrileDor.Helpers

@@ -2,8 +2,6 @@ using System.Collections.Generic;
 using System.ComponentModel.DataAnnotations;
 using System.Web;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.Entities;
-using TC.DAL.Utilities;
 
 
 namespace BrileDor.Models

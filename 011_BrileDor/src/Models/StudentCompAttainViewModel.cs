@@ -1,7 +1,5 @@
 using System.ComponentModel.DataAnnotations;
 using System.Web;
-using BrileDor.Utilities;
-using TC.DAL.Utilities;
 
 namespace BrileDor.Models
 {

@@ -1,7 +1,6 @@
 using BrileDor.Models;
 using System.Web;
 using BrileDor.Helpers;
-using BrileDor.Models.Shared;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Exceptions;

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Web;
-using CommonLibNet;
 using BrileDor.Helpers;
 using BrileDor.Models;
 using TC.DAL.DataMGT;

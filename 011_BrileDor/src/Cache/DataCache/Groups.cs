@@ -3,7 +3,6 @@ using System.Web;
 using BrileDor.Helpers;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using static CommonLibNet.AppClasses;
 
 namespace BrileDor.Cache.DataCache
 {

@@ -3,7 +3,6 @@ using System.Web;
 using BrileDor.Helpers;
 using BrileDor.Models;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.DataMGT.Setting;
 using TC.DAL.Utils;
 
 namespace BrileDor.Cache.DataCache

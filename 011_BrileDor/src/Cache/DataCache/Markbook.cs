@@ -5,10 +5,8 @@ using System.Collections.Generic;
 using System.Web;
 using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
-using TC.DAL.DataMGT.Setting;
 using TC.DAL.Utils;
 using static TC.DALHelpers.MGRHelper;
-using static TC.DALHelpers.SearchHelper;
 
 namespace BrileDor.Cache.DataCache
 {

@@ -1,0 +1,130 @@
+using System;
+using System.Collections.Specialized;
+using System.Configuration;
+using System.IO;
+using System.Reflection;
+using System.Web;
+using System.Web.Mvc;
+using System.Web.SessionState;
+using BrileDor.Controllers;
+using BrileDor.Helpers;
+using IxdeRex;
+using Microsoft.Owin.Host.SystemWeb;
+using TC.DAL.DataMGT.DTO;
+using TC.DAL.Utils;
+using Xunit;
+
+namespace BrileDor.Tests
+{
+    [Collection("HttpContext")]
+    public class BrileDorTests
+    {
+        static BrileDorTests()
+        {
+            // What the web server sets for an application, so that System.Web's configuration works in the test run.
+            AppDomain.CurrentDomain.SetData(".appPath", AppDomain.CurrentDomain.BaseDirectory);
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+        }
+
+        static void Setting(string key, string value)
+        {
+            NameValueCollection s = ConfigurationManager.AppSettings;
+            typeof(NameObjectCollectionBase).GetProperty("IsReadOnly", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(s, false);
+            s[key] = value;
+        }
+
+        /// <summary>A request with a session, as the web server gives the helpers.</summary>
+        static HttpContext NewRequest()
+        {
+            var context = new HttpContext(new HttpRequest("", "http://localhost/", ""), new HttpResponse(new StringWriter()));
+            SessionStateUtility.AddHttpSessionStateToContext(context, new HttpSessionStateContainer("s1", new SessionStateItemCollection(),
+                new HttpStaticObjectsCollection(), 20, true, HttpCookieMode.UseCookies, SessionStateMode.InProc, false));
+            return HttpContext.Current = context;
+        }
+
+        [Theory]
+        [InlineData("DEMO", SystemFlagsHelper.SystemAuthType.DemoMode, false)]
+        [InlineData("", SystemFlagsHelper.SystemAuthType.WindowsAuth, false)]
+        [InlineData("Forms", SystemFlagsHelper.SystemAuthType.FormsAuth, false)]
+        [InlineData("oauth", SystemFlagsHelper.SystemAuthType.OAuth, true)]
+        public void SignInModeFollowsOgpAuthMode(string mode, SystemFlagsHelper.SystemAuthType expected, bool entra)
+        {
+            Setting("OGP_AUTH_MODE", mode);
+            Assert.Equal(expected, SystemFlagsHelper.GetSystemAuthSetting());
+            Assert.Equal(entra, ConfigHelper.IsOAuth());
+        }
+
+        [Fact]
+        public void UnknownSignInModeIsRefused()
+        {
+            Setting("OGP_AUTH_MODE", "KERBEROS");
+            Assert.Throws<Exception>(() => SystemFlagsHelper.GetSystemAuthSetting());
+        }
+
+        [Theory]
+        [InlineData("staff", "")]
+        [InlineData("", "secret")]
+        public void FormsSignInRefusesAnEmptyField(string username, string password)
+        {
+            Setting("OGP_CONNECTION_STRING", "Data Source={SERVER};Initial Catalog={DATABASE}");
+            NewRequest();
+            var result = (ViewResult)new LoginController().Index(username, password, "");
+            Assert.Equal("You must enter a Username and Password", result.ViewBag.Message);
+        }
+
+        [Fact]
+        public void EntraStartupRegistersNothingUnlessOAuth()
+        {
+            Setting("OGP_AUTH_MODE", "FORMS");
+            var app = new AppBuilder();
+            new EntraStartup().Configuration(app);
+            Assert.Empty(app.Middleware);
+        }
+
+        [Fact]
+        public void EntraStartupRefusesAMissingTenant()
+        {
+            Setting("OGP_AUTH_MODE", "OAUTH");
+            Setting("OGP_OAUTH_TENANTID", "");
+            Setting("OGP_OAUTH_APPID", "app");
+            var app = new AppBuilder();
+            Assert.Throws<InvalidOperationException>(() => new EntraStartup().Configuration(app));
+            Assert.Empty(app.Middleware);
+        }
+
+        [Fact]
+        public void ErrorListKeepsOneLineMessagesUpToItsCap()
+        {
+            NewRequest();
+            Assert.Empty(SessionHelper.GetSessionErrors());
+            SessionHelper.AddToErrorList("");
+            SessionHelper.AddToErrorList(ErrorHelper.FormatErrorString(new Exception("bad\r\n\tthing")));
+            Assert.Equal(" Error start: Message:badthing", Assert.Single(SessionHelper.GetSessionErrors()));
+            for (int i = 0; i < 150; i++) SessionHelper.AddToErrorList("e" + i);
+            Assert.Equal(101, SessionHelper.GetSessionErrors().Count);
+        }
+
+        [Theory]
+        [InlineData(true, true, false, OGWPermission.Permission.Staff, true)]
+        [InlineData(true, true, false, OGWPermission.Permission.Admin, false)]
+        [InlineData(true, false, true, OGWPermission.Permission.Staff, false)]
+        [InlineData(false, true, true, OGWPermission.Permission.Staff, false)]
+        [InlineData(true, true, true, OGWPermission.Permission.INTERNAL, false)]
+        public void PermissionNeedsLicensedSignInAndTheRightUserType(bool licensed, bool staff, bool admin, OGWPermission.Permission needed, bool allowed)
+        {
+            var context = NewRequest();
+            SecurityHelper.SetUserLoginDetails(context, new UserDetsDTO { IsLoggedInOk = true, WebPlusLicenceKeyOk = licensed, IsStaff = staff, IsAdmin = admin });
+            Assert.Equal(allowed, SecurityHelper.CheckUserAndPermission(context, null, "test", needed));
+        }
+
+        [Fact]
+        public void ProductIsLicensedOnlyByItsOwnFlag()
+        {
+            var context = NewRequest();
+            SecurityHelper.SetUserLoginDetails(context, new UserDetsDTO { VALicenceKeyOk = true });
+            Assert.True(SecurityHelper.CheckLicenceProductOk(context, null, "test", OGWPermission.Products.VA));
+            Assert.False(SecurityHelper.CheckLicenceProductOk(context, null, "test", OGWPermission.Products.EM));
+            Assert.False(SecurityHelper.CheckLicenceProductOk(context, null, "test", OGWPermission.Products.ILP));
+        }
+    }
+}
