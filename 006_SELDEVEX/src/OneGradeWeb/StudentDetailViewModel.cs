@@ -352,7 +352,7 @@ namespace OneGradeWeb
 
             List<QueryParameter> parameters = new List<QueryParameter>();
 
-            grid.MethodLoad = "GridValueAddedEnrolment";
+            grid.MethodLoad = "GridValueAddedEnrolmentCore";
             // Inner joins drop any enrolment that lacks a matching course, learning aim or
             // completion row.
             grid.SQLQueryLoad = "SELECT E.ID, E.TeachingGroupCode, E.CourseID, C.CourseCode, E.LearningAimRef, E.TeachingGroupCode AS TeachingGroupTitle, C.Title AS CourseTitle, LA.LearningAimRefTitle AS LearningAimTitle, CO.Description AS CompletionDescription, E.NotionalNVQLevel, E.StartDate, E.PlannedEndDate, E.ActualEndDate, E.EnrolmentGrade " +

@@ -151,7 +151,7 @@ namespace SELDEVEX
             pprs.DataListName = "PageMenuView";
             pprs.PrimaryKeyColumn = "DashboardID";
             pprs.MethodController = "Reporting";
-            pprs.MethodLoad = "Test";
+            pprs.MethodLoad = "DashboardRecordSelector";
             pprs.GenerateGrid<PageMenuView>();
 
             CacheUserPermission cup = new CacheUserPermission();

@@ -39,7 +39,7 @@ namespace SELDEVEX
         public static DropDownList LoadDDLDashboardType()
         {
             DropDownList ddl = new DropDownList();
-            ddl.LoadController = "Manage";
+            ddl.LoadController = "Reporting";
             ddl.LoadAction = "LoadDDLDashboardType";
             ddl.DataValueField = "DashboardSectionEditTabDetail_DashboardSectionView_DashboardSectionTypeID";
             ddl.DataTextField = "DashboardSectionEditTabDetail_DashboardSectionView_DashboardSectionTypeName";

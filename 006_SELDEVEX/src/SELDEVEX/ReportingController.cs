@@ -136,6 +136,12 @@ namespace SELDEVEX
 
        
         [PermissionDashboard(Permission.PermissionType.Open)]
+        public Grid DashboardRecordSelector()
+        {
+            return SELDEVEX.Dashboard.DashboardRecordSelector();
+        }
+
+        [PermissionDashboard(Permission.PermissionType.Open)]
         public Grid GridDashboardSectionLoad()
         {
             return SELDEVEX.DashboardSectionGrid.GridDashboardSectionReload();

@@ -42,9 +42,14 @@ namespace PlanningLive.Controllers
             return RedirectToAction("Login");
         }
 
-        public ActionResult Office365LoginConfirmed()
+        /// <summary>
+        /// Office 365 sends the user back here (Office365.RedirectURL) with the code that is
+        /// exchanged for the access and refresh tokens.
+        /// </summary>
+        public ActionResult Office365LoginConfirmed(string code)
         {
-            return RedirectToAction("AdminTools", "Home");
+            Office365.GenerateAccessToken(code);
+            return Redirect("~/");
         }
         #endregion
 

@@ -1,0 +1,100 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Web;
+using SELDEVEX;
+using Xunit;
+
+public class SELDEVEXTests
+{
+    // No key is made: a key too short to hold the checksum, and 14 characters whose checksum does not add up.
+    [Theory]
+    [InlineData("HMT")]
+    [InlineData("HMTHMTHMTHMTHM")]
+    public void LicenceKeyIsRefused(string key)
+    {
+        var licence = new LicenceKeyQuavaRo { Product = "WM", OrganisationCode = "ABCDEF", LicenceKey = key };
+        Assert.Equal(LicenceKey.LicenceValidity.Invalid, licence.VerifyLicenceKey());
+    }
+
+    [Theory]
+    [InlineData(0, true)]
+    [InlineData(-5, false)]
+    public void TimeTokenIsAcceptedOnlyWhenFresh(int minutes, bool valid)
+    {
+        string token = EncryptionQuavaRo.Encrypt(DateTime.Now.AddMinutes(minutes).ToString());
+        Assert.Equal(valid, EncryptionQuavaRo.DecryptCurrentTimeIsValid(token));
+    }
+
+    [Fact]
+    public void AddParameterJoinsParametersAndKeepsTheAcademicYear()
+    {
+        HttpContext.Current = new HttpContext(new HttpRequest("", "http://localhost/Home?AcademicYearCode=2324", "AcademicYearCode=2324"), new HttpResponse(new StringWriter()));
+        string url = URLHelper.AddParameter("Account/ManageUserDetail", new URLParameter { ParameterName = "RecordID", ParameterValue = "7" }, new URLParameter { ParameterName = "Tab", ParameterValue = "2" });
+        Assert.Equal("Account/ManageUserDetail?RecordID=7&Tab=2&AcademicYearCode=2324", url);
+    }
+
+    public class Row : baseView
+    {
+        public string Name { get; set; }
+        public int? Points { get; set; }
+    }
+
+    private static Grid PostedGrid(string filter, out Grid gridOld)
+    {
+        var rows = Enumerable.Range(1, 30).Select(i => (baseView)new Row { Name = (i % 2 == 0 ? "Maths " : "English ") + i, Points = i }).ToList();
+        var grid = new Grid { HasFilter = true, HasPager = true, GridColumns = new List<GridColumn> { new GridColumn { ColumnID = "Name", ColumnName = "Name" } }, DataListAll = rows, DataListFilter = rows };
+        gridOld = new Grid { GridFilters = new List<GridFilter> { new GridFilter { ColumnID = filter.StartsWith(">") ? "Points" : "Name", Filter = filter } }, GridSort = new GridSort(), PagerCurrentPage = 2, PagerRowsPerPage = 10 };
+        return grid;
+    }
+
+    [Theory]
+    [InlineData("*maths*", 15)]
+    [InlineData("eng*", 15)]
+    [InlineData("not *maths*", 15)]
+    [InlineData("*maths 2* or *english 1*", 12)]
+    [InlineData(">=25", 6)]
+    [InlineData("english* AND *9", 3)]
+    public void PostedFilterSelectsRows(string filter, int count)
+    {
+        Grid grid = PostedGrid(filter, out Grid gridOld);
+        grid.ApplyFilters(ref gridOld, grid);
+        Assert.Equal(count, grid.DataListFilter.Count);
+    }
+
+    [Theory]
+    [InlineData("PagerForward", 3)]
+    [InlineData("PagerBackward", 1)]
+    [InlineData("Filter", 1)]
+    public void PostedPagerButtonMovesThePage(string button, int page)
+    {
+        Grid grid = PostedGrid("*", out Grid gridOld);
+        grid = grid.UserInteraction(grid, gridOld, button, new System.Web.Mvc.FormCollection());
+        Assert.Equal(page, grid.PagerCurrentPage);
+        Assert.Equal(10, grid.PagerRowsPerPage);
+    }
+
+    [Fact]
+    public void AgentUpgradeCopiesAndDeletesAroundTheKeptConfig()
+    {
+        string root = Path.Combine(Path.GetTempPath(), "seldevex-" + Guid.NewGuid());
+        string source = Path.Combine(root, "ProcessAgent"), target = Path.Combine(root, "Installed");
+        Directory.CreateDirectory(Path.Combine(source, "Import"));
+        Directory.CreateDirectory(target);
+        File.WriteAllText(Path.Combine(source, "ProcessAgent.exe"), "new");
+        File.WriteAllText(Path.Combine(source, "ProcessAgent.exe.config"), "packaged");
+        File.WriteAllText(Path.Combine(source, "Import", "Staff.txt"), "sql");
+        File.WriteAllText(Path.Combine(target, "ProcessAgent.exe"), "old");
+        File.WriteAllText(Path.Combine(target, "ProcessAgent.exe.config"), "installed");
+
+        FileHelper.DeleteAllFilesFromFolder(target, new[] { Path.Combine(target, "ProcessAgent.exe.config") });
+        Assert.False(File.Exists(Path.Combine(target, "ProcessAgent.exe")));
+        FileHelper.CopyAllFilesAndFolders(source, target, new[] { Path.Combine(source, "ProcessAgent.exe.config") });
+
+        Assert.Equal("new", File.ReadAllText(Path.Combine(target, "ProcessAgent.exe")));
+        Assert.Equal("sql", File.ReadAllText(Path.Combine(target, "Import", "Staff.txt")));
+        Assert.Equal("installed", File.ReadAllText(Path.Combine(target, "ProcessAgent.exe.config")));
+        Directory.Delete(root, true);
+    }
+}
