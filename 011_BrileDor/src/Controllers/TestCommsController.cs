@@ -276,7 +276,7 @@ namespace BrileDor.Controllers
 
         private ActionResult CheckPagePermissions(HttpContext context, string procName)
         {
-            OGWPermission.CallType callType = OGWPermission.CallType.View;
+            OGWPermission.CallType callType = OGWPermission.CallType.Action;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _AdminPermission))
             {
                 return Redirect(SecurityHelper.PermissionRedirectURL(this, _AdminPermission, callType));
