@@ -2,13 +2,16 @@ using System;
 using System.Collections.Specialized;
 using System.Configuration;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Web;
 using System.Web.Mvc;
+using System.Web.Routing;
 using System.Web.SessionState;
 using BrileDor.Controllers;
 using BrileDor.Helpers;
 using IxdeRex;
+using Kendo.Mvc.UI;
 using Microsoft.Owin.Host.SystemWeb;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Utils;
@@ -125,6 +128,24 @@ namespace BrileDor.Tests
             Assert.True(SecurityHelper.CheckLicenceProductOk(context, null, "test", OGWPermission.Products.VA));
             Assert.False(SecurityHelper.CheckLicenceProductOk(context, null, "test", OGWPermission.Products.EM));
             Assert.False(SecurityHelper.CheckLicenceProductOk(context, null, "test", OGWPermission.Products.ILP));
+        }
+
+        [Fact]
+        public void AjaxGridReadLeavesTheLastPageAsItWas()
+        {
+            var context = NewRequest();
+            context.Session["KEEPCACHE_USER_LASTOPERATION_URL"] = "page";
+            var controller = new MarkbookMaintController { Url = new UrlHelper(new RequestContext(new HttpContextWrapper(context), new RouteData())) };
+            controller.MarkbookMaint_GroupElements_AjaxRead(new DataSourceRequest(), 1);
+            Assert.Equal("page", SessionHelper.GetLastUserOperation(context).LastUrl);
+        }
+
+        [Fact]
+        public void PastStudentRedirectCarriesTheParametersOfItsAction()
+        {
+            var result = (RedirectToRouteResult)new GroupsController().PastIndividualStudent("S1");
+            var action = typeof(GroupsController).GetMethod((string)result.RouteValues["action"]);
+            Assert.Equal(action.GetParameters().Select(p => p.Name).Take(4), result.RouteValues.Keys.Except(new[] { "action", "controller" }));
         }
     }
 }

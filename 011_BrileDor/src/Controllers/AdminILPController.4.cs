@@ -565,9 +565,9 @@ namespace BrileDor.Controllers
         [HttpPost]
         public ActionResult ILPMaint_PagePermissions_AjaxUpdate([DataSourceRequest] DataSourceRequest request, [Bind(Prefix = "models")] IEnumerable<ILPPagePermissionViewModel> vmList, int livePageID) {
             string className = this.PathPost(_ClassName);
-            // showOnlyFirstTime is passed on the update path only. The read actions call the same
+            // ajaxCall is passed on the update path only. The read actions call the same
             // init without it.
-            HttpContext currentContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, className);
+            HttpContext currentContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, className, ajaxCall: true);
 
             CallType callType = CallType.Ajax;
 

@@ -37,7 +37,7 @@ namespace BrileDor.Controllers
 
 
             string callerPath = this.PathPost(_ClassName);
-            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath);
+            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath, ajaxCall: true, extraInfo1: "", extraInfo2: "");
             CallType viewNew = CallType.AddNew;
 
             // Each check returns a script redirect rather than JSON, so the grid must treat a
@@ -325,7 +325,7 @@ namespace BrileDor.Controllers
 
 
             string callerPath = this.PathPost(_ClassName);
-            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath);
+            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath, ajaxCall: true, extraInfo1: "", extraInfo2: "");
             CallType viewNew = CallType.AddNew;
 
             if (!SecurityHelper.CheckUserAndPermission(httpContext, this, callerPath, _StaffPermission))
@@ -580,7 +580,7 @@ namespace BrileDor.Controllers
         public ActionResult ILPMaint_LoadFixedPageControls_AjaxRead([DataSourceRequest] DataSourceRequest request, int pageID)
         {
             string callerPath = this.PathGet(_ClassName);
-            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath);
+            var httpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, callerPath, ajaxCall: true, extraInfo1: "", extraInfo2: "");
             CallType viewAll = CallType.AddNew;
 
             if (!SecurityHelper.CheckUserAndPermission(httpContext, this, callerPath, _StaffPermission))

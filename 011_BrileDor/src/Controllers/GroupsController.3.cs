@@ -363,7 +363,7 @@ namespace BrileDor.Controllers
         [HttpGet]
         public ActionResult PastIndividualStudent(string studentRef)
         {
-            return this.RedirectToAction("PastStudents", "groups", new { EngMat = "ENGLISH", mode = "STUDENT", groupID = -1, cargoValue = studentRef });
+            return this.RedirectToAction("EMStudents", "groups", new { engMat = "ENGLISH", mode = "STUDENT", groupID = -1, cargoValue = studentRef });
         }
     }
 }

@@ -1057,7 +1057,7 @@ namespace BrileDor.Controllers
                             SessionHelper.AddMsgToSession(context, _MissingGroupIDMsg);
                             TraceHelper.TraceNonError(context, controllerName, "Error: " + _MissingGroupIDMsg);
 
-                            return RedirectToAction("VAStaffGroups", "Groups");
+                            return RedirectToAction("StaffGroups", "Groups", new { typeOfData = "VA" });
                         }
                     }
                 }

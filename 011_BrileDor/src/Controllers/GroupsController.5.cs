@@ -1070,13 +1070,13 @@ namespace BrileDor.Controllers
                             String.IsNullOrEmpty(groupdto.FriendlyMsg) && 
                             groupdto.ResultCount == 0)
                         {
-                            // Define a message to show on the VAStaffGroup Page [not the other unfriendly ErrorMsg]
+                            // Define a message to show on the StaffGroups Page [not the other unfriendly ErrorMsg]
                             SessionHelper.AddMsgToSession(ctx, _MissingGroupIDMsg);
                             TraceHelper.TraceNonError(ctx, pcn, "Error: " + _MissingGroupIDMsg);
 
                             // This redirect comes before the result section, so this case never
                             // reaches the MissingDataError page.
-                            return RedirectToAction("VAStaffGroups", "Groups");
+                            return RedirectToAction("StaffGroups", "Groups", new { typeOfData = productLessStudentRef });
                         }
                        
                     }

@@ -417,7 +417,7 @@ namespace BrileDor.Controllers
         public JsonResult GroupCourses_AjaxRead(string groupType)
         {
             var thisPath = this.PathGet(GroupsController._ClassName);
-            HttpContext currentHttpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, thisPath);
+            HttpContext currentHttpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, thisPath, ajaxCall: true);
 
             string selectedYear = SystemCache.GetSelectedYear();
 
@@ -460,7 +460,7 @@ namespace BrileDor.Controllers
         public JsonResult GroupCoursesQuestions_AjaxRead(string groupType, int excludeCourseID)
         {
             var thisPath = this.PathGet(GroupsController._ClassName);
-            HttpContext currentHttpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, thisPath);
+            HttpContext currentHttpContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, thisPath, ajaxCall: true);
 
 
             string selectedYear = SystemCache.GetSelectedYear();

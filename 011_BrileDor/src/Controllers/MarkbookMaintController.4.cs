@@ -34,9 +34,9 @@ namespace BrileDor.Controllers
         {
             // common checks
             string procName = this.PathGet(_ClassName);
-            // Grid reads pass suppressMsg true, while the image and type endpoints below pass
+            // Grid reads pass ajaxCall true, while the image and type endpoints below pass
             // false.
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, ajaxCall: true);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -252,7 +252,7 @@ namespace BrileDor.Controllers
         {
             // common checks
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, ajaxCall: true);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -423,7 +423,7 @@ namespace BrileDor.Controllers
         {
             // common checks
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, ajaxCall: true);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -557,7 +557,7 @@ namespace BrileDor.Controllers
 
             // common checks
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, ajaxCall: true);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -690,7 +690,7 @@ namespace BrileDor.Controllers
         {
             // common checks
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, ajaxCall: false);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {
@@ -763,7 +763,7 @@ namespace BrileDor.Controllers
         {
             // common checks
             string procName = this.PathGet(_ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, ajaxCall: false);
             CallType callType = CallType.ajax;
             if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
             {

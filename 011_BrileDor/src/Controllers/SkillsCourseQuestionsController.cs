@@ -181,7 +181,7 @@ namespace BrileDor.Controllers
             string className = this.PathGet(_ClassName);
 
             HttpContext context = SessionHelper.PerformInitFunctions
-                (System.Web.HttpContext.Current, className);
+                (System.Web.HttpContext.Current, className, ajaxCall: true);
 
             //check page access permission
             if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))
@@ -279,7 +279,7 @@ namespace BrileDor.Controllers
             string className = this.PathGet(_ClassName);
 
             HttpContext context = SessionHelper.PerformInitFunctions
-                (System.Web.HttpContext.Current, className);
+                (System.Web.HttpContext.Current, className, ajaxCall: true);
 
             //check page access permission
             if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))
@@ -429,7 +429,7 @@ namespace BrileDor.Controllers
             {
                 string className = this.PathGet(_ClassName);
                 HttpContext context = SessionHelper.PerformInitFunctions
-                    (System.Web.HttpContext.Current, className);
+                    (System.Web.HttpContext.Current, className, ajaxCall: true);
 
                 //check page access permission
                 if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))

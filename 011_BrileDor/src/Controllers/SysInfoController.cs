@@ -287,7 +287,7 @@ namespace BrileDor.Controllers
         {
             // Set up what we need to use and log.
             String ThisControllerName = this.PathGet(_ClassName);
-            HttpContext AppContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ThisControllerName);
+            HttpContext AppContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ThisControllerName, ajaxCall: true);
 
             BaseViewModel ErrorHandler = new BaseViewModel();
             Object Dont = AppContext.Session["SELECTED_STAFFGROUPS_TYPE"];
