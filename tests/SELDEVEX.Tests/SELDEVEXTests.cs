@@ -97,4 +97,13 @@ public class SELDEVEXTests
         Assert.Equal("installed", File.ReadAllText(Path.Combine(target, "ProcessAgent.exe.config")));
         Directory.Delete(root, true);
     }
+
+    [Fact]
+    public void AddedManageAndWallPagesCheckTheirPermission()
+    {
+        string[] pages = { "Email", "EmailCreatorDetail", "ImportDatasourceDetail", "ImportHistoryDetail", "WallPostCategory", "ResourceExplorer", "WallHome" };
+        var actions = typeof(PlanningLive.Controllers.ManageController).GetMethods().Concat(typeof(PlanningLive.Controllers.WallController).GetMethods()).Where(m => pages.Contains(m.Name)).ToList();
+        Assert.Equal(8, actions.Count);
+        Assert.All(actions, m => Assert.True(m.IsDefined(typeof(PermissionAttribute), false), m.Name));
+    }
 }

@@ -1,6 +1,7 @@
 using System;
 using System.Web.Mvc;
 using SELDEVEX;
+using static SELDEVEX.Permission;
 
 namespace PlanningLive.Controllers
 {
@@ -10,9 +11,11 @@ namespace PlanningLive.Controllers
     /// </summary>
     public partial class ManageController
     {
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "Themes")]
         public Grid ThemeDetailRecordSelector() { return ThemeDetailViewModel.ThemeDetailRecordSelector(); }
 
         #region Email
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public ActionResult Email()
         {
             EmailViewModel model = new EmailViewModel();
@@ -20,14 +23,19 @@ namespace PlanningLive.Controllers
             return View(model);
         }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public Grid GridEmailPending() { return EmailViewModel.CreateGridEmail(EmailViewModel.EmailGridType.Pending); }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public Grid GridEmailHistory() { return EmailViewModel.CreateGridEmail(EmailViewModel.EmailGridType.EmailHistory); }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public Grid GridEmailCreatorEmailHistory() { return EmailViewModel.CreateGridEmail(EmailViewModel.EmailGridType.EmailCreatorHistory, int.Parse(URLHelper.GetRequestValue("GridEmailHiddenVariables"))); }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public Grid GridEmailCreator() { return EmailViewModel.CreateGridEmailCreator(); }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public ActionResult EmailCreatorDetail()
         {
             EmailCreatorDetailViewModel model = new EmailCreatorDetailViewModel();
@@ -35,15 +43,18 @@ namespace PlanningLive.Controllers
             return View(model);
         }
 
-        [HttpPost]
+        [HttpPost, Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public PartialViewResult EmailCreatorDetail(MessageCreatorView EmailCreator) { return PartialView("MessageViewer", EmailCreatorDetailViewModel.SaveEmailCreatorDetail(EmailCreator)); }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public Grid GridEmailCreatorQueue() { return EmailCreatorDetailViewModel.CreateGridQueue(); }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public Grid GridEmailCreatorHistory() { return EmailCreatorDetailViewModel.CreateGridHistory(); }
         #endregion
 
         #region Import
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public ActionResult ImportDatasourceDetail()
         {
             ImportDatasourceDetailViewModel model = new ImportDatasourceDetailViewModel();
@@ -51,8 +62,10 @@ namespace PlanningLive.Controllers
             return View(model);
         }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public Grid ImportDatasourceDetailRecordSelector() { return ImportDatasourceDetailViewModel.DetailRecordSelector(); }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public ActionResult ImportHistoryDetail()
         {
             ImportHistoryDetailViewModel model = new ImportHistoryDetailViewModel();
@@ -60,8 +73,10 @@ namespace PlanningLive.Controllers
             return View(model);
         }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public Grid ImportHistoryDetailRecordSelector() { return ImportHistoryDetailViewModel.DetailRecordSelector(); }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public Grid GridImportHistoryError() { return ImportHistoryDetailViewModel.CreateGridImportHistoryError(); }
 
         /// <summary>
@@ -76,6 +91,7 @@ namespace PlanningLive.Controllers
         #endregion
 
         #region Wall post categories and resources
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "Wall")]
         public ActionResult WallPostCategory()
         {
             WallPostCategoryViewModel model = new WallPostCategoryViewModel();
@@ -83,8 +99,10 @@ namespace PlanningLive.Controllers
             return View(model);
         }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "Wall")]
         public Grid GridWallPostCategory() { return WallPostCategoryViewModel.CreateGridWallPostCategory(); }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public ActionResult ResourceExplorer()
         {
             CollegeLive.ResourceExplorerViewModel model = new CollegeLive.ResourceExplorerViewModel();
@@ -92,6 +110,7 @@ namespace PlanningLive.Controllers
             return View(model);
         }
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "System Settings")]
         public Grid GridResourceExplorer() { return CollegeLive.ResourceExplorerViewModel.CreateGridResourceExplorer(); }
         #endregion
     }

@@ -1,6 +1,7 @@
 using System;
 using System.Web.Mvc;
 using SELDEVEX;
+using static SELDEVEX.Permission;
 
 namespace PlanningLive.Controllers
 {
@@ -10,6 +11,7 @@ namespace PlanningLive.Controllers
     [Authorize]
     public class WallController : baseController
     {
+        [Permission(PermissionCategory.Page, PermissionType.Open, "Wall")]
         public ActionResult WallHome()
         {
             WallHomeViewModel model = new WallHomeViewModel();
