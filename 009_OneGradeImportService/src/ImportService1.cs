@@ -44,8 +44,9 @@ namespace OneGradeImportService
                 string cs = ConfigHelper.GetConnectionString();
                 int jobTimeoutSeconds = ConfigHelper.GetConnectionTimeoutSeconds();
                 TraceHelper.TraceMsg(UtilsHelper.GetLongTimeString() + " Poll Started");
-                PollHelper.PerformPollTest(cs, jobTimeoutSeconds);
-                string frequency = new JobMGR(cs, jobTimeoutSeconds).RetrievePollSettings().GetSettingValue(JobMGR.SystemSettings.ImportServicePollFrequency);
+                SystemSettingListDTO settings = new JobMGR(cs, jobTimeoutSeconds).RetrievePollSettings();
+                if (settings.Success) PollHelper.PerformPoll(cs, settings, jobTimeoutSeconds);
+                string frequency = settings.GetSettingValue(JobMGR.SystemSettings.ImportServicePollFrequency);
                 if (UtilsHelper.IsPositiveNumeric(frequency))
                 {
                     pollFrequencyMinutes = Convert.ToInt32(frequency);

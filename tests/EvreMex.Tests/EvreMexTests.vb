@@ -2,6 +2,18 @@ Imports System.IO.Compression
 Imports EvreMex
 
 Public Class EvreMexTests
+    Implements IDisposable
+    Shared ReadOnly XmlPath As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\ZalreRex\OneGrade\DataBaseConnection.xml"
+    ' The machine's own connection file, as it was before each test; put back (or removed) after it.
+    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
+
+    Sub Dispose() Implements IDisposable.Dispose
+        If savedSettings IsNot Nothing Then
+            File.WriteAllBytes(XmlPath, savedSettings)
+        ElseIf File.Exists(XmlPath) Then
+            File.Delete(XmlPath)
+        End If
+    End Sub
 
     <Theory>
     <InlineData("", "Please enter a valid folder location.")>
@@ -61,7 +73,6 @@ Public Class EvreMexTests
             Next
         End Using
         ' 007 (DBConnectionString) reads this file; the installer copies it only when it is absent.
-        Dim xmlPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\ZalreRex\OneGrade\DataBaseConnection.xml"
         File.Delete(xmlPath)
         Dim guiFolder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
         GlobalVariables.DoDatabase = False

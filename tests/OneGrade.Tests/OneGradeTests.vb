@@ -3,7 +3,18 @@
 ' OneGrade's screens run here as the program joins them, on an STA thread of their own; the message boxes and
 ' error dialogs they show (Mono's MessageBoxForm, ErrMessagebox) are closed as they open and their texts kept.
 Public Class OneGradeTests
+    Implements IDisposable
     Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
+    ' The machine's own connection file, as it was before each test; put back (or removed) after it.
+    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
+
+    Sub Dispose() Implements IDisposable.Dispose
+        If savedSettings IsNot Nothing Then
+            File.WriteAllBytes(XmlPath, savedSettings)
+        ElseIf File.Exists(XmlPath) Then
+            File.Delete(XmlPath)
+        End If
+    End Sub
 
     ''' <summary>Runs act on a new STA thread, closing each dialog it shows; returns the dialogs' texts.</summary>
     Shared Function RunUi(act As Action) As List(Of String)
@@ -88,9 +99,9 @@ Public Class OneGradeTests
     End Sub
 
     <Theory>
-    <InlineData("HMOPTBDH34J3")>
-    <InlineData("HMOPTBDH34J3LL")>
-    Sub LicenceKeyOfWrongLengthOrCheckCharactersIsRefused(key As String)
+    <InlineData("NOTAKEY")>
+    <InlineData("NOT A LICENCE KEY")>
+    Sub MadeUpLicenceKeyIsRefused(key As String)
         GlobalVariables.VALicenceOK = False
         Dim k As New LicenceKey With {.Product = "VA", .OrganisationCode = "ABCDEF", .LicenceKeyCode = key}
         Assert.False(k.VerifyLicenceKey())

@@ -17,15 +17,18 @@ namespace OneGradeImportService.Tests
         private static DataTable _jobs;
         private static string _jobResult;
 
-        static PollTests()
+        static PollTests() => Directory.CreateDirectory(ConfigHelper.TraceLocation());
+
+        // Patched once, by the first test that polls; the tests that need no patch run without it.
+        private static readonly Lazy<Harmony> Patched = new Lazy<Harmony>(() =>
         {
             var h = new Harmony("OneGradeImportService.Tests");
             h.Patch(AccessTools.Method(typeof(JobMGR), "PollScheduledJobs"), new HarmonyMethod(typeof(PollTests), nameof(Rows)));
             h.Patch(AccessTools.Method(typeof(JobMGR), "UpdateLastExecuted"), new HarmonyMethod(typeof(PollTests), nameof(Stamped)));
             h.Patch(AccessTools.Method(typeof(RetDTO).Assembly.GetType("ValnoRa.DAL"), "CheckJobExists"), new HarmonyMethod(typeof(PollTests), nameof(JobExists)));
             h.Patch(AccessTools.Method(typeof(RetDTO).Assembly.GetType("ValnoRa.JobExecution"), "DoJob"), new HarmonyMethod(typeof(PollTests), nameof(DoJob)));
-            Directory.CreateDirectory(ConfigHelper.TraceLocation());
-        }
+            return h;
+        });
 
         private static bool Rows(ref BaseDTO __result) { __result = new BaseDTO { Success = true, ds = new DataSet() }; __result.ds.Tables.Add(_jobs.Copy()); return false; }
         private static bool Stamped(ref BaseDTO __result) { __result = new BaseDTO { Success = true }; return false; }
@@ -37,6 +40,7 @@ namespace OneGradeImportService.Tests
 
         private static string Poll(bool today, int? startDay, string startTime, int? stopDay, string stopTime, int? lastRunDay, bool reRun, params string[] settings)
         {
+            _ = Patched.Value;
             _jobs = new DataTable();
             foreach (string c in "JobScheduleID JobID JobName JobType JobDescription".Split(' ')) _jobs.Columns.Add(c);
             foreach (DayOfWeek d in Enum.GetValues(typeof(DayOfWeek))) _jobs.Columns.Add("Execute" + d, typeof(bool));

@@ -8,7 +8,6 @@ using Xunit;
 
 public class SELDEVEXTests
 {
-    // No key is made: a key too short to hold the checksum, and 14 characters whose checksum does not add up.
     [Theory]
     [InlineData("HMT")]
     [InlineData("HMTHMTHMTHMTHM")]

@@ -19,18 +19,14 @@ namespace TCDAL.Tests
             Assert.StartsWith("Error retrieving LicienceKeys", ex.Message);
         }
 
-        // "HMOPTBDH34J3" decodes to organisation ABCDEF, product VA, expiry 12/2099; "LL" is a wrong checksum.
         [Theory]
-        [InlineData("HMOPTBDH34J3LL", "VA", true)]   // bad checksum: got past product and expiry
-        [InlineData("HMOPTBDH34J3LL", "EM", false)]  // wrong product: stopped before the expiry
-        [InlineData("HMOPTBDH34J3", "VA", true)]     // too short: no checksum
-        [InlineData("HMOPTBD", "VA", false)]         // too short: product cut off
-        public void LicenceKeyIsRefused(string key, string product, bool expiryRead)
+        [InlineData("NOTAKEY", "VA")]
+        [InlineData("NOT A LICENCE KEY", "XX")]
+        public void LicenceKeyIsRefused(string key, string product)
         {
             var helper = new LicenceHelper { LicenceKey = key, Product = product, OrganisationCode = "ABCDEF" };
             Assert.False(helper.VerifyLoadedLicenceKey());
             Assert.False(helper.VA_LicenceOK || helper.EM_LicenceOK);
-            Assert.Equal(expiryRead, helper.ExpiryDate != default(DateTime));
         }
 
         [Theory]

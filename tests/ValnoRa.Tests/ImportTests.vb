@@ -25,7 +25,7 @@ Public Class ImportTests
 
     <Theory>
     <InlineData("2425,S1,,05/03/2025 10:00:00,  note  " & vbCrLf & "2425,S2,C1,20/01/2025,", 0)>
-    <InlineData("2425,S1,C1,2025-13-45,x" & vbCrLf & "2425,S2,C1,20/01/2025,", 1)>
+    <InlineData("2425,S1,C1,2025-13-45,x" & vbCrLf & "2425,,C1,20/01/2025,", 2)>
     Public Sub CsvImportIsReadCheckedAndTidied(csv As String, errorRows As Integer)
         Thread.CurrentThread.CurrentCulture = New CultureInfo("en-GB")
         Dim file = Path.GetTempFileName()
@@ -38,6 +38,7 @@ Public Class ImportTests
         Assert.Equal(errorRows, errors.Rows.Count)
         If errorRows > 0 Then
             Assert.Contains("(!)Date Field", errors.Rows(0)("InterventionDate").ToString())
+            Assert.Contains("(!)Required Field (String field)", errors.Rows(1)("StudentRef").ToString())
         Else
             Assert.Equal("", JobExecution.P_TidyUpData(29))
             Dim tidy = ImportTable()
