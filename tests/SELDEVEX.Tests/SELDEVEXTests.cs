@@ -97,4 +97,26 @@ public class SELDEVEXTests
         Assert.Equal("installed", File.ReadAllText(Path.Combine(target, "ProcessAgent.exe.config")));
         Directory.Delete(root, true);
     }
+
+    [Fact]
+    public void WebsiteInstallReusesAPoolLeftInIIS()
+    {
+        string root = Path.Combine(Path.GetTempPath(), "seldevex-" + Guid.NewGuid());
+        Environment.SetEnvironmentVariable("IIS_APPLICATIONHOST_CONFIG", Path.Combine(root, "applicationHost.config"));
+        using (var serverManager = new Microsoft.Web.Administration.ServerManager())
+        {
+            serverManager.ApplicationPools.Add("OneGrade");
+            serverManager.CommitChanges();
+        }
+
+        new SELDEVEX.Installer.InstallerWebApplication { WebAppFilePath = root, WebsiteName = "Default Web Site", BackgroundWorkerInstall = new System.ComponentModel.BackgroundWorker { WorkerReportsProgress = true } }
+            .CreateApplication("OneGrade");
+
+        using (var serverManager = new Microsoft.Web.Administration.ServerManager())
+        {
+            Assert.Single(serverManager.ApplicationPools, p => p.Name == "OneGrade");
+            Assert.Equal("OneGrade", serverManager.Sites["Default Web Site"].Applications.Single(a => a.Path == "/OneGrade").ApplicationPoolName);
+        }
+        Directory.Delete(root, true);
+    }
 }

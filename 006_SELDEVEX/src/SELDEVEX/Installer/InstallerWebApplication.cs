@@ -96,7 +96,8 @@ namespace SELDEVEX.Installer
             this.BackgroundWorkerInstall.ReportProgress(1, "Website - Create Application (" + environment + ")");
             using (ServerManager serverManager = new ServerManager())
             {
-                ApplicationPool pool = serverManager.ApplicationPools.Add(environment);
+                // A pool of this name left in IIS (by an earlier install) is reused.
+                ApplicationPool pool = serverManager.ApplicationPools.FirstOrDefault(p => p.Name.ToUpper() == environment.ToUpper()) ?? serverManager.ApplicationPools.Add(environment);
                 pool.ManagedRuntimeVersion = "v4.0";
                 pool.ManagedPipelineMode = ManagedPipelineMode.Integrated;
 
