@@ -88,6 +88,12 @@ namespace EvreMex
                 MessageBox.Show("Website Physical Path is Missing");
                 return;
             }
+            // ConfirmForm removes the website's files before it copies these in.
+            if (!System.IO.Directory.Exists(InstallActions.GetSourceFilesPathWebsite()))
+            {
+                MessageBox.Show("OneGradePlus Folder does not exist (it should be located same as this executable)");
+                return;
+            }
 
             Global.SiteName = cboSites.SelectedItem.ToString();
             Global.WebsiteName = txtWebsite.Text;

@@ -1,4 +1,8 @@
+using System;
 using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
 using TC.DALHelpers;
 using Xunit;
 
@@ -83,6 +87,36 @@ namespace EvreMex.Tests
             Assert.Equal("", InstallActions.WriteImportServiceSuffixToFile(dir, "B"));
             Assert.Equal("SERVICESUFFIX=B", File.ReadAllText(Path.Combine(dir, "ImportServiceSuffix.txt")));
             Assert.StartsWith("TargetDir (", InstallActions.WriteImportServiceSuffixToFile(Path.Combine(dir, "missing"), "B"));
+        }
+    
+
+        [Fact]
+        public void UpgradeWebsiteNext_StopsWhenThePayloadIsMissing()
+        {
+            string dir = NewFolder(), cwd = Directory.GetCurrentDirectory(), shown = null;
+            Environment.SetEnvironmentVariable("IIS_APPLICATIONHOST_CONFIG", Path.Combine(dir, "applicationHost.config"));
+            Global.SiteName = "Default Web Site";
+            Global.WebsiteName = "OneGradePlus";
+            Global.WebsitePhysicalPath = dir;
+            Directory.SetCurrentDirectory(dir);
+            using (var form = new UpgradeWebsiteForm(true))
+            using (var timer = new Timer { Interval = 50 })
+            {
+                form.Show();
+                timer.Tick += (s, e) =>
+                {
+                    foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm" && f.Visible).ToList())
+                    {
+                        shown = (string)box.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(box);
+                        box.Close();
+                    }
+                };
+                timer.Start();
+                typeof(UpgradeWebsiteForm).GetMethod("btnUpgradeWebsiteNext_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, EventArgs.Empty });
+            }
+            Directory.SetCurrentDirectory(cwd);
+
+            Assert.Equal("OneGradePlus Folder does not exist (it should be located same as this executable)", shown);
         }
     }
 }
