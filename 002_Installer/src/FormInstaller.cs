@@ -266,17 +266,24 @@ namespace Installer
             {
                 // The install type and environment list are captured once here; the component
                 // installers and UpdateProgress read these fields rather than the controls.
-                SetVariables();
+                bool installDatabase = false, installWebsite = false, installProcessAgent = false;
+                Invoke(new Action(() =>
+                {
+                    SetVariables();
+                    installDatabase = chkComponentDatabase.Checked;
+                    installWebsite = chkComponentWebsite.Checked;
+                    installProcessAgent = chkComponentProcessAgent.Checked;
+                }));
 
-                if (chkComponentDatabase.Checked)
+                if (installDatabase)
                 {
                     RunDatabaseInstaller();
                 }
-                if (chkComponentWebsite.Checked)
+                if (installWebsite)
                 {
                     RunWebsiteInstaller();
                 }
-                if (chkComponentProcessAgent.Checked)
+                if (installProcessAgent)
                 {
                     RunProcessAgentInstaller();
                 }
@@ -330,6 +337,8 @@ namespace Installer
             InstallerDatabase InstallerDatabase = new InstallerDatabase();
             InstallerDatabase.BackgroundWorkerInstall = backgroundWorkerInstall;
 
+            Invoke(new Action(() =>
+            {
             InstallerDatabase.ServerName = txtServerName.Text;
             InstallerDatabase.SQLServerUserName = txtSQLServerUserName.Text;
             InstallerDatabase.SQLServerPassword = txtSQLServerUserPassword.Text;
@@ -341,6 +350,7 @@ namespace Installer
             InstallerDatabase.AdministratorPassword = txtAdministratorPassword.Text;
             InstallerDatabase.ReferenceBackupPath = SELDEVEX.FileHelper.ApplicationPath("Database\\Reference");
             InstallerDatabase.InstallDemoData = chkInstallDemoData.Checked;
+            }));
 
             if (this.InstallerType == SELDEVEX.Installer.Installer.InstallerType.Install)
             {
@@ -361,6 +371,8 @@ namespace Installer
             InstallerWebApplication InstallerWebApplication = new InstallerWebApplication();
             InstallerWebApplication.BackgroundWorkerInstall = backgroundWorkerInstall;
             InstallerWebApplication.InstallEnvironments = InstallEnvironments;
+            Invoke(new Action(() =>
+            {
             InstallerWebApplication.WebAppFilePath = txtWebAppFilePath.Text;
 
             // The combo box's SelectedValue is read through Invoke because this method runs on the
@@ -376,6 +388,7 @@ namespace Installer
             InstallerWebApplication.SQLServerUserName = txtSQLServerUserName.Text;
             InstallerWebApplication.SQLServerPassword = txtSQLServerUserPassword.Text;
             InstallerWebApplication.SQLUseWindowsAuthentication = chkServerWindowsAuthentication.Checked;
+            }));
 
             if (this.InstallerType == SELDEVEX.Installer.Installer.InstallerType.Install)
             {
@@ -394,6 +407,8 @@ namespace Installer
         {
             InstallerProcessAgent InstallerProcessAgent = new InstallerProcessAgent();
             InstallerProcessAgent.BackgroundWorkerInstall = backgroundWorkerInstall;
+            Invoke(new Action(() =>
+            {
             InstallerProcessAgent.ProcessAgentFilePath = txtProcessAgentFilePath.Text;
 
             InstallerProcessAgent.ServerName = txtServerName.Text;
@@ -402,6 +417,7 @@ namespace Installer
             InstallerProcessAgent.SQLUseWindowsAuthentication = chkServerWindowsAuthentication.Checked;
 
             InstallerProcessAgent.CollegeLiveUserPassword = txtCollegeLiveUserPassword.Text;
+            }));
 
             if (this.InstallerType == SELDEVEX.Installer.Installer.InstallerType.Install)
             {
