@@ -303,8 +303,8 @@ namespace TC.DAL.DataMGT
                                 OverrideAbbreviation = reader.IsDBNull(reader.GetOrdinal("OverrideAbbvn")) ? null : reader.GetString(reader.GetOrdinal("OverrideAbbvn")),
                                 Orderby = reader.GetInt32(reader.GetOrdinal("OrderBy")),
                                 Visible = reader.GetBoolean(reader.GetOrdinal("IsVisibleByDefault")),
-                                Category = reader.GetString(reader.GetOrdinal("Category")),
-                                CategoryID = reader.GetInt32(reader.GetOrdinal("CategoryID"))
+                                Category = reader.IsDBNull(reader.GetOrdinal("Category")) ? null : reader.GetString(reader.GetOrdinal("Category")),
+                                CategoryID = reader.IsDBNull(reader.GetOrdinal("CategoryID")) ? 0 : reader.GetInt32(reader.GetOrdinal("CategoryID"))
                             };
 
                             // Add the element to the list
@@ -841,7 +841,7 @@ namespace TC.DAL.DataMGT
                                     // their own. The first such row ends the whole save with
                                     // nothing written, because the transaction has not started
                                     // yet.
-                                    if (!(isAdmin) && reader.GetInt32(reader.GetOrdinal("UpdatedByUserID")) != updatedByUserID)
+                                    if (!(isAdmin) && (reader.IsDBNull(reader.GetOrdinal("UpdatedByUserID")) || reader.GetInt32(reader.GetOrdinal("UpdatedByUserID")) != updatedByUserID))
                                     {
                                         return new Result { Success = false, Error = "You cannot change this record as the student was not initially marked by you" };
                                     }
@@ -1105,7 +1105,7 @@ namespace TC.DAL.DataMGT
             var results = new List<MarkbookDynamicGradeItem>();
 
             // filter the data passed in, we only want these records that relate to the ticks (complete) (no need for the extra comment/date records)
-            var allEnrolmentElements = data.Where(d => d.Key.type == "complete").ToDictionary(d => (d.Key.elementId, d.Key.enrolmentId), d => d.Value);
+            var allEnrolmentElements = data.Where(d => string.Equals(d.Key.type, "complete", StringComparison.OrdinalIgnoreCase)).ToDictionary(d => (d.Key.elementId, d.Key.enrolmentId), d => d.Value);
 
             var seen = new HashSet<string>(); // Keep track of processed results
             foreach (var d in allEnrolmentElements)
