@@ -42,9 +42,8 @@ namespace TC.DAL.DataMGT
         }
 
         /// <summary>
-        /// Runs caller-supplied SQL text with optional parameters. Errors are logged and swallowed,
-        /// so a failed query returns an empty or partly filled DataSet and looks the same as one
-        /// with no rows.
+        /// Runs caller-supplied SQL text with optional parameters. Errors are logged and rethrown,
+        /// so a failed query does not look the same as one with no rows.
         /// </summary>
         public DataSet ExecuteSQL(string sqlQuery, List<SqlParameter> parameters = null)
         {
@@ -83,6 +82,7 @@ namespace TC.DAL.DataMGT
                 // The full query text goes into the error log.
                 string microMsg = "SQL Error from " + logMessage + " (" + sqlQuery + "): " + err.Message;
                 Trace.TraceErrorDAL(_SessionId, logMessage, microMsg, _ConnectionString, err, _UserName);
+                throw;
             }
 
             return resultData;
@@ -90,8 +90,7 @@ namespace TC.DAL.DataMGT
 
         /// <summary>
         /// Like ExecuteSQL, but flattens the first result set into rows of dictionaries plus column
-        /// metadata for serialisation. On failure the result comes back empty or partly filled,
-        /// with no error flag.
+        /// metadata for serialisation. Errors are logged and rethrown, as in ExecuteSQL.
         /// </summary>
         public SQLResult ExecuteSQLWithTypes(string sqlQuery, List<SqlParameter> parameters = null)
         {
@@ -150,6 +149,7 @@ namespace TC.DAL.DataMGT
             {
                 string microMsg = "SQL Error from " + logMessage + " (" + sqlQuery + "): " + err.Message;
                 Trace.TraceErrorDAL(_SessionId, logMessage, microMsg, _ConnectionString, err, _UserName);
+                throw;
             }
 
             return result;
