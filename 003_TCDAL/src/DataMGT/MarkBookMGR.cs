@@ -901,7 +901,8 @@ namespace TC.DAL.DataMGT
                             // just a prevention;
                             if (markbookEntryItem.GroupID == 0)
                             {
-                                System.Diagnostics.Debugger.Break();
+                                if (System.Diagnostics.Debugger.IsAttached)
+                                    System.Diagnostics.Debugger.Break();
                                 throw new Exception("MarkbookItem.GroupID cannot be zero 1");
                             }
                         }
@@ -1045,7 +1046,8 @@ namespace TC.DAL.DataMGT
                 // whole save in the caller.
                 if (rowsAffected < 1)
                 {
-                    System.Diagnostics.Debugger.Break(); //as we are to add/update the SR/main tick this should be at least 1! Break
+                    if (System.Diagnostics.Debugger.IsAttached)
+                        System.Diagnostics.Debugger.Break(); //as we are to add/update the SR/main tick this should be at least 1! Break
                     throw new Exception("Error no EnrolmentElement rows updated");
                 }
 
@@ -1764,7 +1766,8 @@ namespace TC.DAL.DataMGT
                 // sent to the procedure.
                 if (!oldValues.ContainsKey(kvp.Key))
                 {
-                    System.Diagnostics.Debugger.Break();
+                    if (System.Diagnostics.Debugger.IsAttached)
+                        System.Diagnostics.Debugger.Break();
                 }
                 else
                 {

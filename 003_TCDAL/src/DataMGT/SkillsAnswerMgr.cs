@@ -105,7 +105,8 @@ namespace TC.DAL.DataMGT
             // debugger break only stops execution when a debugger is attached.
             if(skillsAnswer.ID > 0)
             {
-                Debugger.Break();
+                if (Debugger.IsAttached)
+                    Debugger.Break();
                 return -1;
             }
 
