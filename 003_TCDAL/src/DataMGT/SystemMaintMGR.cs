@@ -1225,7 +1225,7 @@ namespace TC.DAL.DataMGT
                     SqlParameter paramPoints = new SqlParameter("@Points", points);
                     // gradeNo may be null for pass/fail grades. The no-grade save below always
                     // sends a number.
-                    SqlParameter paramGradeNo = new SqlParameter("@GradeNo", gradeNo);
+                    SqlParameter paramGradeNo = new SqlParameter("@GradeNo", (object)gradeNo ?? DBNull.Value);
                     SqlParameter paramDefaultGrade = new SqlParameter("@DefaultGrade", defaultGrade);
                     SqlParameter paramInflatedGrade = new SqlParameter("@InflatedGrade", inflatedGrade);
 					SqlParameter paramViewOnWebsite = new SqlParameter("@ViewOnWebsite", viewOnWebsite);
