@@ -78,7 +78,7 @@ namespace TC.DAL.Helpers
 
         /// <summary>
         /// Builds a fresh array on every call, so callers may change the returned entries without
-        /// affecting later lookups. backColour has no entry, so FromJson reports it as undefined.
+        /// affecting later lookups. A type with no entry here is reported as undefined by FromJson.
         /// </summary>
         public static ControlPropertyJSON[] GetTypeMap()
         {
@@ -87,6 +87,7 @@ namespace TC.DAL.Helpers
                 new ControlPropertyJSON { Name = Types.minValue, PropertyCatDef = PropertyCat.Validation, ValueTypeDef = PropertyType.Int, ControlTypesAllowed = new[] { ControlKindType.Number } },
                 new ControlPropertyJSON { Name = Types.maxValue, PropertyCatDef = PropertyCat.Validation, ValueTypeDef = PropertyType.Int, ControlTypesAllowed = new[] { ControlKindType.Number } },
                 new ControlPropertyJSON { Name = Types.foreColour, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.String, ControlTypesAllowed = null },
+                new ControlPropertyJSON { Name = Types.backColour, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.String, ControlTypesAllowed = null },
                 new ControlPropertyJSON { Name = Types.labelLeft, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.Bool, ControlTypesAllowed = null },
                 new ControlPropertyJSON { Name = Types.labelFontSize, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.String, ControlTypesAllowed = null },
                 new ControlPropertyJSON { Name = Types.labelFontColour, PropertyCatDef = PropertyCat.Style, ValueTypeDef = PropertyType.String, ControlTypesAllowed = null },
