@@ -28,8 +28,7 @@ namespace OneGradeWeb
         }
         /// <summary>
         /// The query holds {0} and {1} placeholders that must be filled by String.Format before it
-        /// runs; only MyGroup and AllGroup fill them here, so AllGroupInStaffArea keeps the raw
-        /// placeholders in SQLQueryLoad.
+        /// runs; each tab fills them here with its own filter.
         /// </summary>
         public static SELDEVEX.Grid CreateGridGroupSelection(GridGroupSelectionType GridGroupSelectionTab)
         {
@@ -118,6 +117,7 @@ namespace OneGradeWeb
             else if (GridGroupSelectionTab == GridGroupSelectionType.AllGroupInStaffArea)
             {
                 GridGroupSelection.MethodLoad = "GridGroupSelection_AllGroupInStaffArea";
+                GridGroupSelection.SQLQueryLoad = String.Format(GridGroupSelection.SQLQueryLoad, "E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND ", "E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND ");
             }
             else if (GridGroupSelectionTab == GridGroupSelectionType.AllGroup)
             {
