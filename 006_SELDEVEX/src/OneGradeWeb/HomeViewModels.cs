@@ -154,7 +154,7 @@ namespace OneGradeWeb
             if (!string.IsNullOrEmpty(URLHelper.GetRequestValue("CoreEngMat")))
                 this.CoreEngMat = new CoreEngMat?((CoreEngMat)Enum.Parse(typeof(CoreEngMat), URLHelper.GetRequestValue("CoreEngMat")));
             else
-                this.CoreEngMat = new CoreEngMat?((CoreEngMat)Enum.Parse(typeof(CoreEngMat), this.CourseView.CoreEngMat));
+                this.CoreEngMat = new CoreEngMat?();
             CoreEngMat? coreEngMat = this.CoreEngMat;
             CoreEngMat coreEngMat1 = OneGradeEnum.CoreEngMat.Core;
             if (coreEngMat.GetValueOrDefault() == coreEngMat1 & coreEngMat.HasValue)
@@ -177,6 +177,8 @@ namespace OneGradeWeb
             // CreateRecord maps the selected columns onto CourseView by name, so the query aliases
             // must match its property names.
             this.CourseView = dataHelper.CreateRecord<CourseView>();
+            if (!this.CoreEngMat.HasValue && this.CourseView.CoreEngMat != null)
+                this.CoreEngMat = new CoreEngMat?((CoreEngMat)Enum.Parse(typeof(CoreEngMat), this.CourseView.CoreEngMat));
         }
 
         /// <summary>
@@ -426,6 +428,7 @@ namespace OneGradeWeb
             else if (GridLearningAimSelectionTab == LearningAimSelectionViewModel.GridLearningAimSelectionType.AllLearningAimInStaffArea)
             {
                 grid.MethodLoad = "GridLearningAimSelection_AllLearningAimInStaffArea";
+                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, (object)("E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND "), (object)("E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND "));
             }
             else if (GridLearningAimSelectionTab == LearningAimSelectionViewModel.GridLearningAimSelectionType.AllLearningAim)
             {
@@ -599,6 +602,7 @@ namespace OneGradeWeb
             else if (GridCourseSelectionTab == CourseSelectionViewModel.GridCourseSelectionType.AllCourseInStaffArea)
             {
                 grid.MethodLoad = "GridCourseSelection_AllCourseInStaffArea";
+                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, (object)("E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND "), (object)("E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND "));
             }
             else if (GridCourseSelectionTab == CourseSelectionViewModel.GridCourseSelectionType.AllCourse)
             {
