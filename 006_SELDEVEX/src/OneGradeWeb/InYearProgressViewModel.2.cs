@@ -1256,7 +1256,7 @@ namespace OneGradeWeb
                                     if (gc.ColumnID.Contains("EffortDescription"))
                                         gc.Width = 1;
                                     else
-                                        gc.Width = 2;
+                                        gc.Width = pgt == PermissionGroupType.Staff ? 2 : 0;
                                 }
                                 else
                                     gc.Width = 0;
@@ -1617,6 +1617,19 @@ namespace OneGradeWeb
                             iyg.OGHighestPreviousGCSEPoints = lstEngMatLearningAimBase.Where(a => a.Grade == OGHighestPreviousGCSEGrade).FirstOrDefault().CappedPoints;
                             iyg.OGHighestPreviousGCSEGradeSavedBy = SessionHelper.GetSessionValue(SessionHelper.SessionVariable.UserFullName);
                             iyg.OGHighestPreviousGCSEGradeSavedWhen = DateTime.Now;
+                        }
+                        else if (Record.InYearGradeID.HasValue)
+                        {
+                            DataHelper dhPrevious = new DataHelper();
+                            dhPrevious.SQLQuery = @"SELECT ID, OGHighestPreviousGCSEPoints, OGHighestPreviousGCSEGradeSavedBy, OGHighestPreviousGCSEGradeSavedWhen FROM EngMatInYearGrade WHERE ID = @ID";
+                            dhPrevious.AddParameter("ID", iyg.ID, SqlDbType.Int);
+                            EngMatInYearGradeView Previous = dhPrevious.CreateRecord<EngMatInYearGradeView>();
+                            if (Previous != null)
+                            {
+                                iyg.OGHighestPreviousGCSEPoints = Previous.OGHighestPreviousGCSEPoints;
+                                iyg.OGHighestPreviousGCSEGradeSavedBy = Previous.OGHighestPreviousGCSEGradeSavedBy;
+                                iyg.OGHighestPreviousGCSEGradeSavedWhen = Previous.OGHighestPreviousGCSEGradeSavedWhen;
+                            }
                         }
                     }
                     else
