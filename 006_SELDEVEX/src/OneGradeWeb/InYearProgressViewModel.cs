@@ -439,6 +439,7 @@ namespace OneGradeWeb
             return InYearProgressViewModel.CreateGridInYearProgressQoE(studentIDs, gradeType, showAll);
         }
 
+        [Permission(Permission.PermissionCategory.Page, Permission.PermissionType.Edit, "In Year Progress", Permission.PermissionCategory.Page, Permission.PermissionType.Open, "Student Selection")]
         public PartialViewResult UpdateGridInYearProgressQoE(string StudentRef, string GradeType, bool ShowAll)
         {
             return PartialView("Grid", InYearProgressViewModel.CreateGridInYearProgressQoE(StudentRef, (OneGradeEnum.GradeType)Enum.Parse(typeof(OneGradeEnum.GradeType), GradeType), ShowAll));
@@ -462,6 +463,7 @@ namespace OneGradeWeb
             return InYearProgressViewModel.CreateGridInYearProgressEnrolment(studentIDs, gradeType, showAll);
         }
 
+        [Permission(Permission.PermissionCategory.Page, Permission.PermissionType.Edit, "In Year Progress")]
         public PartialViewResult UpdateGridInYearProgressEnrolment(string StudentID, string GradeType, bool ShowAll)
         {
             return PartialView("Grid", InYearProgressViewModel.CreateGridInYearProgressEnrolment(StudentID, (OneGradeEnum.GradeType)Enum.Parse(typeof(OneGradeEnum.GradeType), GradeType), ShowAll));
