@@ -164,8 +164,8 @@ namespace OneGradeWeb
 
             if (VAIncluded)
             {
-                // Both parts read from Enrolment; they differ only in which staff group function
-                // restricts the teaching groups.
+                // The first part reads from Enrolment and the second from EngMatEnrolment, each
+                // restricted by its own staff group function.
                 SubjectOverviewRecordSelector.SQLQuery = "SELECT LA.ID, LA.LearningAimRef + ' - ' + LA.LearningAimRefTitle AS LearningAimRefTitle FROM LearningAim LA WHERE LA.LearningAimRef IN (SELECT E.LearningAimRef FROM Enrolment E WHERE E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyTeachingGroup(@StaffID, @AcademicYearCode)) AND E.AcademicYearID = @AcademicYearCode)";
             }
             if (VAIncluded && EMIncluded)
@@ -174,7 +174,7 @@ namespace OneGradeWeb
             }
             if (EMIncluded)
             {
-                SubjectOverviewRecordSelector.SQLQuery += "SELECT LA.ID, LA.LearningAimRef + ' - ' + LA.LearningAimRefTitle AS LearningAimRefTitle FROM LearningAim LA WHERE LA.LearningAimRef IN (SELECT E.LearningAimRef FROM Enrolment E WHERE E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyEngMatTeachingGroup(@StaffID, @AcademicYearCode)) AND E.AcademicYearID = @AcademicYearCode)";
+                SubjectOverviewRecordSelector.SQLQuery += "SELECT LA.ID, LA.LearningAimRef + ' - ' + LA.LearningAimRefTitle AS LearningAimRefTitle FROM LearningAim LA WHERE LA.LearningAimRef IN (SELECT E.LearningAimRef FROM EngMatEnrolment E WHERE E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyEngMatTeachingGroup(@StaffID, @AcademicYearCode)) AND E.AcademicYearID = @AcademicYearCode)";
             }
 
 
