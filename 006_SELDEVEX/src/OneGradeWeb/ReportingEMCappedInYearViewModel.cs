@@ -45,6 +45,10 @@ namespace OneGradeWeb
             {
                 Groups = new List<CheckBoxList>();
             }
+            if (LearningAims == null)
+            {
+                LearningAims = new List<CheckBoxList>();
+            }
 
             Chart = GenerateChart();
             GridInYearVsStartPointsDetail = CreateGridInYearVsStartPointsDetail(this);
@@ -139,7 +143,7 @@ namespace OneGradeWeb
             // by the String.Format call below, so the query text must contain no other braces. The
             // colour rank is worked out in the inner query, before the group filter is applied, so
             // a group keeps its colour when other groups are unticked.
-            DashboardSectionView.SQLQuery = "SELECT {1}, * FROM (SELECT DENSE_RANK() OVER (ORDER BY TeachingGroupCode) AS ColourNumber, '' AS Blank, StudentRef, Forenames + ' ' + Surname  AS StudentName, Forenames + ' ' + Surname + ' (' + StudentRef + ')' As StudentNameAndRef, TeachingGroupCode, LearningAimRef, CompletionID, IYProgressMostRecent AS YValue FROM EngMat_Enrolment_InYear WHERE AcademicYearID = @AcademicYearCode AND " + SafeColumnName(FilterColumn) + " = @FilterValue) A WHERE YValue IS NOT NULL {0} AND TeachingGroupCode IN(";
+            DashboardSectionView.SQLQuery = "SELECT {1}, * FROM (SELECT DENSE_RANK() OVER (ORDER BY TeachingGroupCode) AS ColourNumber, '' AS Blank, StudentRef, Forenames + ' ' + Surname  AS StudentName, Forenames + ' ' + Surname + ' (' + StudentRef + ')' As StudentNameAndRef, TeachingGroupCode, LearningAimRef, CompletionID, IYProgressMostRecent AS YValue FROM EngMat_Enrolment_InYear WHERE AcademicYearID = @AcademicYearCode AND " + SafeColumnName(FilterColumn) + " = @FilterValue AND TeachingGroupCode IS NOT NULL) A WHERE YValue IS NOT NULL {0} AND TeachingGroupCode IN(";
             // With nothing ticked, a single placeholder parameter is added so the IN list is never
             // empty and the SQL stays valid.
             if (!Groups.Where(a => a.Enabled == true).Any())

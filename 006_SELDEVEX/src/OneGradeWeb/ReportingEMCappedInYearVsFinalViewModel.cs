@@ -41,13 +41,15 @@ namespace OneGradeWeb
         }
 
         /// <summary>
-        /// Keeps the posted checkbox state instead of rebuilding the lists; only Groups is
-        /// defaulted, so LearningAims must already be set.
+        /// Keeps the posted checkbox state instead of rebuilding the lists; Groups and
+        /// LearningAims are defaulted to empty lists when not posted.
         /// </summary>
         public void Refresh()
         {
             if (Groups == null)
                 Groups = new List<CheckBoxList>();
+            if (LearningAims == null)
+                LearningAims = new List<CheckBoxList>();
 
             Chart = GenerateChart();
             GridInYearVsFinalDetail = ReportingEMCappedInYearVsFinalViewModel.CreateGridInYearVsFinalDetail(this);
@@ -155,7 +157,7 @@ namespace OneGradeWeb
                                           + "DENSE_RANK() OVER (ORDER BY TeachingGroupCode) AS ColourNumber,"
                                           + " StudentRef, Forenames + ' ' + Surname As StudentName, Forenames + ' ' + Surname + ' (' + StudentRef + ')' As StudentNameAndRef, TeachingGroupCode, LearningAimRef, CompletionID, CAST(IYProgressMostRecent AS DECIMAL(9,2)) AS XValue, CAST(CappedProgress AS DECIMAL(9,2)) AS YValue "
                                          +  "FROM EngMat_Enrolment_InYear "
-                                         +  "WHERE AcademicYearID = @AcademicYearCode AND " + SafeFilterColumn(FilterColumn) + " = @FilterValue"
+                                         +  "WHERE AcademicYearID = @AcademicYearCode AND " + SafeFilterColumn(FilterColumn) + " = @FilterValue AND TeachingGroupCode IS NOT NULL"
                                         +  ") A "
                                   + "WHERE CompletionID = 2 AND XValue IS NOT NULL AND YValue IS NOT NULL AND TeachingGroupCode IN(";
 

@@ -180,7 +180,7 @@ namespace OneGradeWeb
             // CompletionID 2 as the grids do.
             DashboardSectionGraph.DashboardSection.DashboardSectionView.SQLQuery =
                   "SELECT {0}, * FROM "
-                + "(SELECT DENSE_RANK() OVER (ORDER BY TeachingGroupCode) AS ColourNumber, StudentRef, Forenames + ' ' + Surname As StudentName, Forenames + ' ' + Surname + ' (' + StudentRef + ')' As StudentNameAndRef, TeachingGroupCode, LearningAimRef, CompletionID, CAST(IYMostRecent_vs_RecentTarget AS DECIMAL(9,2)) AS XValue, CASE WHEN va_type = 'nograde' THEN CASE WHEN OutcomeID = 1 THEN 0 WHEN OutcomeID = 3 THEN -1 ELSE NULL END ELSE CAST(EnrolmentGradeVAScore_vs_MostRecent AS DECIMAL(9,2)) END AS YValue FROM EstActVA WHERE AcademicYearID = @AcademicYearCode AND " + QuoteColumnName(FilterColumn) + " = @FilterValue)"
+                + "(SELECT DENSE_RANK() OVER (ORDER BY TeachingGroupCode) AS ColourNumber, StudentRef, Forenames + ' ' + Surname As StudentName, Forenames + ' ' + Surname + ' (' + StudentRef + ')' As StudentNameAndRef, TeachingGroupCode, LearningAimRef, CompletionID, CAST(IYMostRecent_vs_RecentTarget AS DECIMAL(9,2)) AS XValue, CASE WHEN va_type = 'nograde' THEN CASE WHEN OutcomeID = 1 THEN 0 WHEN OutcomeID = 3 THEN -1 ELSE NULL END ELSE CAST(EnrolmentGradeVAScore_vs_MostRecent AS DECIMAL(9,2)) END AS YValue FROM EstActVA WHERE AcademicYearID = @AcademicYearCode AND " + QuoteColumnName(FilterColumn) + " = @FilterValue AND TeachingGroupCode IS NOT NULL)"
                 + " A WHERE CompletionID = 2 AND XValue IS NOT NULL AND YValue IS NOT NULL AND TeachingGroupCode IN(";
 
             // SQL rejects an empty IN (), so when nothing is ticked a single placeholder parameter

@@ -143,7 +143,7 @@ namespace OneGradeWeb
             // {0} takes the completion filter and {1} takes the colour CASE expression, through
             // string.Format below. Any literal brace added to this text must be doubled. YValue IS
             // NOT NULL keeps nulls out of the decimal reads after the query runs.
-            DashboardSectionView.SQLQuery = @"SELECT {1}, * FROM (SELECT DENSE_RANK() OVER (ORDER BY TeachingGroupCode) AS ColourNumber, '' AS Blank, StudentRef, Forenames + ' ' + Surname  AS StudentName, Forenames + ' ' + Surname + ' (' + StudentRef + ')' As StudentNameAndRef, TeachingGroupCode, LearningAimRef, CompletionID, IYMostRecent_vs_RecentTarget2dp AS YValue FROM EstActVA WHERE AcademicYearID = @AcademicYearCode AND " + QuoteColumn(FilterColumn) + " = @FilterValue) A WHERE YValue IS NOT NULL {0} AND TeachingGroupCode IN(";
+            DashboardSectionView.SQLQuery = @"SELECT {1}, * FROM (SELECT DENSE_RANK() OVER (ORDER BY TeachingGroupCode) AS ColourNumber, '' AS Blank, StudentRef, Forenames + ' ' + Surname  AS StudentName, Forenames + ' ' + Surname + ' (' + StudentRef + ')' As StudentNameAndRef, TeachingGroupCode, LearningAimRef, CompletionID, IYMostRecent_vs_RecentTarget2dp AS YValue FROM EstActVA WHERE AcademicYearID = @AcademicYearCode AND " + QuoteColumn(FilterColumn) + " = @FilterValue AND TeachingGroupCode IS NOT NULL) A WHERE YValue IS NOT NULL {0} AND TeachingGroupCode IN(";
             // The IN list gets one parameter even when no group is ticked, so it never reaches the
             // database as "IN()". Only rows whose code equals "$%$%" can match.
             if (!Groups.Where(a => a.Enabled).Any())
