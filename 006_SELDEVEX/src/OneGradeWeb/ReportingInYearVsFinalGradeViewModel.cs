@@ -54,12 +54,16 @@ namespace OneGradeWeb
         /// </summary>
         public void Refresh()
         {
-            // A posted view model may arrive without groups. An empty list lets GenerateChart and
-            // the grids query Groups without a null check, and then they fall back to the single
-            // placeholder item.
+            // A posted view model may arrive without groups or learning aims. Empty lists let
+            // GenerateChart and the grids query them without a null check, and then they fall back
+            // to the single placeholder item.
             if (Groups == null)
             {
                 Groups = new List<CheckBoxList>();
+            }
+            if (LearningAims == null)
+            {
+                LearningAims = new List<CheckBoxList>();
             }
 
             // The posted selections are kept, so the lists are not rebuilt here. Rebuilding them
