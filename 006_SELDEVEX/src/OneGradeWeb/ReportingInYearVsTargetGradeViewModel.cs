@@ -56,14 +56,18 @@ namespace OneGradeWeb
 
         /// <summary>
         /// Rebuilds the outputs from the current checkbox state without re-reading the lists.
-        /// Groups is set to an empty list when null, because GenerateChart and the grid builders
-        /// enumerate it.
+        /// Groups and LearningAims are each set to an empty list when null, because GenerateChart
+        /// and the grid builders enumerate them.
         /// </summary>
         public void Refresh()
         {
             if (this.Groups == null)
             {
                 this.Groups = new List<CheckBoxList>();
+            }
+            if (this.LearningAims == null)
+            {
+                this.LearningAims = new List<CheckBoxList>();
             }
             this.Chart = GenerateChart();
             this.GridInYearVsTargetGradeDetail = ReportingInYearVsTargetGradeViewModel.CreateGridInYearVsTargetGradeDetail(this);
