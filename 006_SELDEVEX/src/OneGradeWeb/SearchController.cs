@@ -49,13 +49,13 @@ namespace OneGradeWeb
         /// Permission attribute does not run again here, so this tab's attribute is the only page
         /// check applied.
         /// </summary>
-        [Permission(PermissionCategory.Page, PermissionType.Open, "Course Selection")]
+        [Permission(PermissionCategory.Page, PermissionType.Open, "College Structure Selection")]
         public PartialViewResult TabCollegeStructureSelection_MyCollegeStructure()
         {
             return PartialView("Grid", GridCollegeStructureSelection_MyCollegeStructure());
         }
 
-        [Permission(PermissionCategory.Page, PermissionType.Open, "Course Selection")]
+        [Permission(PermissionCategory.Page, PermissionType.Open, "College Structure Selection")]
         public PartialViewResult TabCollegeStructureSelection_AllCollegeStructure()
         {
             return PartialView("Grid", GridCollegeStructureSelection_AllCollegeStructure());
@@ -466,6 +466,7 @@ namespace OneGradeWeb
 
         #region GridInYearVsFinalDetail
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "College Structure Detail", PermissionCategory.Page, PermissionType.Edit, "Learning Aim Detail", PermissionCategory.Page, PermissionType.Edit, "Course Detail", PermissionCategory.Page, PermissionType.Edit, "Group Detail")]
         public Grid GridInYearVsFinalDetail()
         {
             return ReportingEMCappedInYearVsFinalViewModel.RefreshGridInYearVsFinalDetail();
@@ -591,6 +592,7 @@ namespace OneGradeWeb
 
         #region TabCourseCappedInYearVsFinal
 
+        [Permission(PermissionCategory.Page, PermissionType.Edit, "Course Detail")]
         public PartialViewResult TabCourseCappedInYearVsFinal()
         {
             return PartialView("~/Views/EnglishMaths/ReportingEMCappedInYearVsFinalTab.cshtml", CourseDetailViewModel.TabCourseCappedInYearVsFinal());
