@@ -362,7 +362,7 @@ namespace OneGradeWeb
                 "INNER JOIN Completion CO ON E.CompletionID = CO.ID " +
                 "WHERE E.StudentRef = @StudentRef AND E.AcademicYearID = @AcademicYearCode ";
 
-            parameters.Add(new QueryParameter() { Tag = "StudentRef", ReplaceValue = URLHelper.RecordID(), DataType = SqlDbType.Int });
+            parameters.Add(new QueryParameter() { Tag = "StudentRef", ReplaceValue = URLHelper.RecordID(), DataType = SqlDbType.VarChar });
             parameters.Add(new QueryParameter() { Tag = "AcademicYearCode", ReplaceValue = URLHelper.GetViewedAcademicYearCode(), DataType = SqlDbType.Char });
 
             grid.SQLQueryParameters = parameters;
