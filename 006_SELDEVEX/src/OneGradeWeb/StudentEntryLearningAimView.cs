@@ -54,11 +54,11 @@ namespace OneGradeWeb
         /// GCSE and the two mapping indicators are non-nullable bools, so they read as false when
         /// unset.
         /// </summary>
-        [StringLength(1), Required()]
+        [Required()]
         public bool GCSE { get; set; }
-        [StringLength(3), Required()]
+        [Required()]
         public bool IsQualTypeMapped { get; set; }
-        [StringLength(3), Required()]
+        [Required()]
         public bool IsGradeMapped { get; set; }
         public override bool HasCreatedColumns
         {
