@@ -111,11 +111,11 @@ namespace OneGradeWeb
                 // fixed in the SQL.
                 GridStudentSelection.SQLQueryLoad = String.Format(GridStudentSelection.SQLQueryLoad, "(E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyTeachingGroup(@StaffID, @AcademicYearCode)) OR E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode))) AND ", "(E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyEngMatTeachingGroup(@StaffID, @AcademicYearCode)) OR E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN(SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode))) AND ");
             }
-            // This tab does not format the query, so the {0} and {1} placeholders remain in
-            // SQLQueryLoad.
+            // This tab limits each half to the staff member's college structure area.
             if (GridStudentSelectionTab == GridStudentSelectionType.AllStudentInStaffArea)
             {
                 GridStudentSelection.MethodLoad = "GridStudentSelection_AllStudentInStaffArea";
+                GridStudentSelection.SQLQueryLoad = String.Format(GridStudentSelection.SQLQueryLoad, "E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND ", "E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND ");
             }
             if (GridStudentSelectionTab == GridStudentSelectionType.AllStudent)
             {
