@@ -37,7 +37,7 @@ namespace SELDEVEX
         {
             get
             {
-                return "SELECT AcademicYearID AS AcademicYearCode, CAST([ID] AS VARCHAR(2)) + '~' + CAST([Visible] AS CHAR(1)) AS AcademicYearData FROM AcademicYear";
+                return "SELECT AcademicYearID AS AcademicYearCode, CAST([ID] AS VARCHAR(11)) + '~' + CAST([Visible] AS CHAR(1)) AS AcademicYearData FROM AcademicYear";
             }
         }
 
