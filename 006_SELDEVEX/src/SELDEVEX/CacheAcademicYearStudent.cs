@@ -25,7 +25,7 @@ namespace SELDEVEX
 
         protected override string SQLQuery
         {
-            get { return "SELECT A.AcademicYearID AS AcademicYearCode, CASE WHEN S.AcademicYearID IS NULL THEN '0' ELSE '1' END AS AcademicYearData FROM AcademicYear A LEFT JOIN (SELECT DISTINCT AcademicYearID FROM vStudentUser WHERE UserID = @UserID UNION SELECT DISTINCT AcademicYearID FROM vEngMatStudentUser WHERE UserID = @UserID) S ON A.AcademicYearID = S.AcademicYearID UNION SELECT AcademicYearID AS AcademicYearCode, CAST([Visible] AS CHAR(1)) AS AcademicYearData FROM AcademicYear WHERE AcademicYearID = dbo.GetAcademicYearFromDate(GETDATE())"; }
+            get { return "SELECT A.AcademicYearID AS AcademicYearCode, CASE WHEN S.AcademicYearID IS NULL THEN '0' ELSE '1' END AS AcademicYearData FROM AcademicYear A LEFT JOIN (SELECT DISTINCT AcademicYearID FROM vStudentUser WHERE UserID = @UserID UNION SELECT DISTINCT AcademicYearID FROM vEngMatStudentUser WHERE UserID = @UserID) S ON A.AcademicYearID = S.AcademicYearID WHERE A.AcademicYearID <> dbo.GetAcademicYearFromDate(GETDATE()) UNION SELECT AcademicYearID AS AcademicYearCode, CAST([Visible] AS CHAR(1)) AS AcademicYearData FROM AcademicYear WHERE AcademicYearID = dbo.GetAcademicYearFromDate(GETDATE())"; }
         }
 
         protected override List<QueryParameter> QueryParameters
