@@ -121,7 +121,7 @@ namespace SELDEVEX
             string OriginalSQL = SQL;
             SQL = SQL.Replace("\n", " ");
             SQL = SQL.Replace("\r", " ");
-            SQL = SQL.Replace("\t", " ");
+            SQL = SQL.Replace("\t", " ") + " ";
 
             //store key value pair to replace after
             Dictionary<string, string> ReplaceFilter = new Dictionary<string, string>();
