@@ -477,8 +477,8 @@ namespace SELDEVEX
             FormatRecords = AnnotationList.GroupBy(a => a.EventDate).ToList().OrderBy(b => b.Key).ToList();
 
             // Only numeric EventNumber values take part in the axis range.
-            float MinValue = float.Parse(AnnotationList.Where(a => CodeLibrary.IsNumeric(a.EventNumber)).Min(a => a.EventNumber));
-            float MaxValue = float.Parse(AnnotationList.Where(a => CodeLibrary.IsNumeric(a.EventNumber)).Max(a => a.EventNumber));
+            float MinValue = AnnotationList.Where(a => CodeLibrary.IsNumeric(a.EventNumber)).Min(a => float.Parse(a.EventNumber));
+            float MaxValue = AnnotationList.Where(a => CodeLibrary.IsNumeric(a.EventNumber)).Max(a => float.Parse(a.EventNumber));
 
             // Event rows are plotted at a fixed midpoint instead of a value. Because the division
             // is on integers, min 2 and max 9 give 11 / 2 = 5.
