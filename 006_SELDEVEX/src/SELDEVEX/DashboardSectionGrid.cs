@@ -152,8 +152,8 @@ namespace SELDEVEX
             // Determine the data types of the columns
             foreach (DataColumn column in DT.Columns)
             {
-                // Column types not listed here (for example Guid or Byte) get no mapping, and rows
-                // with a value in such a column fail when the property is looked up.
+                // Column types not listed here (for example Guid or Byte) get no mapping, and their
+                // values are not loaded into the rows.
                 switch (column.DataType.Name)
                 {
                     case "String":
@@ -221,7 +221,8 @@ namespace SELDEVEX
                         // The generated name must exist as a property of DashboardSectionGridView
                         // with a type matching the database value, or SetValue fails for the whole
                         // grid.
-                        DR.GetType().GetProperty(GenColumnID.Value).SetValue(DR, R[column.ColumnName], null);
+                        if (GenColumnID.Value != null)
+                            DR.GetType().GetProperty(GenColumnID.Value).SetValue(DR, R[column.ColumnName], null);
                     }
                 }
 
