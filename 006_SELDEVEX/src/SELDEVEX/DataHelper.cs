@@ -78,7 +78,7 @@ namespace SELDEVEX
             if (QueryTotalRowsReturned != 0)
             {
                 IEnumerable<DataRow> query = m_dt.Select().Skip(QueryFirstRowReturned).Take(QueryTotalRowsReturned);
-                m_dt = query.CopyToDataTable(); 
+                m_dt = query.Any() ? query.CopyToDataTable() : m_dt.Clone(); 
             }
         }
 
@@ -229,7 +229,7 @@ namespace SELDEVEX
                 bool AddNew = UpdateTableSave(OriginalTable, (baseView)DataView, PrimaryKey);
                 
                 //Ascertain if new record has been added. If yes, retrieve the new id and update it in the list
-                if (AddNew && m_dt.Columns[0].AutoIncrement)
+                if (AddNew && m_dt.Columns[PrimaryKey].AutoIncrement)
                 {
                     m_cmd.CommandText = "SELECT @@IDENTITY";
                     NewRecordID = Convert.ToInt32(m_cmd.ExecuteScalar());
@@ -251,7 +251,7 @@ namespace SELDEVEX
             bool AddNew = UpdateTableSave(m_dt, DataView, PrimaryKey);
             
             //Ascertain if new record has been added. If yes, retrieve the new id and update it in the list
-            if (AddNew)
+            if (AddNew && m_dt.Columns[PrimaryKey].AutoIncrement)
             {
                 m_cmd.CommandText = "SELECT @@IDENTITY";
                 NewRecordID = Convert.ToInt32(m_cmd.ExecuteScalar());
@@ -442,7 +442,7 @@ namespace SELDEVEX
         void AuditLogSave()
         {
             if (AuditTrails.Count > 0) {
-                if (NewRecordID != null)
+                if (NewRecordID != null && AuditTrails[0].AuditChange == "INSERT")
                     AuditTrails[0].RowID = NewRecordID.ToString();
                 
                 DataHelper DataHelper = new DataHelper();
