@@ -90,9 +90,8 @@ namespace SELDEVEX
             //Finally remove original folder
             if (IgnoreFolders == null || !IgnoreFolders.Contains(FolderPath))
             {
-                // A subfolder that kept ignored content is not tracked here, so Directory.Delete
-                // on this folder can still throw.
-                if (!FolderRemainsEmpty)
+                // A subfolder that kept ignored content leaves this folder non-empty, so it is kept.
+                if (!FolderRemainsEmpty && !Directory.EnumerateFileSystemEntries(FolderPath).Any())
                     Directory.Delete(FolderPath);
             }
         }
