@@ -572,7 +572,7 @@ namespace SELDEVEX
                     if (!gridNew.DataListAll.Contains(gridNew.DataListFilter.FirstOrDefault()))
                         gridNew.DataListAll.Add(gridNew.DataListFilter.FirstOrDefault());
 
-                    UserInteraction(gridNew, gridNew, "Popup_Popup_" + AddedRowID, null);
+                    UserInteraction(gridNew, gridNew, "Popup|Popup|" + (gridOld.GridPopUpMode == PopUpMode.Add ? AddedRowID : gridOld.PopupRowToDisplay.ToString()), null);
                 }
             }
 
@@ -965,7 +965,7 @@ namespace SELDEVEX
                         }
                         else if (Record.GetType().GetProperty(c.ColumnID).PropertyType == typeof(byte[]))
                         {
-                            Record.GetType().GetProperty(c.ColumnID).SetValue(Record, byte.Parse(HttpContext.Current.Request.Form[gridNew.DataListName + "." + c.ColumnID]));
+                            Record.GetType().GetProperty(c.ColumnID).SetValue(Record, Convert.FromBase64String(HttpContext.Current.Request.Form[gridNew.DataListName + "." + c.ColumnID]));
                         }
                         else if (Record.GetType().GetProperty(c.ColumnID).PropertyType == typeof(Guid) || Record.GetType().GetProperty(c.ColumnID).PropertyType == typeof(Guid?))
                         {
@@ -1419,8 +1419,10 @@ namespace SELDEVEX
                 {
                     // Use reflection to create an object the same type as the grid result
                     baseView Record = (baseView)Activator.CreateInstance(Type.GetType(DataListNamespace + "." + gridNew.DataListName));
-                    SaveDirectlyUpdateSavedRecord(ref Record, gridNew, "New" + i);
-                    DataListPage.Add(Record);
+                    if (SaveDirectlyUpdateSavedRecord(ref Record, gridNew, "New" + i))
+                    {
+                        DataListPage.Add(Record);
+                    }
                 }
             }
 
@@ -1504,9 +1506,38 @@ namespace SELDEVEX
                             Record.GetType().GetProperty(c.SaveColumnID).SetValue(Record, null);
                         }
                     }
+                    else if (Record.GetType().GetProperty(c.SaveColumnID).PropertyType == typeof(decimal) || Record.GetType().GetProperty(c.SaveColumnID).PropertyType == typeof(decimal?))
+                    {
+                        if (!string.IsNullOrEmpty(System.Web.HttpContext.Current.Request.Form[formColumnName]))
+                        {
+                            Record.GetType().GetProperty(c.SaveColumnID).SetValue(Record, decimal.Parse(System.Web.HttpContext.Current.Request.Form[formColumnName]));
+                        }
+                        else
+                        {
+                            Record.GetType().GetProperty(c.SaveColumnID).SetValue(Record, null);
+                        }
+                    }
+                    else if (Record.GetType().GetProperty(c.SaveColumnID).PropertyType == typeof(Guid) || Record.GetType().GetProperty(c.SaveColumnID).PropertyType == typeof(Guid?))
+                    {
+                        if (!string.IsNullOrEmpty(System.Web.HttpContext.Current.Request.Form[formColumnName]))
+                        {
+                            Record.GetType().GetProperty(c.SaveColumnID).SetValue(Record, Guid.Parse(System.Web.HttpContext.Current.Request.Form[formColumnName]));
+                        }
+                        else
+                        {
+                            Record.GetType().GetProperty(c.SaveColumnID).SetValue(Record, null);
+                        }
+                    }
                     else if (Record.GetType().GetProperty(c.SaveColumnID).PropertyType == typeof(DateTime) || Record.GetType().GetProperty(c.SaveColumnID).PropertyType == typeof(DateTime?))
                     {
-                        Record.GetType().GetProperty(c.SaveColumnID).SetValue(Record, DateTime.Parse(System.Web.HttpContext.Current.Request.Form[formColumnName]));
+                        if (!string.IsNullOrEmpty(System.Web.HttpContext.Current.Request.Form[formColumnName]))
+                        {
+                            Record.GetType().GetProperty(c.SaveColumnID).SetValue(Record, DateTime.Parse(System.Web.HttpContext.Current.Request.Form[formColumnName]));
+                        }
+                        else
+                        {
+                            Record.GetType().GetProperty(c.SaveColumnID).SetValue(Record, null);
+                        }
                     }
                     else if (Record.GetType().GetProperty(c.SaveColumnID).PropertyType == typeof(TimeSpan) || Record.GetType().GetProperty(c.SaveColumnID).PropertyType == typeof(TimeSpan?))
                     {
@@ -1518,7 +1549,7 @@ namespace SELDEVEX
                     }
                     else if (Record.GetType().GetProperty(c.SaveColumnID).PropertyType == typeof(byte[]))
                     {
-                        Record.GetType().GetProperty(c.SaveColumnID).SetValue(Record, byte.Parse(HttpContext.Current.Request.Form[formColumnName]));
+                        Record.GetType().GetProperty(c.SaveColumnID).SetValue(Record, Convert.FromBase64String(HttpContext.Current.Request.Form[formColumnName]));
                     }
 
                 }
