@@ -136,9 +136,14 @@ namespace SELDEVEX
                 //using external link so get column value from row
                 if (row.GetType().GetProperty(UseExternalLinkColumnID).GetValue(row, null) != null)
                 {
-                    // The value of the external link column is used as the whole link, without
-                    // encoding.
-                    return "href=" + row.GetType().GetProperty(UseExternalLinkColumnID).GetValue(row, null).ToString() ?? "";
+                    // The value of the external link column is used as the whole link, quoted and
+                    // attribute encoded.
+                    string lLink = row.GetType().GetProperty(UseExternalLinkColumnID).GetValue(row, null).ToString();
+                    if (!IsAllowedLink(lLink))
+                    {
+                        return string.Empty;
+                    }
+                    return "href=\"" + System.Web.HttpUtility.HtmlAttributeEncode(lLink) + "\"";
                 }
                 else
                 {
@@ -150,6 +155,18 @@ namespace SELDEVEX
             }
         }
 
+
+        private static bool IsAllowedLink(string value)
+        {
+            int lEnd = value.IndexOfAny(new[] { ':', '/', '?', '#' });
+            if (lEnd < 0 || value[lEnd] != ':')
+            {
+                return true;
+            }
+            Uri lUri;
+            return Uri.TryCreate(value.Trim(), UriKind.Absolute, out lUri) &&
+                lUri.Scheme != "javascript" && lUri.Scheme != "vbscript" && lUri.Scheme != "data";
+        }
 
         public string LinkTarget()
         {
@@ -227,11 +244,11 @@ namespace SELDEVEX
         /// </summary>
         public string EmailURL(SELDEVEX.baseView row)
         {
-            return "href=" + SELDEVEX.Email.MailTo(
+            return "href=\"" + System.Web.HttpUtility.HtmlAttributeEncode(SELDEVEX.Email.MailTo(
                 row.GetType().GetProperty("Forenames").GetValue(row, null).ToString(),
                 row.GetType().GetProperty("EmailAddress").GetValue(row, null).ToString(),
                 EmailSubject,
-                EmailBody) ?? "";
+                EmailBody)) + "\"";
         }
 
         public bool HasEmail(SELDEVEX.baseView row)
