@@ -48,20 +48,39 @@ namespace SELDEVEX
             // count the number of columns in this grid excluding 0 width columns
             this.TotalColumns = this.Grid.GridColumns.Count();
 
-            // pdf always uses 12 columns, excel uses the total column width
+            // pdf uses 12 columns (or the total column width when it is under 12), excel uses the total column width
             // for pdf, the difference is how many rows it will take to fit in the correct width
-            this.TablixColumns = this.exportType == ExportType.PDF ? 12 : this.TotalColumnWidth;
+            this.TablixColumns = this.exportType == ExportType.PDF ? Math.Min(12, this.TotalColumnWidth) : this.TotalColumnWidth;
 
             // for excel, there will always be 1 row
             // however, for pdf, we need to work out how many rows we need to display
             // this could be 1 or more
-            this.ReportRows = this.exportType == ExportType.Excel ? 1 : Math.Ceiling((Convert.ToDecimal(this.TotalColumnWidth) / 12));
+            this.ReportRows = this.exportType == ExportType.Excel ? 1 : CountReportRows();
 
             // alternate background rows is only relevant to pdf
             this.RowBackgroundColour = this.ReportRows == 1 ? "White" : @"=IIF(ROWNUMBER(NOTHING) MOD 2, ""White"", ""WhiteSmoke"")";
 
             // total row creation first
             this.Grid.GridTotalRowCreating(this.Grid);
+        }
+
+        private decimal CountReportRows()
+        {
+            decimal Rows = 0;
+            int CurrentTablixColumn = 0;
+            for (int ColumnID = 0; ColumnID < this.TotalColumns; ColumnID++)
+            {
+                if (CurrentTablixColumn == 0)
+                {
+                    Rows++;
+                }
+                CurrentTablixColumn += this.Grid.GridColumns.ElementAt(ColumnID).Width;
+                if (ColumnID + 1 == this.TotalColumns || CurrentTablixColumn + this.Grid.GridColumns.ElementAt(ColumnID + 1).Width > this.TablixColumns)
+                {
+                    CurrentTablixColumn = 0;
+                }
+            }
+            return Rows;
         }
 
         /// <summary>
@@ -92,8 +111,8 @@ namespace SELDEVEX
             XML = XML.Replace("@@TablixRowMembersHeader@@", GenerateTablixRowMembersHeader());
             XML = XML.Replace("@@TablixRowMembersData@@", GenerateTablixRowMembersData());
             XML = XML.Replace("@@TablixRowMembersFooter@@", GenerateTablixRowMembersFooter());
-            XML = XML.Replace("@@ReportTitle@@", this.Grid.Title);
-            XML = XML.Replace("@@UserName@@", GenerateUserText());
+            XML = XML.Replace("@@ReportTitle@@", System.Security.SecurityElement.Escape(this.Grid.Title));
+            XML = XML.Replace("@@UserName@@", System.Security.SecurityElement.Escape(GenerateUserText()));
             XML = XML.Replace("@@SortOrder@@", GenerateSortOrder());
 
             // Assigning InnerXml parses the result again, so a fragment that is not well formed
@@ -136,7 +155,7 @@ namespace SELDEVEX
             response.End();
         }
         /// <summary>
-        /// Type names are read from the first item of DataListFilter, so an empty list throws here.
+        /// Type names are read from the first item of DataListFilter and are left out when the list is empty.
         /// ReportColumnID has to be a property name on the item type, or GetProperty returns null
         /// and this throws.
         /// </summary>
@@ -157,10 +176,13 @@ namespace SELDEVEX
                 strFields.Append(@"</DataField>");
                 strFields.AppendLine();
 
-                strFields.Append(@"<rd:TypeName>");
-                strFields.Append(this.Grid.DataListFilter[0].GetType().GetProperty(Column.ReportColumnID).PropertyType.FullName);
-                strFields.Append(@"</rd:TypeName>");
-                strFields.AppendLine();
+                if (this.Grid.DataListFilter.Cast<object>().Any())
+                {
+                    strFields.Append(@"<rd:TypeName>");
+                    strFields.Append(this.Grid.DataListFilter[0].GetType().GetProperty(Column.ReportColumnID).PropertyType.FullName);
+                    strFields.Append(@"</rd:TypeName>");
+                    strFields.AppendLine();
+                }
 
                 strFields.Append(@"</Field>");
             }
