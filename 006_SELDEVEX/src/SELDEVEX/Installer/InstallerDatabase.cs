@@ -266,7 +266,7 @@ namespace SELDEVEX.Installer
 
             // xtype values are char(2), so one-letter types come back padded ("P ", "V "), which
             // is why the cases below carry a trailing space.
-            dhInstallDatabase.SQLQuery = "SELECT Name, XType FROM Sysobjects WHERE XType In ('P','V','TF','FN','AF','FS') UNION SELECT Name ,'AS' from sys.assemblies WHERE IS_User_Defined= 1";
+            dhInstallDatabase.SQLQuery = "SELECT Name, XType, 0 AS DropOrder FROM Sysobjects WHERE XType In ('P','V','TF','IF','FN','FT','AF','FS') UNION SELECT Name ,'AS', 1 from sys.assemblies WHERE IS_User_Defined= 1 ORDER BY DropOrder";
 
             foreach (DataRow ObjectRow in dhInstallDatabase.CreateDataTable().Rows)
             {
@@ -283,6 +283,8 @@ namespace SELDEVEX.Installer
                         break;
 
                     case "TF":
+                    case "IF":
+                    case "FT":
                         DropBuilder.Append("FUNCTION ");
                         break;
 
@@ -572,8 +574,8 @@ namespace SELDEVEX.Installer
             dhInstallDatabase.SQLQuery = "SELECT * FROM SystemVersion";
             VersionView Row = dhInstallDatabase.CreateRecord<VersionView>();
 
-            // The version is compared as a string by RunPatchScript, for example "1.2.10" sorts
-            // before "1.2.9".
+            // The version is compared numerically by RunPatchScript, for example "1.2.10" sorts
+            // after "1.2.9".
             this.CurrentVersion = Row.Major + "." + Row.Minor + "." + Row.Revision;
         }
 
@@ -584,16 +586,16 @@ namespace SELDEVEX.Installer
 
             string PatchPath = FileHelper.ApplicationPath("Database\\Upgrade");
 
-            // Scripts run in file-name order. The first three dot-separated parts of a name form
+            // Scripts run in version order. The first three dot-separated parts of a name form
             // its version, so a name with fewer than three dots throws.
-            foreach (var row in Directory.GetFiles(PatchPath).OrderBy(f => f))
+            foreach (var row in Directory.GetFiles(PatchPath).OrderBy(f => PatchVersion(f)).ThenBy(f => f))
             {
                 string FileName = Path.GetFileName(row);
                 string Version = FileName.Split('.')[0] + "." + FileName.Split('.')[1] + "." + FileName.Split('.')[2];
 
                 // Scripts equal to the current version run too, so a script for that version runs
                 // again on each upgrade.
-                if (Version.CompareTo(CurrentVersion) >= 0)
+                if (PatchVersion(row).CompareTo(new System.Version(CurrentVersion)) >= 0)
                 {
                     if (BackgroundWorkerInstall != null)
                         BackgroundWorkerInstall.ReportProgress(0, "Database - Run Upgrade Scripts - " + row );
@@ -604,6 +606,12 @@ namespace SELDEVEX.Installer
                     dhInstallDatabase.RunSQL();
                 }
             }
+        }
+
+        private static System.Version PatchVersion(string path)
+        {
+            string[] parts = Path.GetFileName(path).Split('.');
+            return new System.Version(parts[0] + "." + parts[1] + "." + parts[2]);
         }
 
         #endregion
