@@ -88,11 +88,12 @@ namespace SELDEVEX.Installer
             this.BackgroundWorkerInstall.ReportProgress(1, "Process Agent - Restart Service");
             ServiceController service = new ServiceController(this.ServiceName);
 
-            // Status is read once and not refreshed, so after Stop() the second check still sees
-            // Running and Start() is not reached unless the service was already stopped.
+            // After Stop() the status is awaited until Stopped, so the second check sees the
+            // refreshed status and Start() is reached.
             if (service.Status == ServiceControllerStatus.Running)
             {
                 service.Stop();
+                service.WaitForStatus(ServiceControllerStatus.Stopped);
             }
             if (service.Status == ServiceControllerStatus.Stopped)
             {
@@ -148,15 +149,12 @@ namespace SELDEVEX.Installer
 
         public void ExecuteCommand(string Command)
         {
-            // The /K switch keeps cmd.exe open after the command finishes, so the shell has to be
-            // closed explicitly afterwards.
-            var psi = new ProcessStartInfo("cmd.exe", "/K " + Command) { CreateNoWindow = true, UseShellExecute = true };
+            // The /C switch closes cmd.exe once the command finishes.
+            var psi = new ProcessStartInfo("cmd.exe", "/C " + Command) { CreateNoWindow = true, UseShellExecute = true };
             var process = Process.Start(psi);
 
-            // Runs without waiting for cmd to exit; the fixed 20 second pause is the only time
-            // allowed for InstallUtil, so a slower install is still running when the next step
-            // begins.
-            System.Threading.Thread.Sleep(20000); //wait for a 20 sec.
+            // Waits for cmd to exit, so InstallUtil has finished before the next step begins.
+            process.WaitForExit();
             process.CloseMainWindow();
         }
 
