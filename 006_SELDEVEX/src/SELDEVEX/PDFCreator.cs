@@ -87,6 +87,7 @@ namespace SELDEVEX
 
         public void AddTextBoxWithLabel(string LabelText, string TextBoxName, float TextBoxXAxisStartPosition, float TextBoxWidth, int NumberOfLines, string TextBoxText)
         {
+            NewPageCheck((LabelFontSize + 3) * NumberOfLines);
             CreateLabel(LabelText, LabelFontSize, 0);
             CreateTextBox(TextBoxName, TextBoxXAxisStartPosition, TextBoxWidth, NumberOfLines, TextBoxText);
         }
@@ -98,6 +99,7 @@ namespace SELDEVEX
 
         public void AddDropDownWithLabel(string[] DataValues, string LabelText, string CheckBoxName, float CheckBoxXAxisStartPosition, float CheckBoxWidth, string DefaultText, bool IsMultiSelect)
         {
+            NewPageCheck(IsMultiSelect ? LabelFontSize * 5 : LabelFontSize + 3);
             CreateLabel(LabelText, LabelFontSize, 0);
             CreateDropDown(DataValues, CheckBoxName, CheckBoxXAxisStartPosition, CheckBoxWidth, DefaultText, IsMultiSelect);
         }
