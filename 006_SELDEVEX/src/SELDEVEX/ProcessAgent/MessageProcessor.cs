@@ -122,7 +122,7 @@ namespace SELDEVEX.ProcessAgent
                 ProcessAgentHelper.UpdateProcessAgentStatus(ProcessAgentHelper.ProcessAgentStatusTypeID.Running, "Unexpected Error Occurred while processing email: " + ex.Message + ex.StackTrace);
 
                 //Set value of Email Status
-                SetEmailStatus(Email.EmailStatusID.SentFailed, ex.InnerException.InnerException.Message);
+                SetEmailStatus(Email.EmailStatusID.SentFailed, ex.InnerException != null && ex.InnerException.InnerException != null ? ex.InnerException.InnerException.Message : (ex.InnerException ?? ex).Message);
                 CountOfFailedEmails++;
             }
             finally 
