@@ -77,14 +77,21 @@ namespace SELDEVEX.ProcessAgent
                 }
                 catch (Exception ex)
                 {
-                    //Capture the entire General Exception, centralise error reporting.
-                    string Message = ex.Message + ex.StackTrace;
+                    try
+                    {
+                        //Capture the entire General Exception, centralise error reporting.
+                        string Message = ex.Message + ex.StackTrace;
 
-                    //Write to Event Viewer
-                    EventLog.WriteEntry(Message, EventLogEntryType.Information);
+                        //Write to Event Viewer
+                        EventLog.WriteEntry(Message, EventLogEntryType.Information);
 
-                    //Update the Process Agent Status with the error
-                    ProcessAgentHelper.UpdateProcessAgentStatus(ProcessAgentHelper.ProcessAgentStatusTypeID.Running, "Unexpected Error Occurred while procesing message: " + ex.Message + ex.StackTrace);
+                        //Update the Process Agent Status with the error
+                        ProcessAgentHelper.UpdateProcessAgentStatus(ProcessAgentHelper.ProcessAgentStatusTypeID.Running, "Unexpected Error Occurred while procesing message: " + ex.Message + ex.StackTrace);
+                    }
+                    catch (Exception)
+                    {
+                        Thread.Sleep(10000);
+                    }
                 }
             }
         }

@@ -37,8 +37,8 @@ namespace SELDEVEX.ProcessAgent
 
         private void ProcessQueue()
         {
-            // An exception sets the failed status and error text but skips PostProcess, so a task
-            // that throws is not moved to history by this pass.
+            // An exception sets the failed status and error text and, when a task was picked, runs
+            // PostProcess so that task is moved to history by this pass.
             while (true)
             {
                 try
@@ -49,6 +49,7 @@ namespace SELDEVEX.ProcessAgent
                     {
                         Process();
                         PostProcess();
+                        CurrentlyProcessedTask = null;
                     }
                     else
                         Thread.Sleep(10000);
@@ -58,10 +59,23 @@ namespace SELDEVEX.ProcessAgent
                 }
                 catch (Exception ex)
                 {
-
-                    CurrentlyProcessedTaskStatusID = ProcessAgentHelper.ProcessAgentTaskHistoryStatusID.Failed;
-                    ErrorMessage = ex.Message + ex.StackTrace;
-                    ProcessAgentHelper.UpdateProcessAgentStatus(ProcessAgentHelper.ProcessAgentStatusTypeID.Running, "Unexpected Error Occurred: " + ex.Message + ex.StackTrace);
+                    try
+                    {
+                        CurrentlyProcessedTaskStatusID = ProcessAgentHelper.ProcessAgentTaskHistoryStatusID.Failed;
+                        ErrorMessage = ex.Message + ex.StackTrace;
+                        if (CurrentlyProcessedTask != null)
+                        {
+                            PostProcess();
+                            CurrentlyProcessedTask = null;
+                        }
+                        else
+                            EventLog.WriteEntry(ErrorMessage, EventLogEntryType.Error);
+                        ProcessAgentHelper.UpdateProcessAgentStatus(ProcessAgentHelper.ProcessAgentStatusTypeID.Running, "Unexpected Error Occurred: " + ex.Message + ex.StackTrace);
+                    }
+                    catch (Exception)
+                    {
+                        Thread.Sleep(10000);
+                    }
                 }
 
 
@@ -76,9 +90,9 @@ namespace SELDEVEX.ProcessAgent
         /// </summary>
         protected void PreProcess()
         {
-            FindNextTaskToProcess();
-
             Messages = new List<int>();
+
+            FindNextTaskToProcess();
         }
 
         /// <summary>
@@ -142,6 +156,9 @@ namespace SELDEVEX.ProcessAgent
                 return;
             }
 
+
+            ErrorMessage = "The Task does not have any enabled Events of a handled type.";
+            CurrentlyProcessedTaskStatusID = ProcessAgentHelper.ProcessAgentTaskHistoryStatusID.Failed;
 
             foreach (ProcessAgentTaskEventView eventView in EventList)
             {
