@@ -236,7 +236,7 @@ namespace SELDEVEX
 
         public static bool CurrentRequestContainsString(string ValueToCheck)
         {
-            if (HttpContext.Current.Request.UrlReferrer.AbsolutePath.Contains(ValueToCheck) || HttpContext.Current.Request.Path.Contains(ValueToCheck))
+            if ((HttpContext.Current.Request.UrlReferrer != null && HttpContext.Current.Request.UrlReferrer.AbsolutePath.Contains(ValueToCheck)) || HttpContext.Current.Request.Path.Contains(ValueToCheck))
             {
                 return true;
             }
