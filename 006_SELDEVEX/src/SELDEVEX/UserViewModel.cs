@@ -169,8 +169,8 @@ namespace SELDEVEX
 
             // Create the Staff/Student User               
             DataHelper Database = new DataHelper();
-            Database.SQLQuery = "SELECT MAX(UserID) FROM [User] WHERE CreatedBy LIKE '%' + @UserName + '%'";
-            Database.AddParameter("@UserName", SessionHelper.GetSessionValue(SessionHelper.SessionVariable.UserFullName), System.Data.SqlDbType.VarChar);
+            Database.SQLQuery = "SELECT MAX(UserID) FROM [User] WHERE UserName = @UserName";
+            Database.AddParameter("@UserName", vUserView.UserName, System.Data.SqlDbType.VarChar);
             int UserID = int.Parse(Database.ExecuteScalar());
 
             if (PermissionGroupType == Permission.PermissionGroupType.Staff)
