@@ -106,7 +106,12 @@ namespace SELDEVEX
                         DataHelper DataHelper = new DataHelper();
                         DataHelper.SQLQuery = "SELECT " + xmlColumn.ForeignKeyColumn + " FROM " + xmlColumn.ForeignKeyTable + " WHERE " + xmlColumn.ColumnName + " = @ColumnData";
                         DataHelper.AddParameter("ColumnData", ColumnData, SqlDbType.VarChar);
-                        xmlColumn.ForeignKeyData = DataHelper.ExecuteScalar();
+                        string ForeignKeyData = DataHelper.ExecuteScalar();
+                        xmlColumn.ForeignKeyData = ForeignKeyData == null ? null : ForeignKeyData
+                                       .Replace("&", "&amp;")
+                                       .Replace("<", "&lt;")
+                                       .Replace(">", "&gt;")
+                                       .Replace("\"", "&quot;");
                     }
                 }
             }
@@ -138,6 +143,8 @@ namespace SELDEVEX
         public void InitialiseSave(XmlNode TableNode)
         {
             DataViewName = TableNode.Attributes["DataViewName"].InnerXml;
+            Type DataViewType = Type.GetType(DataViewName);
+            if (DataViewType == null || !typeof(baseView).IsAssignableFrom(DataViewType)) { throw new ArgumentException("The Data View " + DataViewName + " is not a valid data view"); }
             TableName = TableNode.Attributes["Name"].InnerXml;
             if (!LegitimateSaveTable.Contains(TableName)) { throw new ArgumentException("The Table " + TableName + " is not a valid table"); }
 
@@ -167,7 +174,7 @@ namespace SELDEVEX
                 item.ColumnName = Node.Attributes["Name"].InnerXml;
                 if (Node.Attributes["Data"] != null) { item.ColumnData = Node.Attributes["Data"].InnerXml.Replace("&amp;", "&").Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", "\""); }
                 if (Node.Attributes["ForeignKeyColumn"] != null) { item.ForeignKeyColumn = Node.Attributes["ForeignKeyColumn"].InnerXml; }
-                if (Node.Attributes["ForeignKeyData"] != null) { item.ForeignKeyData = Node.Attributes["ForeignKeyData"].InnerXml; }
+                if (Node.Attributes["ForeignKeyData"] != null) { item.ForeignKeyData = Node.Attributes["ForeignKeyData"].InnerXml.Replace("&amp;", "&").Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", "\""); }
                 if (Node.Attributes["ForeignKeyTable"] != null) { item.ForeignKeyTable = Node.Attributes["ForeignKeyTable"].InnerXml; }
                 if (Node.Attributes["IsPrimaryKey"] != null) { item.IsPrimaryKey = Convert.ToBoolean(Node.Attributes["IsPrimaryKey"].InnerXml); }
                 if (Node.Attributes["UseForeignKey"] != null) { item.UseForeignKey = Convert.ToBoolean(Node.Attributes["UseForeignKey"].InnerXml); }
