@@ -88,9 +88,8 @@ namespace SELDEVEX
 
             sb.Append("</assembly>");
 
-            // The text is encoded as ASCII, so any character outside that range is written as '?'
-            // in the downloaded .imp file.
-            CodeLibrary.DownloadFile(Encoding.ASCII.GetBytes(sb.ToString()), Filename + ".imp");
+            // The text is encoded as UTF-8 to match the encoding declared in the XML header.
+            CodeLibrary.DownloadFile(Encoding.UTF8.GetBytes(sb.ToString()), Filename + ".imp");
         }
 
         #endregion
