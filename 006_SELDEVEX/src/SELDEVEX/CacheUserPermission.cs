@@ -70,7 +70,7 @@ namespace SELDEVEX
             keyValues.Add(PermissionType.ToString());
             keyValues.Add(PermissionName);
 
-            bool boolValue = bool.Parse(GetCacheValue(keyValues));
+            bool.TryParse(GetCacheValue(keyValues), out bool boolValue);
 
             return boolValue;
         }
@@ -82,7 +82,7 @@ namespace SELDEVEX
             keyValues.Add(PermissionType.ToString());
             keyValues.Add("Dashboard" + DashboardID.ToString());
 
-            bool boolValue = bool.Parse(GetCacheValue(keyValues));           
+            bool.TryParse(GetCacheValue(keyValues), out bool boolValue);           
 
             return boolValue;
         }

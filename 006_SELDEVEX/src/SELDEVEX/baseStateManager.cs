@@ -76,12 +76,12 @@ namespace SELDEVEX
             if (System.Web.HttpContext.Current.Session["UserID"] != null && CacheType == cacheType.Session)
             {
                 RefreshCache(CacheName, CacheKey);
-                return System.Web.HttpContext.Current.Session[CacheName + "~" + CacheKey].ToString();
+                return System.Web.HttpContext.Current.Session[CacheName + "~" + CacheKey] as string;
             }
             else if (CacheType == cacheType.Application)
             {
                 RefreshCache(CacheName, CacheKey);
-                return System.Web.HttpContext.Current.Application[CacheName + "~" + CacheKey].ToString();
+                return System.Web.HttpContext.Current.Application[CacheName + "~" + CacheKey] as string;
             }
             else
             {
