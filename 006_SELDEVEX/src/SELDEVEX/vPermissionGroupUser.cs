@@ -51,12 +51,12 @@ namespace SELDEVEX
         public override void PreAddNew()
         {            
             // The referring page decides which key RecordID fills: the user from the user detail
-            // page, the group from the group detail page. A request with no referrer throws here.
-            if (System.Web.HttpContext.Current.Request.UrlReferrer.AbsolutePath.Contains("Account/ManageUserDetail") == true)
+            // page, the group from the group detail page. A request with no referrer fills neither.
+            if (System.Web.HttpContext.Current.Request.UrlReferrer != null && System.Web.HttpContext.Current.Request.UrlReferrer.AbsolutePath.Contains("Account/ManageUserDetail") == true)
             {
                 UserID = int.Parse(URLHelper.GetRequestValue(URLHelper.RequestParameter.RecordID));
             }
-            if (System.Web.HttpContext.Current.Request.UrlReferrer.AbsolutePath.Contains("Account/PermissionGroupDetail") == true)
+            if (System.Web.HttpContext.Current.Request.UrlReferrer != null && System.Web.HttpContext.Current.Request.UrlReferrer.AbsolutePath.Contains("Account/PermissionGroupDetail") == true)
             {
                 PermissionGroupID = int.Parse(URLHelper.GetRequestValue(URLHelper.RequestParameter.RecordID));
             }
