@@ -84,7 +84,10 @@ namespace OneGradeImportService.Helpers
                         TraceMsg("DeleteOldFiles error=" + ex.Message);
                         // Debugger.Break only pauses when a debugger is attached; a failed delete
                         // is logged and the loop moves on to the next file.
-                        Debugger.Break();
+                        if (Debugger.IsAttached)
+                        {
+                            Debugger.Break();
+                        }
                     }
                 }
                 if (FilesDeleted > 0)
