@@ -110,7 +110,7 @@ namespace EvreMex
             string myRes = "";
             if (string.IsNullOrEmpty(ImportServicePath))
             {
-                myRes = ImportServicePathDefault + @"\" + ImportServiceNamePrefix + ".EXE";
+                myRes = ImportServicePathWithSuffix() + @"\" + ImportServiceNamePrefix + ".EXE";
             }
             else
             {
