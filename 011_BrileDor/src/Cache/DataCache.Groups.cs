@@ -9,7 +9,7 @@ namespace BrileDor.Cache
         {
             /// <summary>
             /// Returns false unless the group sizes check passes and the parameter lookup both
-            /// succeeds and has an Exception with a non-null InnerException.
+            /// succeeds and carries no Exception.
             /// </summary>
             static public bool IsOnlyAdministratorsCreateAdhocGroups()
             {
@@ -20,9 +20,8 @@ namespace BrileDor.Cache
                     string academicYear = SystemCache.GetSelectedYear();
 
                     BaseDTO dtoResult = ParameterMGR.GetParameterValue(academicYear, ParameterMGR.Parameters.ArchitectureOnlyAdministratorsCreateAdhocGroups);
-                    // dtoResult.Exception is dereferenced with no null check, so a result that
-                    // carries no Exception throws here.
-                    if (dtoResult.Exception.InnerException == null)
+                    // A result that carries an Exception returns false here.
+                    if (dtoResult.Exception != null)
                     {
                         return isOnlyAdministratorsCreateAdhocGroups;
                     }
