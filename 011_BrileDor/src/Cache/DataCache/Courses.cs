@@ -84,7 +84,9 @@ namespace BrileDor.Cache.DataCache
             catch (Exception ex)
             {
                 var dummy = ex.Message;
-                Debugger.Break();
+                if (Debugger.IsAttached)
+                    Debugger.Break();
+                throw;
             }
             return courseList;
         }
@@ -147,7 +149,9 @@ namespace BrileDor.Cache.DataCache
             catch (Exception ex)
             {
                 var dummy = ex.Message;
-                Debugger.Break();
+                if (Debugger.IsAttached)
+                    Debugger.Break();
+                throw;
             }
             return courseList;
         }
