@@ -39,13 +39,16 @@ namespace BrileDor.Cache.DataCache
             {
 
                 string err = e.Message;
-                System.Diagnostics.Debugger.Break();
+                if (System.Diagnostics.Debugger.IsAttached)
+                {
+                    System.Diagnostics.Debugger.Break();
+                }
             }
         }
 
         /// <summary>
         /// Returns the grade headings for a year, loading them once per session and year. Never
-        /// returns null: a failed load or an exception gives an empty list.
+        /// returns null: a failed load gives an empty list, and an exception is passed to the caller.
         /// </summary>
         public static List<GradesHeadingDTO> LoadGradeHeadingsForYear(HttpContext context, string academicYearID)
         {
@@ -83,7 +86,11 @@ namespace BrileDor.Cache.DataCache
             {
 
                 string err = e.Message;
-                System.Diagnostics.Debugger.Break();
+                if (System.Diagnostics.Debugger.IsAttached)
+                {
+                    System.Diagnostics.Debugger.Break();
+                }
+                throw;
             }
 
             return list;
