@@ -96,7 +96,10 @@ namespace BrileDor.Cache.DataCache
             }
             catch (Exception ex)
             {
-                Debugger.Break();
+                Trace.TraceError("LoadAllStaff failed: " + ex);
+                if (Debugger.IsAttached)
+                    Debugger.Break();
+                throw;
             }
             return staffList;
         }
@@ -159,7 +162,10 @@ namespace BrileDor.Cache.DataCache
             }
             catch (Exception ex)
             {
-                Debugger.Break();
+                Trace.TraceError("LoadStaffForCourse failed: " + ex);
+                if (Debugger.IsAttached)
+                    Debugger.Break();
+                throw;
             }
             return staffList;
         }
