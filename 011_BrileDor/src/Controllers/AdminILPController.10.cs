@@ -213,8 +213,6 @@ namespace BrileDor.Controllers
                     // other exception type escapes this method.
                     var result = manager.DeleteCommentTypeItem(userID, ID);
 
-                    result.Success = true;
-
                     if (result.Success)
                         model.SuccessMsg = "Comment Type Deleted";
                     else
@@ -629,8 +627,6 @@ namespace BrileDor.Controllers
                     // Only SqlException is caught and turned into a failed model. Other exceptions
                     // escape this method.
                     var result = manager.DeleteCommentReasonItem(userID, ID);
-
-                    result.Success = true;
 
                     if (result.Success)
                         model.SuccessMsg = "Comment Reason Deleted";
