@@ -639,6 +639,7 @@ namespace BrileDor.Controllers
                         int changesDone = 0;
 
                         BaseDTO saveDto = null;
+                        BaseDTO failedDto = null;
 
                         foreach (var vmPermissionGroup in vmList)
                         {
@@ -883,16 +884,20 @@ namespace BrileDor.Controllers
                                     break; //Break out of FOREACH when found the MATCH (Don't look at rest of existing Permission Groups)
                                 }
                             }
+                            if (failedDto == null && saveDto != null && !saveDto.Success)
+                            {
+                                failedDto = saveDto;
+                            }
                         }
 
                         // Zero changes counts as success, so an unedited grid submit returns a
                         // message instead of an error.
-                        if (changesDone <= 0)
+                        if (changesDone <= 0 && failedDto == null)
                         {
                             vm.IsSuccess = true;
                             vm.SuccessMsg = "There are No changes to Save";
                         }
-                        else if (saveDto.Success)
+                        else if (failedDto == null)
                         {
                             vm.IsSuccess = true;
 
@@ -908,8 +913,8 @@ namespace BrileDor.Controllers
                         else
                         {
                             vm.IsSuccess = false;
-                            vm.FriendlyMsg = saveDto.FriendlyMsg;
-                            vm.ErrorMsg = saveDto.ErrMsg;
+                            vm.FriendlyMsg = failedDto.FriendlyMsg;
+                            vm.ErrorMsg = failedDto.ErrMsg;
                         }
                     }
                     catch (SqlException e)
