@@ -118,7 +118,7 @@ namespace BrileDor.Controllers
                         }
 						#endregion
                         
-                        baseVM.IsSuccess = true;
+                        baseVM.IsSuccess = myResDTO.Success;
                         if (updatedCount == 1)
                         {
                             baseVM.SuccessMsg = "Fixed Page Control updated";
@@ -496,7 +496,6 @@ namespace BrileDor.Controllers
                     // *** Perform Deletion ***
                     // Delete it from Database
                     BaseDTO myResDTO = myILPMaintMGR.DeleteFixedPageControlLookupItem(updaterUserID, ID);
-                    myResDTO.Success = true;
                     if (myResDTO.Success)
                     {
                         baseVM.SuccessMsg = "ILP Control Lookup Item Deleted";
@@ -619,11 +618,13 @@ namespace BrileDor.Controllers
                 }
                 else if (editMode == "EDIT_LIVE")
                 {
-                    System.Diagnostics.Debugger.Break();
+                    if (System.Diagnostics.Debugger.IsAttached)
+                        System.Diagnostics.Debugger.Break();
                 }
                 else if (editMode == "DISCARD_DRAFT")
                 {
-                    System.Diagnostics.Debugger.Break();
+                    if (System.Diagnostics.Debugger.IsAttached)
+                        System.Diagnostics.Debugger.Break();
                 }
 
 
@@ -651,7 +652,8 @@ namespace BrileDor.Controllers
                 else if (bReadOnly)
                 // -------------------------------------------------------------
                 {
-                    System.Diagnostics.Debugger.Break();
+                    if (System.Diagnostics.Debugger.IsAttached)
+                        System.Diagnostics.Debugger.Break();
                 }
                 // -------------------------------------------------------------
                 else
