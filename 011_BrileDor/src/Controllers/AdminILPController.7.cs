@@ -632,11 +632,11 @@ namespace BrileDor.Controllers
 
                         // "-999" stands for the new control in the order list. For example,
                         // "12,-999,15" with new id 40 becomes "12,40,15".
-                        if (mgrResult.ResultID > 0
+                        if (dataItem.PageControlId > 0
                             && !string.IsNullOrEmpty(idListForReOrder)
                             && idListForReOrder.Contains("-999"))
                         {
-                            idListForReOrder = idListForReOrder.Replace("-999", mgrResult.ResultID.ToString());
+                            idListForReOrder = idListForReOrder.Replace("-999", dataItem.PageControlId.ToString());
                         }
 
                         // The reorder runs after the control is saved. If it fails, the request
