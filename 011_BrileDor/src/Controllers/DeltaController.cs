@@ -114,6 +114,7 @@ namespace BrileDor.Controllers {
                     if (studentLoginDetails.IsVAStudent ||
                         studentLoginDetails.IsEMStudent) {
                         cargoValue = studentLoginDetails.StudentRef;
+                        studentRef = cargoValue;
                     }
                     else {
                         success = false;
@@ -659,6 +660,10 @@ namespace BrileDor.Controllers {
                                                          int changeAgainstValue) {
             string methodFullname = this.PathGet(_ClassName);
             HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, methodFullname);
+            if (!CanViewStudent(context, methodFullname, deltaStudentRef)) {
+                String UserRedirectURL = SecurityHelper.PermissionRedirectURL(this, _StaffPermission, CallType.SYNCH);
+                return JavaScript(UserRedirectURL);
+            }
             String connectionString = this.GetConnectionString();
             string selectedYear = SystemCache.GetSelectedYear();
             UserDetsDTO userLoginDetails = SecurityHelper.GetUserLoginDetails(context);
@@ -791,6 +796,10 @@ namespace BrileDor.Controllers {
                 viewModelBase.SuccessMsg = "No data read (missing Studentref)";
             }
             else {
+                if (!CanViewStudent(context, methodFullname, StudentRef)) {
+                    String UserRedirectURL = SecurityHelper.PermissionRedirectURL(this, _StaffPermission, CallType.SYNCH);
+                    return JavaScript(UserRedirectURL);
+                }
                 string selectedYear = SystemCache.GetSelectedYear();
                 String connectionString = this.GetConnectionString();
                 DeltaInterventionListDTO deltaInterventionListDTO = new DeltaMGR(SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.UI)).LoadStudentInterventions(
@@ -865,6 +874,19 @@ namespace BrileDor.Controllers {
         }
 
         #endregion Action - Read from SP (Category Bands Ajax Read)
+
+        private bool CanViewStudent(HttpContext context, string methodFullname, string studentRef) {
+            if (SecurityHelper.CheckUserAndPermission(context, this, methodFullname, _StaffPermission)) {
+                return true;
+            }
+            if (!SecurityHelper.CheckUserAndPermission(context, this, methodFullname, _StudentPermission)) {
+                return false;
+            }
+            StudentDetsDTO studentLoginDetails = SecurityHelper.GetStudentLoginDetails(context);
+            return (studentLoginDetails != null) &&
+                   !string.IsNullOrEmpty(studentRef) &&
+                   (studentLoginDetails.StudentRef == studentRef);
+        }
 
     } // End Controller.''
 
