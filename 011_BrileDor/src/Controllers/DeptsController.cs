@@ -33,12 +33,12 @@ namespace BrileDor.Controllers
         private string _MissingStaffIdMsg = "Staff ID is missing";
 
         /// <summary>
-        /// This is a relative redirect, so it resolves to AllDepartments under the current
-        /// controller path.
+        /// This redirects to the AllDepartments action of this controller, whatever the request
+        /// path looks like.
         /// </summary>
         public ActionResult Index()
         {
-            return Redirect("AllDepartments");
+            return RedirectToAction("AllDepartments");
         }
 
         //
