@@ -33,7 +33,7 @@ namespace BrileDor.Controllers
 
         #region PerformGetSysInfo
 
-        [AllowAnonymous]
+        [Authorize]
         public ActionResult SysInfo()
         {
 
@@ -570,7 +570,7 @@ namespace BrileDor.Controllers
 
             string lSelectedYear = SystemCache.GetSelectedYear();
 
-            string lSelectedYearForExtLink = lSelectedYear.Replace("/", "").Replace("\\", "");
+            string lSelectedYearForExtLink = String.IsNullOrEmpty(lSelectedYear) ? "" : lSelectedYear.Replace("/", "").Replace("\\", "");
 
             if (!String.IsNullOrEmpty(lSelectedYear))
             {
