@@ -64,11 +64,11 @@ namespace BrileDor.Controllers
 
             // The learning aim ID must be positive. Zero or a negative value returns the
             // missing-ID message.
-            if (ID > 0)
+            if (result.Success && ID > 0)
             {
                 result.Success = true;
             } 
-            else
+            else if (result.Success)
             {
                 result.Success = false;
                 result.FriendlyMsg = result.ErrMsg = _MissingIdMsg;
