@@ -515,7 +515,7 @@ namespace BrileDor.Controllers
                     deptIDsStr = string.Join(",", deptIDs);
                 }
 
-                BaseDTO results = teachingGroupsMGR.ModifyGroup(academicYear, loggedInStaffIdInt, "VA", groupID, courseID, ownerID, groupCode, groupTitle, deptIDsStr);
+                BaseDTO results = teachingGroupsMGR.ModifyGroup(academicYear, loggedInStaffIdInt, typeOfData, groupID, courseID, ownerID, groupCode, groupTitle, deptIDsStr);
                 if (results.Success)
                 {
                     resultsVM.IsSuccess = true;
