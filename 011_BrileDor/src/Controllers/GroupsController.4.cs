@@ -160,6 +160,8 @@ namespace BrileDor.Controllers
                     // The mode saved here is the transformed value, and USE_CURRENT restores
                     // exactly this value on later requests.
                     context.Session["STUDENTS_CARGO_EMVA"] = cargoValue;
+                    // The list from the previous selection no longer matches the saved selection
+                    context.Session[_SessionKeyStudentBeingEditedVA] = null;
                 }
             }
 
@@ -544,7 +546,7 @@ namespace BrileDor.Controllers
                                 }
 
                                 // A failed load keeps the selection already saved in session, but
-                                // the student list in session is not replaced.
+                                // the student list in session stays cleared.
                                 if ((sDTOlist.Success == true))
                                 {
                                     // Calculate the Counts for the Header
@@ -650,7 +652,7 @@ namespace BrileDor.Controllers
                                     if ((groupCategory == "ENGLISH") || (groupCategory == "MATHS"))
                                     {
                                         // This redirect returns before the student list is loaded
-                                        // or counted, so the VA list in session is left unchanged.
+                                        // or counted, so no VA list is stored in session for it.
                                         return RedirectToAction("EMStudents", "Groups", new
                                         {
                                             groupCategory = groupCategory, mode = mode, groupID = groupID, cargoValue = cargoValue, tab = tab
