@@ -153,6 +153,8 @@ namespace BrileDor.Controllers
                     ctx.Session["STUDENTS_YEAR_EMVA"] = yearRef;
                     ctx.Session["STUDENTS_MODE_EMVA"] = mode;
                     ctx.Session["STUDENTS_CARGO_EMVA"] = cargoValue;
+                    // The list from an earlier load no longer matches these keys until this load succeeds
+                    ctx.Session[_SessionKeyStudentBeingEditedEM] = null;
                 }
             }
             #endregion
