@@ -650,7 +650,7 @@ namespace BrileDor.Controllers
                         }
                     }
 
-                    if (model.IsSuccess)
+                    if (model.IsSuccess && apiret != null)
                     {
                         // Convert to View Model
                         students = StudentGridViewModel.CopyDatabaseToViewModel(apiret.DTOlist);
