@@ -244,7 +244,7 @@ namespace BrileDor.Controllers
 			}
 
 			// stop the save if user tries sending data they aren't allowed to save, "hacking" say
-			if (logonDetails.IsAdmin == false && IsUserMemberOfGroup(d.First().GroupID) == false)
+			if (logonDetails.IsAdmin == false && d.Select(x => x.GroupID).Distinct().Any(gid => IsUserMemberOfGroup(gid) == false))
 			{
 				return Json(new { success = false, error = "You are not a member of this group" });
 			}
@@ -483,6 +483,18 @@ namespace BrileDor.Controllers
 			var dalObject = new TC.DAL.DataMGT.MarkBookMGR(sp);
 
 			var logonDetails = SecurityHelper.GetUserLoginDetails(context);
+
+			// staff only, members of the group unless admin, and only admins may change student feedback
+			if (!SecurityHelper.CheckUserAndPermission(context, this, MethodName, TC.DAL.Utils.OGWPermission.Permission.Staff)
+				|| (logonDetails.IsAdmin == false && (IsUserMemberOfGroup(payload.GroupId) == false
+					|| (payload.FeedbackStudent ?? "") != ((await dalObject.GetEnrolmentElementById(payload.EnrolmentElementId)).TryGetValue("FeedbackStudent", out object storedFeedback) ? storedFeedback as string ?? "" : ""))))
+			{
+				return new TC.DAL.DataMGT.MarkBookMGR.Result
+				{
+					Success = false,
+					Error = "You do not have permission to save this",
+				};
+			}
 
 			// Check if the markbook is locked for this group
 			BL.MarkbookData mbd = new BL.MarkbookData();
