@@ -180,6 +180,10 @@ namespace BrileDor.Controllers
                 {
                     ModelState.AddModelError("", "Response Category not saved. Description already exists");
                 }
+                else
+                {
+                    ModelState.AddModelError("", "Server Error Skills response category not created");
+                }
             }
             catch (Exception e)
             {
@@ -267,6 +271,10 @@ namespace BrileDor.Controllers
                         ModelState.AddModelError("", "A unique constraint violation occurred.");
                         return Json(new[] { skillsAnswerType }.ToDataSourceResult(request, ModelState));
             }
+                    else
+                    {
+                        ModelState.AddModelError("", "Update operation failed due to server error");
+                    }
                 }
                 catch (Exception e)
                 {
