@@ -44,8 +44,8 @@ namespace BrileDor.Controllers
             string procName = this.PathGet(_ClassName);
             HttpContext context = Helpers.SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
 
-            bool isStudentMode = Helpers.SystemHelper.IsStudentMode(mode);
-            if (isStudentMode || mode.ToUpper() == "STUDENT")
+            bool isStudentMode = mode != null && Helpers.SystemHelper.IsStudentMode(mode);
+            if (isStudentMode || (mode != null && mode.ToUpper() == "STUDENT"))
             {
                 productType = "ALL";
             }
@@ -127,7 +127,7 @@ namespace BrileDor.Controllers
                 }
             }
 
-            while (cargoValue.Contains("TRANSFORMED_AMPERSAND"))
+            while (cargoValue != null && cargoValue.Contains("TRANSFORMED_AMPERSAND"))
             {
                 cargoValue = cargoValue.Replace("TRANSFORMED_AMPERSAND", "&");
             }
@@ -1050,6 +1050,11 @@ namespace BrileDor.Controllers
             string procName = this.PathPost(_ClassName);
             HttpContext context = Helpers.SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
 
+            if (!Helpers.SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
+            {
+                return JavaScript(Helpers.SecurityHelper.PermissionRedirectURL(this, _StaffPermission));
+            }
+
             BaseViewModel result = new BaseViewModel();
             result.IsSuccess = true;
 
@@ -1235,6 +1240,11 @@ namespace BrileDor.Controllers
         {
             string procName = this.PathPost(_ClassName);
             HttpContext context = Helpers.SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName);
+
+            if (!Helpers.SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission))
+            {
+                return JavaScript(Helpers.SecurityHelper.PermissionRedirectURL(this, _StaffPermission));
+            }
 
             BaseViewModel result = new BaseViewModel();
             result.IsSuccess = true;
