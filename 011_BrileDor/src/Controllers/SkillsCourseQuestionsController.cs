@@ -189,7 +189,10 @@ namespace BrileDor.Controllers
 
             SessionParams param = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.LONG);
             if (skillsCourseQuestion.CourseID < 1)
-                Debugger.Break();
+            {
+                ModelState.AddModelError("", "Course ID cannot be nothing");
+                return Json(new[] { skillsCourseQuestion }.ToDataSourceResult(request, ModelState));
+            }
 
             //validate the view model
             if (ModelState.IsValid)
