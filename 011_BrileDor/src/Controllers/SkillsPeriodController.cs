@@ -169,7 +169,8 @@ namespace BrileDor.Controllers
 						// Audit rows are written only when the update reports success. Each entry
 						// in Changes gives one audit row keyed by the period ID and the changed
 						// column.
-						if (mgr.UpdateSkillsPeriod(dto) && skillsPeriod.Changes != null)
+						bool updated = mgr.UpdateSkillsPeriod(dto);
+						if (updated && skillsPeriod.Changes != null)
 						{
 							foreach (Change chg in skillsPeriod.Changes)
 							{
@@ -188,7 +189,7 @@ namespace BrileDor.Controllers
 
 							}
 						}
-						else
+						else if (!updated)
 						{
 							ModelState.AddModelError("", "Update operation failed due to no rows writing");
 						}
