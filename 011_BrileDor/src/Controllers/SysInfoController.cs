@@ -164,7 +164,7 @@ namespace BrileDor.Controllers
 
         }
 
-        [AllowAnonymous]
+        [Authorize]
         public ActionResult SysInfo()
         {
             String ThisControllerName = this.PathGet(_ClassName);
