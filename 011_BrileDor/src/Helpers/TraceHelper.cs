@@ -357,7 +357,9 @@ namespace BrileDor.Helpers
                     }
                     catch (Exception ex)
                     {
+#if DEBUG
                         System.Diagnostics.Debugger.Break(); // dump us into the debugger (only when app is compiled in debug also)
+#endif
                     }
 
                 }
@@ -405,7 +407,9 @@ namespace BrileDor.Helpers
                         }
                         catch (Exception ex)
                         {
+#if DEBUG
                             System.Diagnostics.Debugger.Break(); // dump us into the debugger (only when app is compiled in debug also)
+#endif
                         }
                     }
                 }
