@@ -77,10 +77,10 @@ namespace BrileDor.Helpers
             {
                 WriteToLog(sessionID, journeyLocation, trace);
             }
-            else
+            else if (FolderExists)
             {
-                // Recreates the file if it was deleted after construction; if the folder is
-                // missing this call throws out of LogTrace.
+                // Recreates the file if it was deleted after construction; the write is skipped
+                // when the folder was missing at construction.
                 using (File.Create(FullTraceFilePath))
                 {
                 }
