@@ -1406,20 +1406,19 @@ namespace BrileDor.Models
                 // shown in the row.
                 int thisweek = changeAgainstValue;
 
-                var newOverallScore = 0;
+                decimal newOverallScore = 0;
                 if (!string.IsNullOrEmpty(dto.DeltaOverallScore))
                 {
-                    // Convert.ToInt32 on a string accepts whole numbers only, parsed with the
-                    // current culture. A value such as "2.5" throws FormatException here, unlike
-                    // the decimal conversion used for the sorting field below. An empty or null
+                    // Convert.ToDecimal on a string is parsed with the current culture, the same
+                    // as the decimal conversion used for the sorting field below. An empty or null
                     // score counts as 0 in the explanation, while the sorting field stays null.
-                    newOverallScore = Convert.ToInt32(dto.DeltaOverallScore);
+                    newOverallScore = Convert.ToDecimal(dto.DeltaOverallScore);
                 }
 
-                var previousOverallScore = 0;
+                decimal previousOverallScore = 0;
                 if (!string.IsNullOrEmpty(dto.DeltaOverallScoreTrend))
                 {
-                    previousOverallScore = Convert.ToInt32(dto.DeltaOverallScoreTrend);
+                    previousOverallScore = Convert.ToDecimal(dto.DeltaOverallScoreTrend);
                 }
 
                 var totalScore = newOverallScore - previousOverallScore;
