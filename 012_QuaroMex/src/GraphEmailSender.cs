@@ -59,13 +59,12 @@ namespace QuaroMex
                 throw new ArgumentException("PfxPassword is required.", nameof(dto.PfxPassword));
 
             // MachineKeySet stores the private key in the machine store rather than the user
-            // profile; PersistKeySet leaves it there after the certificate is released.
+            // profile; the key is removed from there when the certificate is released.
             var certificate = new X509Certificate2(
                 dto.PfxPath,
                 dto.PfxPassword,
                 X509KeyStorageFlags.MachineKeySet
-                | X509KeyStorageFlags.Exportable
-                | X509KeyStorageFlags.PersistKeySet);
+                | X509KeyStorageFlags.Exportable);
 
 
 
@@ -104,8 +103,7 @@ namespace QuaroMex
                 pfxBytes,
                 dto.Password,
                 X509KeyStorageFlags.MachineKeySet
-                | X509KeyStorageFlags.Exportable
-                | X509KeyStorageFlags.PersistKeySet);
+                | X509KeyStorageFlags.Exportable);
 
 
 
