@@ -19,6 +19,13 @@ namespace TCDAL.Tests
             Assert.StartsWith("Error retrieving LicienceKeys", ex.Message);
         }
 
+        [Fact]
+        public void CustomReportQueryThatFailsThrowsRatherThanReturningNoRows()
+        {
+            var reports = new POCCustomReports("test", "Server=127.0.0.1,1;Database=OneGrade;Connect Timeout=2");
+            Assert.ThrowsAny<Exception>(() => reports.ExecuteSQL("SELECT 1"));
+        }
+
         [Theory]
         [InlineData("NOTAKEY", "VA")]
         [InlineData("NOT A LICENCE KEY", "XX")]
