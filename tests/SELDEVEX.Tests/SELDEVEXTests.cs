@@ -107,6 +107,19 @@ public class SELDEVEXTests
     }
 
     [Fact]
+    public void CollegeStructureTabsCheckCollegeStructureSelection()
+    {
+        var tabs = typeof(OneGradeWeb.SearchController).GetMethods().Where(m => m.Name.StartsWith("TabCollegeStructureSelection_")).ToList();
+        Assert.Equal(2, tabs.Count);
+        foreach (var tab in tabs)
+        {
+            var attribute = (PermissionAttribute)tab.GetCustomAttributes(typeof(PermissionAttribute), false).Single();
+            var permissions = (List<Permission>)typeof(PermissionAttribute).GetProperty("Permissions", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(attribute);
+            Assert.Equal(new[] { "College Structure Selection" }, permissions.Select(p => p.PermissionName));
+        }
+    }
+
+    [Fact]
     public void WebsiteInstallReusesAPoolLeftInIIS()
     {
         string root = Path.Combine(Path.GetTempPath(), "seldevex-" + Guid.NewGuid());
