@@ -140,4 +140,16 @@ public class SELDEVEXTests
         }
         Directory.Delete(root, true);
     }
+
+    [Fact]
+    public void SectionQueryEndingInAFilterTakesTheFilterAsAParameter()
+    {
+        var context = new HttpContext(new HttpRequest("", "http://localhost/Reporting", ""), new HttpResponse(new StringWriter()));
+        System.Web.SessionState.SessionStateUtility.AddHttpSessionStateToContext(context, new System.Web.SessionState.HttpSessionStateContainer("g3", new System.Web.SessionState.SessionStateItemCollection(), new HttpStaticObjectsCollection(), 20, true, HttpCookieMode.UseCookies, System.Web.SessionState.SessionStateMode.InProc, false));
+        HttpContext.Current = context;
+        var section = new DashboardSection { DashboardFilters = new List<DashboardFilter> { new DashboardFilter { FilterCode = "College", Filter = "ABC" } } };
+
+        Assert.Equal("SELECT * FROM vStudent WHERE CollegeCode = @College", section.ApplyFilterToSQL("SELECT * FROM vStudent WHERE CollegeCode = @@College"));
+        Assert.Equal("ABC", section.SQLQueryParameters.Single(p => p.Tag == "@College").ReplaceValue);
+    }
 }
