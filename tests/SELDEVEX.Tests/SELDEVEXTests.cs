@@ -152,4 +152,20 @@ public class SELDEVEXTests
         Assert.Equal("SELECT * FROM vStudent WHERE CollegeCode = @College", section.ApplyFilterToSQL("SELECT * FROM vStudent WHERE CollegeCode = @@College"));
         Assert.Equal("ABC", section.SQLQueryParameters.Single(p => p.Tag == "@College").ReplaceValue);
     }
+
+    [Fact]
+    public void FolderDeleteKeepsAnIgnoredSubfolder()
+    {
+        string root = Path.Combine(Path.GetTempPath(), "seldevex-" + Guid.NewGuid());
+        Directory.CreateDirectory(Path.Combine(root, "Logs"));
+        Directory.CreateDirectory(Path.Combine(root, "Bin"));
+        File.WriteAllText(Path.Combine(root, "Logs", "Today.txt"), "log");
+        File.WriteAllText(Path.Combine(root, "Bin", "Old.dll"), "old");
+
+        FileHelper.DeleteAllFilesFromFolder(root, new string[0], new[] { Path.Combine(root, "Logs") });
+
+        Assert.False(Directory.Exists(Path.Combine(root, "Bin")));
+        Assert.Equal("log", File.ReadAllText(Path.Combine(root, "Logs", "Today.txt")));
+        Directory.Delete(root, true);
+    }
 }
