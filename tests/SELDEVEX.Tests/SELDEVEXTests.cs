@@ -168,4 +168,16 @@ public class SELDEVEXTests
         Assert.Equal("log", File.ReadAllText(Path.Combine(root, "Logs", "Today.txt")));
         Directory.Delete(root, true);
     }
+
+    public class LinkRow : baseView
+    {
+        public string Link { get; set; }
+    }
+
+    [Fact]
+    public void ExternalLinkWithASpaceStaysOneQuotedHref()
+    {
+        var button = new GridButton { ButtonType = GridButton.buttonType.Link, UseExternalLink = true, UseExternalLinkColumnID = "Link" };
+        Assert.Equal("href=\"https://intranet/Course Guide.pdf?a=1&amp;b=2\"", button.LinkURL(new LinkRow { Link = "https://intranet/Course Guide.pdf?a=1&b=2" }, "ID", null));
+    }
 }
