@@ -34,6 +34,16 @@ public class SELDEVEXTests
         Assert.Equal("Account/ManageUserDetail?RecordID=7&Tab=2&AcademicYearCode=2324", url);
     }
 
+    [Fact]
+    public void GroupMembershipAddedWithoutAReferrerKeepsItsKeys()
+    {
+        HttpContext.Current = new HttpContext(new HttpRequest("", "http://localhost/Account/ManageUserDetail?RecordID=9", "RecordID=9"), new HttpResponse(new StringWriter()));
+        var membership = new vPermissionGroupUser { UserID = 5, PermissionGroupID = 3 };
+        membership.PreAddNew();
+        Assert.Equal(5, membership.UserID);
+        Assert.Equal(3, membership.PermissionGroupID);
+    }
+
     public class Row : baseView
     {
         public string Name { get; set; }
