@@ -10,6 +10,7 @@ using System.Web.Routing;
 using System.Web.SessionState;
 using BrileDor.Controllers;
 using BrileDor.Helpers;
+using BrileDor.Models;
 using IxdeRex;
 using Kendo.Mvc.UI;
 using Microsoft.Owin.Host.SystemWeb;
@@ -138,6 +139,19 @@ namespace BrileDor.Tests
             var controller = new MarkbookMaintController { Url = new UrlHelper(new RequestContext(new HttpContextWrapper(context), new RouteData())) };
             controller.MarkbookMaint_GroupElements_AjaxRead(new DataSourceRequest(), 1);
             Assert.Equal("page", SessionHelper.GetLastUserOperation(context).LastUrl);
+        }
+
+        [Fact]
+        public void CommentTypeDeleteReportsTheManagersFailure()
+        {
+            Setting("OGP_CONNECTION_STRING", "Data Source=localhost,1;Connect Timeout=2");
+            var context = NewRequest();
+            context.Session["KEEPCACHE_SELECTED_YEAR"] = "2324";
+            SecurityHelper.SetUserLoginDetails(context, new UserDetsDTO { IsLoggedInOk = true, WebPlusLicenceKeyOk = true, ILPLicenceKeyOk = true, IsStaff = true, IsAdmin = true, StaffID = "7", UserId = 7 });
+            var controller = new AdminILPController { Url = new UrlHelper(new RequestContext(new HttpContextWrapper(context), new RouteData())) };
+            var model = (BaseViewModel)((JsonResult)controller.ILPMaint_CommentType_AjaxDelete(new DataSourceRequest(), 5)).Data;
+            Assert.False(model.IsSuccess);
+            Assert.Contains("SQL error", model.FriendlyMsg);
         }
 
         [Fact]
