@@ -155,6 +155,17 @@ namespace BrileDor.Tests
         }
 
         [Fact]
+        public void FixedPageControlUpdateReportsTheManagersFailure()
+        {
+            Setting("OGP_CONNECTION_STRING", "Data Source=localhost,1;Connect Timeout=2");
+            var context = NewRequest();
+            SecurityHelper.SetUserLoginDetails(context, new UserDetsDTO { IsLoggedInOk = true, WebPlusLicenceKeyOk = true, ILPLicenceKeyOk = true, IsStaff = true, IsAdmin = true, StaffID = "7", UserId = 7 });
+            var controller = new AdminILPController { Url = new UrlHelper(new RequestContext(new HttpContextWrapper(context), new RouteData())) };
+            var result = (JsonResult)controller.ILPMaint_FixedPageControls_AjaxUpdate(new DataSourceRequest(), new ILPMaintPageControlViewModel { ID = 3, Label = "Notes" }, 2);
+            Assert.IsType<DataSourceResult>(result.Data);
+        }
+
+        [Fact]
         public void PastStudentRedirectCarriesTheParametersOfItsAction()
         {
             var result = (RedirectToRouteResult)new GroupsController().PastIndividualStudent("S1");
