@@ -166,6 +166,13 @@ namespace BrileDor.Tests
         }
 
         [Fact]
+        public void DepartmentsRootGoesToAllDepartmentsOfItsController()
+        {
+            var result = (RedirectToRouteResult)new DeptsController().Index();
+            Assert.Equal("AllDepartments", result.RouteValues["action"]);
+        }
+
+        [Fact]
         public void PastStudentRedirectCarriesTheParametersOfItsAction()
         {
             var result = (RedirectToRouteResult)new GroupsController().PastIndividualStudent("S1");
