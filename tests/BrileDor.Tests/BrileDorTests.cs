@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Collections.Specialized;
 using System.Configuration;
 using System.IO;
@@ -178,6 +179,14 @@ namespace BrileDor.Tests
             var result = (RedirectToRouteResult)new GroupsController().PastIndividualStudent("S1");
             var action = typeof(GroupsController).GetMethod((string)result.RouteValues["action"]);
             Assert.Equal(action.GetParameters().Select(p => p.Name).Take(4), result.RouteValues.Keys.Except(new[] { "action", "controller" }));
+        }
+
+        [Fact]
+        public void SkillsGridReadWithoutAModeReachesItsPermissionCheck()
+        {
+            var context = NewRequest();
+            var controller = new SkillsController { Url = new UrlHelper(new RequestContext(new HttpContextWrapper(context), new RouteData())) };
+            Assert.IsType<JavaScriptResult>(controller.SkillsGrid_AjaxRead(new DataSourceRequest(), "VA", null, 1, null));
         }
     }
 }
