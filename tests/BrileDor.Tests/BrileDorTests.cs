@@ -188,5 +188,13 @@ namespace BrileDor.Tests
             var controller = new SkillsController { Url = new UrlHelper(new RequestContext(new HttpContextWrapper(context), new RouteData())) };
             Assert.IsType<JavaScriptResult>(controller.SkillsGrid_AjaxRead(new DataSourceRequest(), "VA", null, 1, null));
         }
+
+        [Fact]
+        public void DeltaGridTakesAFractionalOverallScore()
+        {
+            var dto = new StudentDTO { StudentRef = "S1", DeltaOverallScore = "12.5", DeltaOverallScoreTrend = "7", LatestDataWeek = 20 };
+            var row = Assert.Single(StudentDeltaGridViewModel.CopyDatabaseToViewModelDeltaStudents(new List<StudentDTO> { dto }, 4, 2));
+            Assert.EndsWith("12.5 (Week 20) - 7 (Week 16) = <b>5.5</b>", row.ScoreExplanation);
+        }
     }
 }
