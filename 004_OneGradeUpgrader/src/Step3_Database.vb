@@ -73,7 +73,7 @@ Public Class Step3_Database
             ' The folder location is only required when the empty-database box is clear. That box
             ' starts unticked, and Load fills in a default folder.
             If chkEmptyDBalreadyexists.Checked = False Then
-                If String.IsNullOrWhiteSpace(txtDBFolderLocation.Text) Then ErrMsg = ErrMsg & "Please complete the DB folder location"
+                If String.IsNullOrWhiteSpace(txtDBFolderLocation.Text) Then ErrMsg = ErrMsg & "Please complete the DB folder location." & vbCrLf
             End If
             If String.IsNullOrWhiteSpace(txtServer.Text) Then ErrMsg = ErrMsg & "Please complete the Server Name." & vbCrLf
             If String.IsNullOrWhiteSpace(txtDatabase.Text) Then ErrMsg = ErrMsg & "Please complete the Database Name." & vbCrLf
@@ -98,6 +98,7 @@ Public Class Step3_Database
             ' any exist.
             If Len(ErrMsg) > 0 Then
                 MsgBox(ErrMsg, MsgBoxStyle.Information, "SQL Connection")
+                GlobalVariables.ValidSQLConnectionString = False
             Else
                 LocalConn = New SqlConnection()
                 If LocalConn.State = ConnectionState.Closed Then
@@ -130,6 +131,7 @@ Public Class Step3_Database
                         CanUpgrade = False
                         GlobalVariables.ValidSQLConnectionString = False
                     Finally
+                        LocalConn.Close()
                         LocalConn = Nothing
                         Cursor.Current = Cursors.Default
                     End Try
@@ -157,7 +159,6 @@ Public Class Step3_Database
                 Dim CollationCheckResults As String = CollationCheck()
                 If Len(CollationCheckResults) > 0 Then
                     MsgBox(CollationCheckResults, MsgBoxStyle.Exclamation, "Database Collation Issue")
-                    CanUpgrade = True
                 End If
             End If
 
@@ -186,8 +187,8 @@ Public Class Step3_Database
                             lblTestConnection.Text = "The connection test to the SQL Server OneGrade database was successful"
                             TimerDisplay.Enabled = True
                             ' This is the only place that enables Next. Changes to the server,
-                            ' database, user name and password, or clicks and key presses on the
-                            ' two checkboxes, disable it again. Next therefore only stays on after
+                            ' database, user name, password, timeout and folder location, or clicks
+                            ' and key presses on the two checkboxes, disable it again. Next therefore only stays on after
                             ' a full successful test with the current entries.
                             Main.btnNext.Enabled = True
                             GlobalVariables.DBAlreadyExists = True
@@ -230,6 +231,7 @@ Public Class Step3_Database
             Catch ex As Exception
                 MsgBox("There was a problem retrieving the default Schema for the user account." & vbCrLf & ex.Message)
             Finally
+                LocalConn.Close()
                 LocalConn = Nothing
                 Cursor.Current = Cursors.Default
             End Try
@@ -293,6 +295,7 @@ Public Class Step3_Database
             Catch ex As Exception
                 MsgBox("There was a problem retrieving the Compatability Level." & vbCrLf & ex.Message)
             Finally
+                LocalConn.Close()
                 LocalConn = Nothing
                 Cursor.Current = Cursors.Default
             End Try
@@ -321,6 +324,7 @@ Public Class Step3_Database
             Catch ex As Exception
                 MsgBox("There was a problem retrieving the Server Collation." & vbCrLf & ex.Message)
             Finally
+                LocalConn.Close()
                 LocalConn = Nothing
                 Cursor.Current = Cursors.Default
             End Try
@@ -351,6 +355,7 @@ Public Class Step3_Database
             Catch ex As Exception
                 MsgBox("There was a problem retrieving the Database Collation." & vbCrLf & ex.Message)
             Finally
+                LocalConn.Close()
                 LocalConn = Nothing
                 Cursor.Current = Cursors.Default
             End Try
@@ -403,6 +408,7 @@ Public Class Step3_Database
             Catch ex As Exception
                 MsgBox("There was a problem retrieving the Database Tables Collation." & vbCrLf & ex.Message)
             Finally
+                LocalConn.Close()
                 LocalConn = Nothing
                 Cursor.Current = Cursors.Default
             End Try
@@ -428,7 +434,7 @@ Public Class Step3_Database
 
         SQLServer = txtServer.Text
         SQLLogin = txtUserName.Text
-        SQLPass = txtPassword.Text
+        SQLPass = QuoteConnectionValue(txtPassword.Text)
         TimeOut = txttimeout.Text
 
         ' UseSQLAuth holds True, so this first branch runs when Win Auth is ticked and builds a
@@ -451,6 +457,10 @@ Public Class Step3_Database
         End Select
 
         Return SQLConnectionString
+    End Function
+
+    Private Function QuoteConnectionValue(Value As String) As String
+        Return """" & Value.Replace("""", """""") & """"
     End Function
 
     Private Sub btnSelectLocation_Click(sender As Object, e As EventArgs) Handles btnSelectLocation.Click
@@ -502,6 +512,12 @@ Public Class Step3_Database
         Main.btnNext.Enabled = False
     End Sub
     Private Sub txtPassword_TextChanged(sender As Object, e As EventArgs) Handles txtPassword.TextChanged
+        Main.btnNext.Enabled = False
+    End Sub
+    Private Sub txttimeout_TextChanged(sender As Object, e As EventArgs) Handles txttimeout.TextChanged
+        Main.btnNext.Enabled = False
+    End Sub
+    Private Sub txtDBFolderLocation_TextChanged(sender As Object, e As EventArgs) Handles txtDBFolderLocation.TextChanged
         Main.btnNext.Enabled = False
     End Sub
     Private Sub chkWinAuth_MouseClick(sender As Object, e As MouseEventArgs) Handles chkWinAuth.MouseClick
@@ -613,6 +629,7 @@ Public Class Step3_Database
                     '' the current version is lower than the minimum version required
                     VersionCheck = "The Database Version (" & CurrentVersion.ToString & ") is lower than expected.  The minimum version this upgrader requires is (" & MinVersion.ToString & ")  Please contact ZalreRex for a suitable update."
             End Select
+            If Len(VersionCheck) = 0 Then
             Select Case CurrentVersion.CompareTo(MaxVersion)
                 Case 0
                     '' the current version is equal to this upgrader version
@@ -624,6 +641,7 @@ Public Class Step3_Database
                     '' the current version is lower than the Maximum version this upgrader is expecting and thus it is acceptable to upgrade
                     VersionCheck = ""
             End Select
+            End If
 
         Catch ex As Exception
             VersionCheck = "There was a problem reading the Version Numbers of the System." & vbCrLf & ex.Message
