@@ -173,6 +173,7 @@ Public Class Step3_Database
                     Catch ex As Exception
                         MsgBox("The Database does not exist or a connection cannot be made to it." & vbCrLf & "Please clear all objects from the database " & vbCrLf & "or alternatively allow the installer to create a new database." & vbCrLf & ex.Message)
                     Finally
+                        Connection2.Dispose()
                         Connection2 = Nothing
                         System.Windows.Forms.Cursor.Current = Cursors.Default
                     End Try
@@ -263,10 +264,10 @@ Public Class Step3_Database
 
                 If netInstance.Split("."c).Length - 1 >= 3 Then
                     ' IP address so use this format
-                    st = "Data Source = " & netInstance & ";Network Library=DBMSSOCN;Initial Catalog = " & ODA_Databasename & ";User ID=" & SQLNetworkLoginName & ";Password=" & SQLNetworkPassword & ";Connect Timeout=" & SQL_Timeout & ""
+                    st = "Data Source = " & netInstance & ";Network Library=DBMSSOCN;Initial Catalog = " & ODA_Databasename & ";User ID=" & SQLNetworkLoginName & ";Password=""" & SQLNetworkPassword.Replace("""", """""") & """;Connect Timeout=" & SQL_Timeout & ""
 
                 Else
-                    st = "Server=" & netInstance & ";Database=" & ODA_Databasename & ";User Id=" & SQLNetworkLoginName & ";Password=" & SQLNetworkPassword & ";Connect Timeout=" & SQL_Timeout & ""
+                    st = "Server=" & netInstance & ";Database=" & ODA_Databasename & ";User Id=" & SQLNetworkLoginName & ";Password=""" & SQLNetworkPassword.Replace("""", """""") & """;Connect Timeout=" & SQL_Timeout & ""
 
                 End If
 
