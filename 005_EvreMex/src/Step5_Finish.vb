@@ -50,6 +50,7 @@ Public Class Step5_Finish
         Catch ex As Exception
             GlobalVariables.StopInstall = True
             MsgBox("There was a problem copying the Application files" & ControlChars.CrLf & ex.Message)
+            Return False
         End Try
         Return True
 
@@ -81,6 +82,7 @@ Public Class Step5_Finish
         Catch ex As Exception
             GlobalVariables.StopInstall = True
             MsgBox("There was a problem copying the DB configuration file" & ControlChars.CrLf & ex.Message)
+            Return False
         End Try
         Return True
 
@@ -257,6 +259,7 @@ Public Class Step5_Finish
                 Cursor.Current = Cursors.Default
                 MsgBox("There was a problem creating the database." & ControlChars.CrLf & ex.Message)
             Finally
+                sqlconn.Dispose()
                 sqlconn = Nothing
             End Try
         End If
@@ -315,6 +318,7 @@ Public Class Step5_Finish
                 Cursor.Current = Cursors.Default
                 MsgBox("The Database is not empty or does not exist.  Please clear all objects from the database " & ControlChars.CrLf & "or alternatively allow the installer to create a new database." & ControlChars.CrLf & ex.Message)
             Finally
+                sqlconn.Dispose()
                 sqlconn = Nothing
             End Try
         End If
@@ -348,6 +352,7 @@ Public Class Step5_Finish
             GlobalVariables.StopInstall = True
             Cursor.Current = Cursors.Default
             MsgBox("There was a problem reading / executing database scripts." & ControlChars.CrLf & ex.Message)
+            Return False
         End Try
         Success = True
         Return Success
@@ -582,13 +587,13 @@ Public Class Step5_Finish
                     ";Network Library=DBMSSOCN" &
                     ";Initial Catalog = " & databasename &
                     ";User ID=" & DBWinAuth_Username &
-                    ";Password=" & DBWinAuth_Password &
+                    ";Password=""" & DBWinAuth_Password.Replace("""", """""") & """" &
                     ";Connect Timeout=" & ConnectionTimeOut & ""
             Else
                 Result = "Server=" & ServerName &
                     ";Database=" & databasename &
                     ";User Id=" & DBWinAuth_Username &
-                    ";Password=" & DBWinAuth_Password &
+                    ";Password=""" & DBWinAuth_Password.Replace("""", """""") & """" &
                     ";Connect Timeout=" & ConnectionTimeOut & ""
             End If
         End If
