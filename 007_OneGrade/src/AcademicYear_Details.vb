@@ -209,7 +209,7 @@ Public Class AcademicYear_Details
         UpdateData = True
         Dim GradingDB As DBConnectionString = New DBConnectionString
         Dim DBConnection As String = GradingDB.DatabaseConnectionString
-        ' When ConnectionOK is False nothing is written and the function still returns True.
+        ' When ConnectionOK is False nothing is written and the function returns False.
         If GradingDB.ConnectionOK Then
             Try
                 Using myConnection As SqlClient.SqlConnection _
@@ -234,6 +234,8 @@ Public Class AcademicYear_Details
             Finally
 
             End Try
+        Else
+            UpdateData = False
         End If
         UpdateData = UpdateData
     End Function
@@ -281,7 +283,7 @@ Public Class AcademicYear_Details
     End Function
 
     ''' <summary>
-    ''' Returns 1 when validation failed (message shown, stay on this record), 3 when a change was
+    ''' Returns 1 when validation or the save failed (stay on this record), 3 when a change was
     ''' written and the grid refreshed, and 4 when nothing had changed.
     ''' </summary>
     Private Function DataAction_Update() As Integer
@@ -289,7 +291,10 @@ Public Class AcademicYear_Details
         Dim msg As String = ValidateData()
         If msg = "" Then
             If HasDataChanged() Then
-                UpdateData(ID)
+                If Not UpdateData(ID) Then
+                    DataAction_Update = 1
+                    Exit Function
+                End If
                 AcademicYear.ExtendedDataGridView1.RefreshGrid()
                 AcademicYear.ExtendedDataGridView1.SelectRecord(ID)
                 intRowType = -1
