@@ -297,6 +297,8 @@ Public Class CAQualTypeGrade_Details
             Finally
 
             End Try
+        Else
+            blnSuccess = False
         End If
 
         Return blnSuccess
@@ -353,7 +355,7 @@ Public Class CAQualTypeGrade_Details
     End Function
 
     ''' <summary>
-    ''' Returns 1 when validation fails and a message has been shown, 3 when a change was written
+    ''' Returns 1 when validation or the save fails and a message has been shown, 3 when a change was written
     ''' and the grid refreshed, and 4 when nothing changed. Callers branch on these exact values.
     ''' </summary>
     Private Function DataAction_Update() As Integer
@@ -364,7 +366,9 @@ Public Class CAQualTypeGrade_Details
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 'Save changes
-                UpdateData(ID)
+                If Not UpdateData(ID) Then
+                    Return 1
+                End If
 
                 'Refresh the current record so any changed data is visible
                 CAQualTypeGrade.ExtendedDataGridView1.RefreshGrid()
