@@ -48,6 +48,10 @@ Public Class CAQualType_Details
     ''' </summary>
     Private Sub LoadData(ByVal ID As Integer)
 
+        'Clear the values of the previous record before reading this one
+        intGradeBoundaryInflation = 0
+        intID = 0
+
         'Database and SQL
         Dim myDBConnection As New DBConnectionString
         Dim myConnectionString As String = myDBConnection.DatabaseConnectionString
@@ -108,6 +112,8 @@ Public Class CAQualType_Details
             SelectedRowIndex = CAQualType.ExtendedDataGridView1.SelectedRowIndex
             Dim strText As String = CAQualType.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "QualTypeCode") & " - " & CAQualType.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "QualTypeDescription")
             txtCA_QualType.Text = strText
+        Else
+            txtGradeBoundaryInflation.Text = ""
         End If
 
     End Sub
@@ -150,7 +156,7 @@ Public Class CAQualType_Details
             Return True
         ElseIf txtGradeBoundaryInflation.Text <> Int(txtGradeBoundaryInflation.Text) Then
             Return True
-        ElseIf intGradeBoundaryInflation <> CInt(txtGradeBoundaryInflation.Text) Then
+        ElseIf intGradeBoundaryInflation <> CDbl(txtGradeBoundaryInflation.Text) Then
             Return True
         End If
 
@@ -373,13 +379,14 @@ Public Class CAQualType_Details
                 'Failed in known way so make sure the user knows and then exit
                 'this function with a return value of False (meaning failure to update data)
                 ErrMsgbox.Show("There was a problem saving the data to the database." & vbCrLf & ex.Message, ex.StackTrace)
-                ' Returning here skips the End If, so False is returned only when the database
-                ' call itself throws.
+                ' False is returned when the database call throws or the connection check fails.
                 UpdateData = False
                 Exit Function
             Finally
             End Try
 
+        Else
+            UpdateData = False
         End If
 
     End Function
@@ -455,7 +462,9 @@ Public Class CAQualType_Details
 
             'Update the record in the database (if necessary)
             If HasDataChanged() Then
-                UpdateData(ID)
+                If Not UpdateData(ID) Then
+                    Return 1
+                End If
                 ' The grid is reselected by record ID after refreshing so SelectedRecordID still
                 ' points at this record when Back or Next read it.
                 CAQualType.ExtendedDataGridView1.RefreshGrid()
