@@ -38,6 +38,9 @@ Public Class CollegeGenericTarget_Details
     End Sub
 
     Private Sub LoadData(ID As Integer)
+        intID = 0
+        decLevel2 = 0
+        decLevel3 = 0
 
         Dim objDBConnectionString As New DBConnectionString 'declare an object, call the instance method which handles this error
         Dim ConnectionString As String = objDBConnectionString.DatabaseConnectionString() 'passes the connection string back to here 
@@ -71,11 +74,10 @@ Public Class CollegeGenericTarget_Details
             End Try
         End If 'Connection string check
 
-        ' intID keeps its last value when no row is read, so the boxes are filled only once some
-        ' row has been found.
+        ' intID and the figures are reset above, so the boxes show zeros when no row is read.
+        txtLevel2.Text = decLevel2
+        txtLevel3.Text = decLevel3
         If intID > 0 Then
-            txtLevel2.Text = decLevel2
-            txtLevel3.Text = decLevel3
 
             'In case the grid that called this form is filtered 
             'And has few records in it.
@@ -186,7 +188,7 @@ Public Class CollegeGenericTarget_Details
             ' Saves any valid changes before stepping, so moving never loses an accepted edit.
             resultNumber = DataAction_Update()
             If resultNumber = 1 Then
-                ''No problem with validating the data
+                Exit Sub
             ElseIf resultNumber = 3 Then 'Data saved successfully
                 'start the TimerDisplay to control how long the message shows for
                 TimerDisplay.Interval = 4000
@@ -208,8 +210,7 @@ Public Class CollegeGenericTarget_Details
                 ' Nothing was saved, so the grid is unchanged and can step straight back.
                 CollegeGenericTarget.ExtendedDataGridView1.MoveBackRecord(True)
             End If 'handling datavalidation checks
-            ' The dialog always reloads from whatever row the grid has selected, including after
-            ' result 1.
+            ' The dialog reloads from whatever row the grid now has selected.
             ID = CollegeGenericTarget.ExtendedDataGridView1.SelectedRecordID
             LoadData(ID)
         Catch ex As Exception
@@ -225,7 +226,7 @@ Public Class CollegeGenericTarget_Details
             resultNumber = DataAction_Update()
 
             If resultNumber = 1 Then
-                ''No problem with validating the data
+                Exit Sub
             ElseIf resultNumber = 3 Then 'Data saved successfully
                 'start the TimerDisplay to control how long the message shows for
                 TimerDisplay.Interval = 4000
@@ -255,7 +256,7 @@ Public Class CollegeGenericTarget_Details
     End Sub
 
     ''' <summary>
-    ''' Returns True unless the command throws. CDec parses with the current culture.
+    ''' Returns True unless the connection string check fails or the command throws. CDec parses with the current culture.
     ''' </summary>
     Private Function UpdateData(ID As Integer) As Boolean
         UpdateData = True 'assume success
@@ -300,6 +301,8 @@ Public Class CollegeGenericTarget_Details
 
             End Try
 
+        Else
+            UpdateData = False
         End If
 
         UpdateData = UpdateData
@@ -307,7 +310,7 @@ Public Class CollegeGenericTarget_Details
     Private Sub btnSave_Click(sender As System.Object, e As System.EventArgs) Handles btnSave.Click
         Try
             If SaveData() Then
-                CAQualTypeGrade.Enabled = True
+                CollegeGenericTarget.Enabled = True
                 ' Setting this stops Details_Closing from asking again when Close runs next.
                 m_DataSaved = True
                 Me.Close()
@@ -348,7 +351,7 @@ Public Class CollegeGenericTarget_Details
     End Function
 
     ''' <summary>
-    ''' Returns 1 when validation fails, 3 when the row was saved, and 4 when input is valid but
+    ''' Returns 1 when validation or the save fails, 3 when the row was saved, and 4 when input is valid but
     ''' unchanged. The function starts at 4, so "nothing changed" counts as already saved.
     ''' </summary>
     Private Function DataAction_Update() As Integer
@@ -362,7 +365,7 @@ Public Class CollegeGenericTarget_Details
             If HasDataChanged() Then
                 ' Mapping and grid refresh run only after the UPDATE, so the procedures and the
                 ' reloaded grid see the new figures.
-                UpdateData(ID)
+                If Not UpdateData(ID) Then Return 1
                 MapEnrolmentsWithCALearningAims()
                 CollegeGenericTarget.ExtendedDataGridView1.RefreshGrid()
                 ' RefreshGrid reloads the rows, so the edited record is selected again by ID. Its
