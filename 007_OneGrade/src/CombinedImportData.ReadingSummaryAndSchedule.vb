@@ -53,7 +53,7 @@ Partial Public Class CombinedImportData
             SQLconn.Open()
 
             ' Open sits outside the Try, so a failed connection reaches the caller while a failed
-            ' update is swallowed. A Nothing strAcYrs is written as an empty string.
+            ' update is reported here. A Nothing strAcYrs is written as an empty string.
             Try
                 Using cmd As New SqlClient.SqlCommand("UPDATE Import SET LastImportedAcYrIDs = @AcYrs WHERE ID = " & intImportID, SQLconn)
                     cmd.Parameters.AddWithValue("@AcYrs", If(strAcYrs, ""))
@@ -63,7 +63,7 @@ Partial Public Class CombinedImportData
                 End Using
 
             Catch ex As Exception
-
+                ErrMsgbox.Show("The academic years could not be saved to the Import table." & vbNewLine & ex.Message, ex.StackTrace)
             End Try
 
         End Using
@@ -130,9 +130,13 @@ Partial Public Class CombinedImportData
         End Try
     End Sub
 
+    Private m_ViewFilterTip As ToolTip
+
     Private Sub ViewFilter(ByVal strTooltiptext)
 
+        If m_ViewFilterTip IsNot Nothing Then m_ViewFilterTip.Dispose()
         Dim Msg As New ToolTip
+        m_ViewFilterTip = Msg
         Msg.ToolTipTitle = "Field Problem:"
         Msg.UseFading = True
         Msg.UseAnimation = True
@@ -161,10 +165,9 @@ Partial Public Class CombinedImportData
 
     Private Sub CopyText()
         Try
-            ' A Nothing value or a clipboard failure is swallowed, so the menu click never raises.
             Clipboard.SetText(dgviewcell.Value.ToString())
         Catch ex As Exception
-
+            ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
 
     End Sub
@@ -211,12 +214,13 @@ Partial Public Class CombinedImportData
 
         Dim counter As Integer
         counter = 1
+        Dim skippedLines As Integer = 0
 
         Dim MyDataTable As Data.DataTable
         Dim MyDataColumn As Data.DataColumn
         Dim MyDataRow As Data.DataRow
 
-        Dim csvParser As New Microsoft.VisualBasic.FileIO.TextFieldParser(strFilePathandName)
+        Using csvParser As New Microsoft.VisualBasic.FileIO.TextFieldParser(strFilePathandName)
 
         'Add MyDataColumn by Giving it’s Data Type and ColumnName
 
@@ -227,8 +231,8 @@ Partial Public Class CombinedImportData
         MyDataTable = Nothing
 
         ' A line that ReadFields can't parse, or that fails while its row is filled, is skipped by
-        ' the empty Catch. It leaves no row and no counter step. An empty file leaves MyDataTable
-        ' as Nothing, and that is what's returned.
+        ' the Catch and counted for a warning after the loop. It leaves no row and no counter
+        ' step. An empty file leaves MyDataTable as Nothing, and that is what's returned.
         While Not csvParser.EndOfData
 
             'read in a line
@@ -292,8 +296,8 @@ Partial Public Class CombinedImportData
                     numColumns = linesOfText.GetUpperBound(0)
 
                     ' For imports 7 and 5 the file's fields start at spec entry 2 instead of entry
-                    ' 1. A line with more fields than the table has columns throws here. The empty
-                    ' Catch below then skips that line, and counter does not move on.
+                    ' 1. A line with more fields than the table has columns throws here. The
+                    ' Catch below then skips and counts that line, and counter does not move on.
                     For i = 0 To numColumns
 
                         If ImportID = 7 Or ImportID = 5 Then
@@ -327,14 +331,19 @@ Partial Public Class CombinedImportData
                 End If
 
             Catch
+                skippedLines = skippedLines + 1
 
             End Try
 
         End While
 
+        If skippedLines > 0 Then
+            MsgBox(skippedLines & " line(s) of the file could not be read and were not imported.", MsgBoxStyle.Exclamation, GlobalVariables.ApplicationName)
+        End If
+
         ' Remove throws if a column isn't in the table, so the spec for import 5 must define both
         ' names.
-        If ImportID = 5 Then
+        If ImportID = 5 AndAlso MyDataTable IsNot Nothing Then
             'Delete FORVUSID and LAESTAB columns for FFT
             MyDataTable.Columns.Remove("FORVUSID")
             MyDataTable.Columns.Remove("Laestab")
@@ -342,6 +351,7 @@ Partial Public Class CombinedImportData
 
         csvParser.Dispose()
         Return MyDataTable
+        End Using
 
         'Dont read in second row for ALPS data
 
@@ -610,6 +620,7 @@ Partial Public Class CombinedImportData
 
                 ' The UPDATE touches every schedule row whose job is an Import with this reference
                 ' ID.
+                Dim blnSaved As Boolean = False
                 Try
                     Using DBconn As New SqlClient.SqlConnection(connStr)
                         'The schedule of the import job
@@ -665,6 +676,7 @@ Partial Public Class CombinedImportData
                             cmd.CommandType = CommandType.Text
                             DBconn.Open()
                             cmd.ExecuteNonQuery()
+                            blnSaved = True
 
                             DBconn.Close()
                         End Using
@@ -675,10 +687,12 @@ Partial Public Class CombinedImportData
                 Finally
                     ' The label shows once for 5 seconds, then the Tick handler hides it and turns
                     ' the timer off.
-                    TimerDisplay.Interval = 5000
-                    lblSaveInformation.Text = "Saved successfully"
-                    lblSaveInformation.Visible = True
-                    TimerDisplay.Enabled = True
+                    If blnSaved Then
+                        TimerDisplay.Interval = 5000
+                        lblSaveInformation.Text = "Saved successfully"
+                        lblSaveInformation.Visible = True
+                        TimerDisplay.Enabled = True
+                    End If
                 End Try
             End If
         End If
