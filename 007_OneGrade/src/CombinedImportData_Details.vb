@@ -104,11 +104,14 @@ Public Class CombinedImportData_Details
 					End Using
 				Catch ex As Exception
 					ErrMsgbox.Show(ex.Message, ex.StackTrace)
+					Exit Sub
 				End Try
+			Else
+				MessageBox.Show("There was a problem connecting to the application database. The data source was not saved.")
+				Exit Sub
 			End If
 
-			' This runs whether the update ran, was skipped because the connection check failed,
-			' or raised an error.
+			' This runs only when the update ran.
 			CombinedImportData.txtDataSource.Text = cboDataSource.SelectedValue
 			CombinedImportData.Enabled = True
 			Me.Close()
