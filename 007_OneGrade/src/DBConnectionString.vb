@@ -83,6 +83,7 @@ Public Class DBConnectionString
                     ex.Message)
 
             Application.Exit()
+            Return strResult
         End Try
 
         ' Decrypt database Password from Collection
@@ -91,7 +92,7 @@ Public Class DBConnectionString
             ' differs.
             strDataBasePassword = EncryptDecrypt.Decrypt(collPassword(0).ToString, "<passphrase>")
         Catch ex As Exception
-            strDataBasePassword = collPassword(0).ToString
+            If collPassword.Any() Then strDataBasePassword = collPassword(0).ToString
         End Try
 
         ' Build connection string from collections
@@ -129,13 +130,13 @@ Public Class DBConnectionString
                                                         & "Network Library=DBMSSOCN;" _
                                                         & "Initial Catalog = " & collDataBaseName(0).ToString & ";" _
                                                         & "User ID=" & collUserName(0).ToString & ";" _
-                                                        & "Password=" & strDataBasePassword & ";" _
+                                                        & "Password=""" & strDataBasePassword.Replace("""", """""") & """;" _
                                                         & "Connect Timeout=" & strTimeout.ToString & ""
                     Else
                         strResult = "Server=" & collServerName(0).ToString & ";" _
                                                         & "Database=" & collDataBaseName(0).ToString & ";" _
                                                         & "User Id=" & collUserName(0).ToString & ";" _
-                                                        & "Password=" & strDataBasePassword & ";" _
+                                                        & "Password=""" & strDataBasePassword.Replace("""", """""") & """;" _
                                                         & "Connect Timeout=" & strTimeout.ToString & ""
                     End If
             End Select
