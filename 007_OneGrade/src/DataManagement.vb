@@ -158,9 +158,9 @@ Public Class DataManagement
         Dim strCon As String = dbcs.DatabaseConnectionString
 
         Using conn As New SqlConnection(strCon)
-            conn.Open()
             Try
                 Cursor.Current = Cursors.WaitCursor
+                conn.Open()
 
                 ' This removes every Enrolment row for the year in a single statement, with
                 ' nothing on this screen to restore them.
@@ -218,9 +218,9 @@ Public Class DataManagement
         Dim strCon As String = dbcs.DatabaseConnectionString
 
         Using conn As New SqlConnection(strCon)
-            conn.Open()
             Try
                 Cursor.Current = Cursors.WaitCursor
+                conn.Open()
 
                 ' This removes every EngMatEnrolment row for the year.
                 strExecSQL = "DELETE EngMatEnrolment FROM EngMatEnrolment WHERE AcademicYearID = @AcademicYearID"
@@ -266,9 +266,9 @@ Public Class DataManagement
         Dim strCon As String = dbcs.DatabaseConnectionString
 
         Using conn As New SqlConnection(strCon)
-            conn.Open()
             Try
                 Cursor.Current = Cursors.WaitCursor
+                conn.Open()
 
                 ' This is sent as text with a named parameter, so @AcademicYearID is bound as it
                 ' is for the deletes.
