@@ -1062,7 +1062,7 @@ Partial Public Class DataSourceColumnSpecification
         returnList(65).Add("True")
         returnList(66).Add("DfE3Yr_BaselinePoints")
         returnList(66).Add("20")
-        returnList(66).Add("system.string")
+        returnList(66).Add("system.decimal")
         returnList(66).Add("DfE Baseline Points")
         returnList(66).Add("True")
         returnList(67).Add("DfE3Yr_HighestPoints")
