@@ -532,7 +532,7 @@ Partial Public Class DataSourceColumnSpecification
         lstCols(2).Add("ForvusIndex")
         lstCols(2).Add("20")
         lstCols(2).Add("system.string")
-        lstCols(2).Add("Source")
+        lstCols(2).Add("Forvus Index")
         lstCols(2).Add("True")
 
         lstCols(3).Add("Surname")
@@ -815,7 +815,7 @@ Partial Public Class DataSourceColumnSpecification
 
         lstCols(4).Add("DeltaScoreName")
         lstCols(4).Add("20")
-        lstCols(4).Add("system.int32")
+        lstCols(4).Add("system.string")
         lstCols(4).Add("Delta Score Name")
         lstCols(4).Add("True")
 
