@@ -108,12 +108,6 @@ Partial Public Class DataSourceColumnSpecification
         TempArray(13).Add("Target Grade GCSE Only")
         TempArray(13).Add("True")
 
-        TempArray(13).Add("TargetGradeGCSEOnly")
-        TempArray(13).Add("10")
-        TempArray(13).Add("system.decimal")
-        TempArray(13).Add("Target Grade GCSE Only")
-        TempArray(13).Add("True")
-
         ' StudentID is hidden with width "1", the same as ID. It sits last in the list, so the
         ' visible columns come before it in list order.
         TempArray(14).Add("StudentID")
