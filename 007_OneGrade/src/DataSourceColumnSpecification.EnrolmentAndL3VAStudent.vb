@@ -998,13 +998,13 @@ Partial Public Class DataSourceColumnSpecification
         ColumnArraylist(4).Add("ImportName")
         ColumnArraylist(4).Add("20")
         ColumnArraylist(4).Add("system.string")
-        ColumnArraylist(4).Add("Import Source")
+        ColumnArraylist(4).Add("Import Name")
         ColumnArraylist(4).Add("True")
 
         ColumnArraylist(5).Add("ImportDetails")
         ColumnArraylist(5).Add("30")
         ColumnArraylist(5).Add("system.string")
-        ColumnArraylist(5).Add("Import Source")
+        ColumnArraylist(5).Add("Import Details")
         ColumnArraylist(5).Add("True")
 
         Return ColumnArraylist
