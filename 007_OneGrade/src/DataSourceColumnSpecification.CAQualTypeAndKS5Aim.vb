@@ -146,7 +146,7 @@ Partial Public Class DataSourceColumnSpecification
         ' reference list and in the grade points only list.
         returnListOfList.Item(2).Add("GradeNo")
         returnListOfList.Item(2).Add("10")
-        returnListOfList.Item(2).Add("system.integer")
+        returnListOfList.Item(2).Add("system.int32")
         returnListOfList.Item(2).Add("GradeNo")
         returnListOfList.Item(2).Add("False")
 
