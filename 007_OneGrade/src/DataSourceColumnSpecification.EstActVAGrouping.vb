@@ -273,7 +273,7 @@ Partial Public Class DataSourceColumnSpecification
 
         retArray(44).Add("GroupingEstGrade_AcYr") 'INDEX
         retArray(44).Add("20") 'SIZE
-        retArray(44).Add("system.decimal") 'DATA TYPE
+        retArray(44).Add("system.string") 'DATA TYPE
         retArray(44).Add("GroupingEstGrade_AcYr") 'SOURCE COLUMN NAME
         retArray(44).Add("True") 'COLUMN AVAILABLE FOR GENERAL ANALYSIS
 
