@@ -155,7 +155,7 @@ Partial Class DeltaAcYrWeek1StartDate_Details
         'txtStartDate
         '
         Me.txtStartDate.CustomFormat = "dd/MM/yyyy"
-        Me.txtStartDate.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
+        Me.txtStartDate.Format = System.Windows.Forms.DateTimePickerFormat.Custom
         Me.txtStartDate.Location = New System.Drawing.Point(105, 48)
         Me.txtStartDate.Name = "txtStartDate"
         Me.txtStartDate.ShowCheckBox = True
