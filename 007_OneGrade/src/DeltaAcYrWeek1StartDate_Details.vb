@@ -13,6 +13,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
     Private intID As Integer = 0
     Private DataAction As Integer
     Private m_DataSaved As Boolean = False
+    Private m_UpdateFailed As Boolean = False
 
     Private Sub DeltaAcYrWeek1StartDate_Details_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
@@ -346,7 +347,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
 
     ''' <summary>
     ''' Only StartDate is written; AcademicYearID is shown but never updated. Errors are shown here
-    ''' and not rethrown, so the caller still returns 3 whether or not the row changed.
+    ''' and not rethrown; a failed write sets m_UpdateFailed so the caller does not return 3.
     ''' </summary>
     Private Sub UpdateData(ID As Integer)
 
@@ -355,6 +356,8 @@ Public Class DeltaAcYrWeek1StartDate_Details
         Dim DBConnString As New DBConnectionString
 
         Dim ConnString As String = DBConnString.DatabaseConnectionString
+
+        m_UpdateFailed = False
 
         ' When ConnectionOK is False, nothing is written and this method shows no message.
         If DBConnString.ConnectionOK = True Then
@@ -387,10 +390,13 @@ Public Class DeltaAcYrWeek1StartDate_Details
                     End Using
                 End Using
             Catch ex As Exception
+                m_UpdateFailed = True
                 ErrMsgbox.Show("There was a problem saving the data to the database." & vbNewLine & ex.Message, ex.StackTrace)
             Finally
 
             End Try
+        Else
+            m_UpdateFailed = True
         End If
 
     End Sub
@@ -571,7 +577,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
     End Function
 
     ''' <summary>
-    ''' Returns 1 when validation fails, 3 when an update was run, and 4 when the data is valid but
+    ''' Returns 1 when validation or the update fails, 3 when an update was run, and 4 when the data is valid but
     ''' unchanged. The Back, Next and SaveData cases all depend on these three values.
     ''' </summary>
     Private Function DataAction_Update() As Integer
@@ -583,6 +589,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
             If HasDataChanged() Then
                 ' Data Valid And Has Changed - Save Data
                 UpdateData(ID)
+                If m_UpdateFailed Then Return 1
                 'Force DataGridView to update
                 DeltaAcYrWeek1StartDate.ExtendedDataGridView1.RefreshGrid()
 
