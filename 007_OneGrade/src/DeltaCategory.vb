@@ -223,6 +223,8 @@ Public Class DeltaCategory
 
             End Try
 
+        Else
+            msg = "There was a problem connecting to the SQL Server Database."
         End If
 
         msg = msg
