@@ -276,8 +276,8 @@ Public Class DeltaCategoryBanding
     End Sub
 
     ''' <summary>
-    ''' Runs the recalculation procedure for one academic year. It returns "" on success and also
-    ''' when ConnectionOK is false. Any exception is caught and returned as text with its stack
+    ''' Runs the recalculation procedure for one academic year. It returns "" on success and a
+    ''' message when ConnectionOK is false. Any exception is caught and returned as text with its stack
     ''' trace, so callers get a message instead of an exception.
     ''' </summary>
     Private Function Run_sp_WebPlus_Delta_Student_Stat__Delta_Student_Score_Recalculate(ByVal AcademicYearID As String) As String
@@ -310,6 +310,8 @@ Public Class DeltaCategoryBanding
                 Cursor.Current = Cursors.Default
                 Connection = Nothing
             End Try
+        Else
+            ErrorString = "Problem Recalculating Delta Scores (sp_WebPlus_Delta_Student_Stat__Delta_Student_Score_Recalculate): " & vbNewLine & "The database connection is not available."
         End If
         Return ErrorString
 
