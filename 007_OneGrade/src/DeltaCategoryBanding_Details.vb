@@ -14,6 +14,7 @@ Public Class DeltaCategoryBanding_Details
     Private intID As Integer = 0
     Private DataAction As Integer 'If 1 Insert the record else update
     Private m_DataSaved As Boolean = False
+    Private m_UpdateSaved As Boolean = False 'True once UpdateData has written the record
 
     Public Sub New()
 
@@ -126,6 +127,9 @@ Public Class DeltaCategoryBanding_Details
         HasDataChanged = False
         If IsNothing(cboDeltaCategory.SelectedValue) = False Then
             Dim DeltaCategory As Integer = CInt(cboDeltaCategory.SelectedValue)
+            If DeltaCategory <> intDeltaCategoryBanding Then
+                HasDataChanged = True
+            End If
         End If
 
         ' On a fresh insert form the boxes are empty while the fields hold 0, 0 and 100, so this
@@ -353,6 +357,7 @@ Public Class DeltaCategoryBanding_Details
     ''' </returns>
     Private Function InsertData() As Integer
         Dim intNewID As Integer
+        ID = 0
         'Create the next key
         Try
             intNewID = SQLData.GetSingleSQLIntegerValue("SELECT MAX(ID) + 1 FROM Delta_Category")
@@ -421,6 +426,7 @@ Public Class DeltaCategoryBanding_Details
     ''' Update the data into the database given an ID, it assumes the data is validated 
     ''' </summary>
     Private Sub UpdateData(ByVal ID As Integer)
+        m_UpdateSaved = False
 
 
         Dim objDBConnectionString As New DBConnectionString
@@ -459,6 +465,7 @@ Public Class DeltaCategoryBanding_Details
                         cmd.CommandType = CommandType.Text
                         conn.Open()
                         cmd.ExecuteNonQuery()
+                        m_UpdateSaved = True
                         conn.Close()
                     End Using
                 End Using
@@ -536,8 +543,8 @@ Public Class DeltaCategoryBanding_Details
         Try
 
             If SaveData() Then
-                DeltaCategory.Enabled = True
-                DeltaCategory.FormMode = 2
+                DeltaCategoryBanding.Enabled = True
+                DeltaCategoryBanding.FormMode = 2
                 If DataAction = Enums.SQLDataAction.SQLInsert Then
                     txtMin.Text = CStr(CDbl(0))
                     txtMax.Text = CStr(CDbl(100))
@@ -669,6 +676,9 @@ Public Class DeltaCategoryBanding_Details
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 UpdateData(ID) 'Update 
+                If m_UpdateSaved = False Then
+                    Return Enums.DataActionResults.Save_Cancel
+                End If
                 ' Refreshing and then reselecting by ID keeps the parent selection on the edited
                 ' record even if its row moves.
                 DeltaCategoryBanding.ExtendedDataGridView1.RefreshGrid()
@@ -753,7 +763,7 @@ Public Class DeltaCategoryBanding_Details
             Screen = Nothing
 
         Catch ex As Exception
-            'Continue
+            ErrMsgbox.Show(ex.Message, ex.StackTrace) ' An error occurred, show it and the stack trace
         End Try
     End Sub
 End Class
