@@ -169,7 +169,7 @@ Partial Public Class DeltaImportData
                     Using sqlComm As New SqlClient.SqlCommand("Select AcademicYearID, WeekNum FROM tfn_GetAcYrWeekNumfromDate(@ValueDate)", sqlConn)
                         sqlComm.Parameters.Add("@ValueDate", SqlDbType.DateTime)
                         ' An unchecked picker sends NULL to the function instead of a date.
-                        sqlComm.Parameters("@ValueDate").Value = IIf(txtDate.Checked, CDate(txtDate.Value.ToString("dd/MM/yyyy", CultureInfo.InvariantCulture)), DBNull.Value)
+                        sqlComm.Parameters("@ValueDate").Value = IIf(txtDate.Checked, txtDate.Value.Date, DBNull.Value)
 
                         sqlComm.CommandType = System.Data.CommandType.Text
                         sqlConn.Open()
@@ -287,27 +287,31 @@ Partial Public Class DeltaImportData
         blnWinAuth = chkWinAuth.Checked
         strUserName = txtUserName.Text
         strPassword = txtPassword.Text
-        strTimeout = txttimeout.Text
+        strTimeout = SQLConnectionStringTimeout().ToString
 
         Select Case blnWinAuth
             Case True
                 If blnWinAuth = blnBooleanError Then
                     If (strServerName.Split("."c).Length - 1) >= 3 Then
-                        strConString = "Data Source = " & strServerName & ";Network Library=DBMSSOCN;Initial Catalog = " & strDatabase & ";Trusted_Connection=True;Connect Timeout=" & strTimeout & ""
+                        strConString = "Data Source = " & QuoteConnValue(strServerName) & ";Network Library=DBMSSOCN;Initial Catalog = " & strDatabase & ";Trusted_Connection=True;Connect Timeout=" & strTimeout & ""
                     Else
-                        strConString = "Server=" & strServerName & ";Database=" & strDatabase & ";Trusted_Connection=True;Connect Timeout=" & strTimeout & ""
+                        strConString = "Server=" & QuoteConnValue(strServerName) & ";Database=" & strDatabase & ";Trusted_Connection=True;Connect Timeout=" & strTimeout & ""
                     End If
                 End If
             Case False
                 If (strServerName.Split("."c).Length - 1) >= 3 Then
-                    strConString = "Data Source = " & strServerName & ";Network Library=DBMSSOCN;Initial Catalog = " & strDatabase & ";User ID=" & strUserName & ";Password=" & strPassword & ";Connect Timeout=" & strTimeout & ""
+                    strConString = "Data Source = " & QuoteConnValue(strServerName) & ";Network Library=DBMSSOCN;Initial Catalog = " & strDatabase & ";User ID=" & QuoteConnValue(strUserName) & ";Password=" & QuoteConnValue(strPassword) & ";Connect Timeout=" & strTimeout & ""
                 Else
-                    strConString = "Server=" & strServerName & ";Database=" & strDatabase & ";User Id=" & strUserName & ";Password=" & strPassword & ";Connect Timeout=" & strTimeout & ""
+                    strConString = "Server=" & QuoteConnValue(strServerName) & ";Database=" & strDatabase & ";User Id=" & QuoteConnValue(strUserName) & ";Password=" & QuoteConnValue(strPassword) & ";Connect Timeout=" & strTimeout & ""
                 End If
         End Select
 
         strConString = strConString
         Return strConString
+    End Function
+
+    Private Function QuoteConnValue(value As String) As String
+        Return """" & value.Replace("""", """""") & """"
     End Function
     ''' <summary>
     ''' Always returns 10 or more. Blank or non-numeric text gives 10, "9.5" gives 10, and "25"
@@ -416,6 +420,7 @@ Partial Public Class DeltaImportData
                 Else
                     cboAcademicYearIDcsv.Visible = False
                     lblAcYrIDcsv.Visible = False
+                    cboAcademicYearIDcsv.SelectedValue = IIf(String.IsNullOrWhiteSpace(strAcademicYear), "", strAcademicYear)
                 End If
             End If
 
@@ -526,6 +531,7 @@ Partial Public Class DeltaImportData
                     Catch ex As Exception
                         ErrMsgbox.Show("There was a problem connecting To the SQL Server." & ControlChars.NewLine & ex.Message, ex.StackTrace)
                     Finally
+                        objSQLConnection.Dispose()
                         objSQLConnection = Nothing
 
                         'Return databasecursor to default
@@ -555,6 +561,8 @@ Partial Public Class DeltaImportData
                     IsConnectionOK = True
                 Catch ex As Exception
                     IsConnectionOK = False
+                Finally
+                    objSQLConnection.Dispose()
                 End Try
             End If
         End With
