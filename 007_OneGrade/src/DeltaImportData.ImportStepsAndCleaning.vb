@@ -760,7 +760,7 @@ Partial Public Class DeltaImportData
                         ' position and keeps the space itself. For example, "12/05/2013 18:00"
                         ' gives InStr 11 and Substring "12/05/2013 ", which becomes "12/05/2013"
                         ' after Trim.
-                        strTrimmedDate = LTrim(mdt.Rows(intRow)(intCol).ToString.Substring(0, InStr(CStr(mdt.Rows(intRow)(intCol)), " ")))
+                        strTrimmedDate = LTrim(Trim(mdt.Rows(intRow)(intCol).ToString).Substring(0, InStr(Trim(mdt.Rows(intRow)(intCol).ToString), " ")))
 
                         mdt.Rows(intRow)(intCol) = Trim(strTrimmedDate)
                     End If
