@@ -55,9 +55,9 @@ Partial Public Class DeltaImportData
 
             If mdt_StronglyTyped.Rows.Count > 0 Then
                 For Each dr In mdt_StronglyTyped.Rows
-                    ' Formatting to a date-only string and parsing it back removes the time of
-                    ' day. Every row gets the same date, or DBNull when the picker is unchecked.
-                    dr("ValueDate") = IIf(txtDate.Checked, CDate(txtDate.Value.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)), System.DBNull.Value)
+                    ' Taking only the date part removes the time of day. Every row gets the
+                    ' same date, or DBNull when the picker is unchecked.
+                    dr("ValueDate") = IIf(txtDate.Checked, txtDate.Value.Date, System.DBNull.Value)
                 Next
             End If
         End If
@@ -69,7 +69,7 @@ Partial Public Class DeltaImportData
         For Each row As DataGridViewRow In DataGridView1.Rows
             For i = 0 To DataGridView1.ColumnCount - 1
                 ' Only cells holding text are checked for the "(!)" marker.
-                If String.IsNullOrWhiteSpace(row.Cells(i).Value.ToString()) = False Then
+                If String.IsNullOrWhiteSpace(Convert.ToString(row.Cells(i).Value)) = False Then
                     If Trim(row.Cells(i).Value.ToString).Contains("(!)") = True Then
                         row.Cells(i).Style.BackColor = Color.Red
                         row.Cells(i).Style.ForeColor = Color.White
@@ -113,12 +113,12 @@ Partial Public Class DeltaImportData
     End Sub
     Private Sub ViewFilter(ByVal strTooltiptext As Object)
 
-            Dim filtertooltip As New ToolTip
+            Static filtertooltip As New ToolTip
             filtertooltip.ToolTipTitle = "Field Problem:"
             filtertooltip.UseFading = True
             filtertooltip.UseAnimation = True
             filtertooltip.IsBalloon = False
-            ' The tooltip stays for 5000 ms, and a new ToolTip is created on every click.
+            ' The tooltip stays for 5000 ms, and the same ToolTip is reused on every click.
             filtertooltip.Show(strTooltiptext, DataGridView1, 5000)
     End Sub
     Private Sub SetUpCopyRClickMenu()
@@ -138,11 +138,9 @@ Partial Public Class DeltaImportData
 
     Private Sub CopyText()           'This method is used to copy the Text of the dgviewcell.
         Try
-            ' If the cell has no value, the exception is swallowed and the clipboard is left as it
-            ' was.
             Clipboard.SetText(dgviewcell.Value.ToString)
         Catch ex As Exception
-
+            ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub Close_ContextmenuStrip(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripDropDownClosingEventArgs) Handles ContextMenuStrip1.Closing
