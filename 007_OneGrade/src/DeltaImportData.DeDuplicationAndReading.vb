@@ -304,14 +304,14 @@ Partial Public Class DeltaImportData
             Catch ex As Exception
             End Try
         End While
+        dtParser.Dispose()
+        dtParser = Nothing
         ' Both names must be columns created from ImportSpec, or Remove throws. This call sits
         ' outside any Try.
-        If ImportID = 5 Then
+        If ImportID = 5 AndAlso dt IsNot Nothing Then
             dt.Columns.Remove("FORVUSID")
             dt.Columns.Remove("Laestab")
         End If
-        dtParser.Dispose()
-        dtParser = Nothing
         ' For a file with no parsed lines, dt is still Nothing here.
         Return dt
     End Function
@@ -442,6 +442,7 @@ Partial Public Class DeltaImportData
                         objConn.Close()
                     Catch ex4 As Exception
                         ErrMsgbox.Show("There was a problem connecting to and reading from the Excel spreadsheet" & vbNewLine & ex.Message & vbNewLine & ex2.Message & vbNewLine & ex3.Message & vbNewLine & ex4.Message, ex.StackTrace & vbNewLine & ex2.StackTrace & vbNewLine & ex3.StackTrace & vbNewLine & ex4.StackTrace)
+                        Return Nothing
                     End Try
 
                 End Try
@@ -500,6 +501,7 @@ Partial Public Class DeltaImportData
         Dim dt As DataTable = Nothing
         dtParser.TextFieldType = FieldType.Delimited
         dtParser.SetDelimiters(",")
+        Try
         While Not dtParser.EndOfData
             Try
                 ' Read current line fields, pointer moves to the next line.
@@ -558,6 +560,14 @@ Partial Public Class DeltaImportData
                 ' The parser skips past a rejected line. The counter is not advanced here, so the
                 ' report row number is one more than the count of lines parsed successfully so
                 ' far.
+                If dt Is Nothing Then
+                    dt = New DataTable("dt_ColCount")
+                    dt.Columns.Add("RowNumber", GetType(String)).ReadOnly = True
+                    dt.Columns.Add("ExpectedColumns", GetType(String)).Caption = "Expected Columns"
+                    dt.Columns("ExpectedColumns").ReadOnly = True
+                    dt.Columns.Add("ActualColumns", GetType(String)).Caption = "Actual Columns"
+                    dt.Columns("ActualColumns").ReadOnly = True
+                End If
                 Dim dr As DataRow
                 dr = dt.NewRow
                 dr("RowNumber") = intCounter + 1
@@ -567,8 +577,10 @@ Partial Public Class DeltaImportData
             End Try
 
         End While
-        dtParser.Dispose()
-        dtParser = Nothing
+        Finally
+            dtParser.Dispose()
+            dtParser = Nothing
+        End Try
         Return dt
     End Function
 
