@@ -41,7 +41,7 @@ Partial Public Class DeltaImportData
                 '*** e.g. EXCEL 32 bit = Access Database Engine 2010 32 bit
                 '*** EXCEL 64 bit = Access Database Engine 2010 64 bit
                 Try
-                    Conn = New OleDbConnection("provider=Microsoft.ACE.OLEDB.12.0;Data Source='" & strFilePathandName & "';Extended Properties=Excel 8.0;")
+                    Conn = New OleDbConnection("provider=Microsoft.ACE.OLEDB.12.0;Data Source='" & strFilePathandName & "';Extended Properties=Excel 12.0;")
                     cmd = "select TOP 1 * from [Student$]"
                     da = New OleDbDataAdapter(cmd, Conn)
                     da.TableMappings.Add("Table", "TestTable")
@@ -55,7 +55,7 @@ Partial Public Class DeltaImportData
 
             End Try
             ' Reached whether or not a provider read the sheet. Read failures are shown through
-            ' ErrMsgbox, not returned as rows.
+            ' ErrMsgbox and then reported as a column count mismatch.
             If CheckNumColumnsXLS Is Nothing Then
                 CheckNumColumnsXLS = New DataTable("dt_ColCount")
                 col = New DataColumn
@@ -87,6 +87,13 @@ Partial Public Class DeltaImportData
 
                 ' Add the Column to the DataColumnCollection.
                 CheckNumColumnsXLS.Columns.Add(col)
+            End If
+            If dt.Columns.Count = 0 Then
+                row = CheckNumColumnsXLS.NewRow
+                row("RowNumber") = "1"
+                row("ExpectedColumns") = NumCols.ToString
+                row("ActualColumns") = dt.Columns.Count.ToString
+                CheckNumColumnsXLS.Rows.Add(row)
             End If
         Catch ex As Exception
             ' Only an error while building the table lands here. Its single row puts "Malformed
@@ -190,7 +197,7 @@ Partial Public Class DeltaImportData
                             ' first space is kept. E.g. "5/09/2023 10:15" has its space at InStr
                             ' 10, Substring(0, 10) gives "5/09/2023 ", and IsValidDate trims it.
                             If InStr(Trim(row.ItemArray(ix)), " ") > 0 Then
-                                dateonly = LTrim(row.ItemArray(ix).ToString.Substring(0, InStr(row.ItemArray(ix), " ")))
+                                dateonly = Trim(row.ItemArray(ix).ToString).Substring(0, InStr(Trim(row.ItemArray(ix).ToString), " "))
                             Else
                                 dateonly = row.ItemArray(ix).ToString
                             End If
@@ -237,8 +244,6 @@ Partial Public Class DeltaImportData
                     row.Delete()
                 End If
                 '
-            Next
-            '
             currentcount += 1
 
             ' A Value outside the bar's Minimum..Maximum throws. The Catch stops a progress
@@ -249,6 +254,7 @@ Partial Public Class DeltaImportData
             Catch ex As Exception
 
             End Try
+            Next
         End If
         '
         filteredTable.AcceptChanges()
@@ -455,6 +461,10 @@ Partial Public Class DeltaImportData
 
         ' The rename must run before the ImportSpec filter below, or the column would be dropped
         ' as unknown. ImportSpec therefore names it "Forvus index".
+        If dt Is Nothing Then
+            MyReader.Dispose()
+            Return New DataTable("TextFileTable")
+        End If
         ColCt = dt.Columns.Count
         Dim j As Integer
         For j = 0 To ColCt - 1
