@@ -18,6 +18,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
     Dim DataAction As Integer
     Dim m_DataSaved As Boolean = False
+    Private m_UpdateFailed As Boolean = False
 
     Private Sub DeltaCategory_Details_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
@@ -291,10 +292,11 @@ Public Class DeltaStudentInformationFlagDefinition_Details
     End Sub
 
     ''' <summary>
-    ''' The ID parameter shadows the field of the same name. Nothing is written when ConnectionOK is
-    ''' False, and the caller gets no signal either way.
+    ''' The ID parameter shadows the field of the same name. A failed connection check or a
+    ''' database error sets m_UpdateFailed.
     ''' </summary>
     Private Sub UpdateData(ByVal ID As Integer)
+        m_UpdateFailed = False
         Dim DBConnection As New DBConnectionString
         Dim strConnectionString As String = DBConnection.DatabaseConnectionString
         If DBConnection.ConnectionOK = True Then
@@ -324,10 +326,13 @@ Public Class DeltaStudentInformationFlagDefinition_Details
                 End Using
 
             Catch ex As Exception
+                m_UpdateFailed = True
                 ErrMsgbox.Show("There was a problem saving the data to the database." & vbCrLf & ex.Message, ex.StackTrace)
             Finally
 
             End Try
+        Else
+            m_UpdateFailed = True
         End If
 
     End Sub
@@ -470,7 +475,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
     ''' <summary>
     ''' Returns 1 when validation failed and nothing was written, 3 when changed data was written
     ''' and the grid refreshed, and 4 when nothing had changed. UpdateData reports database errors
-    ''' itself and does not pass them back, so 3 follows any valid change.
+    ''' itself; after such an error 1 is returned as well.
     ''' </summary>
     Private Function DataAction_Update() As Integer
         ' Purpose: To take the appropriate database action depending on the any data changes.
@@ -484,6 +489,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
             If HasDataChanged() Then
 
                 Call UpdateData(ID)
+                If m_UpdateFailed Then Return 1
 
                 DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.RefreshGrid()
 
