@@ -246,7 +246,7 @@ Public Class DetailsDataGrid
 
     ''' <summary>
     ''' Averages the column at index 8 in a text box over the grid's bottom edge. E.g. 80, 90 and
-    ''' 100 give 270 / 3 = 90. With no rows it shows "n/a".
+    ''' 100 give 270 / 3 = 90; NULL values are left out. With no values it shows "n/a".
     ''' </summary>
     Private Sub ShowGridFooter()
         tb.Width = DataGridView1.Columns(8).Width
@@ -258,16 +258,21 @@ Public Class DetailsDataGrid
         Me.Controls.Add(tb)
         ' Keeps the box lined up with column 8 whenever the grid repaints, such as after scrolling
         ' or resizing.
+        RemoveHandler DataGridView1.CellPainting, AddressOf DataGridView1_CellPainting
         AddHandler DataGridView1.CellPainting, AddressOf DataGridView1_CellPainting
 
         Dim total As Decimal = 0
+        Dim count As Integer = 0
         For i = 0 To DataGridView1.Rows.Count - 1
-            total += Convert.ToDecimal(DataGridView1(8, i).Value)
+            If Not IsDBNull(DataGridView1(8, i).Value) Then
+                total += Convert.ToDecimal(DataGridView1(8, i).Value)
+                count += 1
+            End If
         Next
 
 
-        If DataGridView1.RowCount > 0 Then
-            tb.Text = (total / DataGridView1.RowCount).ToString
+        If count > 0 Then
+            tb.Text = (total / count).ToString
         Else
             tb.Text = "n/a"
         End If
@@ -285,7 +290,7 @@ Public Class DetailsDataGrid
         Dim rect As Rectangle = DataGridView1.GetCellDisplayRectangle(8, -1, True)
         Dim columnX As Integer = rect.Location.X
 
-        tb.Location = New Point(columnX, DataGridView1.Height - tb.Height + 22)
+        tb.Location = New Point(columnX, DataGridView1.Height - tb.Height)
         tb.BringToFront()
 
     End Sub
