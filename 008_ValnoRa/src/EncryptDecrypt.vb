@@ -83,7 +83,7 @@ Public Class EncryptDecrypt
                 retVal = Encoding.UTF8.GetString(plainTextBytes, 0, decryptedByteCount)
             End If
         Catch ex As Exception
-            retVal = ""
+            Throw
         End Try
         Return retVal
     End Function
