@@ -158,6 +158,10 @@ Public Class EngMatBaseGrades_Details
     Private Sub cboAltGradeSaveLocation_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboAltGradeSaveLocation.SelectedIndexChanged
         ' SelectedValue is a slot column name, so it is put into the SQL as a column and not
         ' passed as a parameter. ISNULL turns an empty slot into '', which clears the text box.
+        If IsNothing(cboAltGradeSaveLocation.SelectedValue) Then
+            txtAltGrade.Text = ""
+            Exit Sub
+        End If
         txtAltGrade.Text = SQLData.GetSingleSQLStringValue("SELECT ISNULL(" & cboAltGradeSaveLocation.SelectedValue.ToString & ",'')  FROM EngMatLearningAimBase WHERE LearningAimRef = '" + Replace(m_StrLearningAim, "'", "''") + "' AND Grade = '" + Replace(m_strGrade, "'", "''") + "'")
 
     End Sub
