@@ -126,10 +126,11 @@ Public Class EngMatDfE3YrAnalysis
 
         For Each dvw As DataRowView In ListClaimYear.SelectedItems
             ' Builds a quoted, comma-separated list. Two selected years A and B give "'A','B'"
-            ' once the trailing comma is cut. At least one year must be selected; the Show button
-            ' checks this first.
+            ' once the trailing comma is cut. The Show button checks that a year is selected; with
+            ' none (Add or Remove column before Show) no grid is built.
             strClaimYear = strClaimYear + "'" + CStr(dvw("ClaimYear")) + "'" + ","
         Next
+        If Len(strClaimYear) = 0 Then Exit Sub
         strClaimYear = Mid(strClaimYear, 1, Len(strClaimYear) - 1)
 
         strClaimYear = "IN (" + strClaimYear + ")"
@@ -165,20 +166,20 @@ Public Class EngMatDfE3YrAnalysis
 
         ' Every column still in the Add list is hidden. The grid uses system column names, so a
         ' user-defined label is translated back to its system name. If two fields share a label,
-        ' the last matching line wins.
+        ' each entry takes the first system name not already hidden.
         For Each field As String In FieldsToHide()
-            If field = StudentUserDefinedString1 Then field = "StudentUserDefinedString1"
-            If field = StudentUserDefinedString2 Then field = "StudentUserDefinedString2"
-            If field = StudentUserDefinedString3 Then field = "StudentUserDefinedString3"
-            If field = StudentUserDefinedString4 Then field = "StudentUserDefinedString4"
-            If field = StudentUserDefinedNumber Then field = "StudentUserDefinedNumber"
-            If field = StudentUserDefinedDate Then field = "StudentUserDefinedDate"
+            If field = StudentUserDefinedString1 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString1") Then field = "StudentUserDefinedString1"
+            If field = StudentUserDefinedString2 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString2") Then field = "StudentUserDefinedString2"
+            If field = StudentUserDefinedString3 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString3") Then field = "StudentUserDefinedString3"
+            If field = StudentUserDefinedString4 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString4") Then field = "StudentUserDefinedString4"
+            If field = StudentUserDefinedNumber AndAlso Not ColumnsToHide.Contains("StudentUserDefinedNumber") Then field = "StudentUserDefinedNumber"
+            If field = StudentUserDefinedDate AndAlso Not ColumnsToHide.Contains("StudentUserDefinedDate") Then field = "StudentUserDefinedDate"
 
-            If field = StudentUserDefinedString5 Then field = "StudentUserDefinedString5"
-            If field = StudentUserDefinedString6 Then field = "StudentUserDefinedString6"
-            If field = StudentUserDefinedString7 Then field = "StudentUserDefinedString7"
-            If field = StudentUserDefinedString8 Then field = "StudentUserDefinedString8"
-            If field = StudentUserDefinedNumber2 Then field = "StudentUserDefinedNumber2"
+            If field = StudentUserDefinedString5 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString5") Then field = "StudentUserDefinedString5"
+            If field = StudentUserDefinedString6 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString6") Then field = "StudentUserDefinedString6"
+            If field = StudentUserDefinedString7 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString7") Then field = "StudentUserDefinedString7"
+            If field = StudentUserDefinedString8 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString8") Then field = "StudentUserDefinedString8"
+            If field = StudentUserDefinedNumber2 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedNumber2") Then field = "StudentUserDefinedNumber2"
 
             ColumnsToHide = ColumnsToHide.Concat(New String() {field}).ToArray
         Next
@@ -495,10 +496,9 @@ Public Class EngMatDfE3YrAnalysis
 
         Using dbConnectionMain As SqlConnection = New SqlConnection(connectionString)
 
-            dbConnectionMain.Open()
-
             Try
 
+                dbConnectionMain.Open()
                 Cursor.Current = Cursors.WaitCursor
 
                 Using cmd As New SqlCommand("EXEC sp_EngMat_Run_Populate_Summary_Tables", dbConnectionMain)
