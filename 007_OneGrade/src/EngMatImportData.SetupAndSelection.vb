@@ -176,7 +176,7 @@ Partial Public Class EngMatImportData
                         Me.cboAcademicYearIDcsv.ValueMember = "AcademicYearID"
                         Me.cboAcademicYearIDcsv.DisplayMember = "AcademicYearID"
                         ' And set the datasource after the combo has been populated by the datatable
-                        Me.cboAcademicYearIDcsv.DataSource = dt
+                        Me.cboAcademicYearIDcsv.DataSource = dt.Copy()
 
                     End Using
                 End Using
@@ -269,6 +269,7 @@ Partial Public Class EngMatImportData
                 'Set data source defaults
                 rbSQLServer.Enabled = True
                 rbXLS.Enabled = False
+                ImgInformation.Visible = False
 
                 'KS5 Pupil is only available as a CSV import and Cannot be run for Previous Academic years
                 If rbKS5Pup.Checked = True Then
@@ -361,15 +362,15 @@ Partial Public Class EngMatImportData
                     lblSystemSettingInfo.Text = "Any Users not in the import dataset will not be changed."
                 End If
 
-                If SQLData.GetSingleSQLStringValue("Select [Value] FROM SystemSettingFlag WHERE [ID] = 34") Then
+                If CBool(SQLData.GetSingleSQLStringValue("Select [Value] FROM SystemSettingFlag WHERE [ID] = 33")) AndAlso CBool(SQLData.GetSingleSQLStringValue("Select [Value] FROM SystemSettingFlag WHERE [ID] = 34")) Then
                     lblSystemSettingInfo.Text = "Any Users not in the import dataset will be set to Obsolete.  Administrator Users will not be affected."
-                Else
+                ElseIf Not CBool(SQLData.GetSingleSQLStringValue("Select [Value] FROM SystemSettingFlag WHERE [ID] = 33")) Then
                     lblSystemSettingInfo.Text = "Any Users not in the import dataset will not be changed."
                 End If
             End If
 
             If rbStudentUser.Checked = True Then
-                lblSystemSettingInfo.Text = "Existing Courses will be updated And new ones added from the import Dataset."
+                lblSystemSettingInfo.Text = "Existing Student Users will be updated And new ones added from the import Dataset."
             End If
 
             If rbStaffTeachingGroup.Checked = True Then
@@ -511,18 +512,21 @@ Partial Public Class EngMatImportData
         Select Case True
             Case chkWinAuth.Checked
                 If txtServer.Text.Split("."c).Length - 1 >= 3 Then
-                    SQLConnectionString = "Data Source = " + txtServer.Text + ";Network Library=DBMSSOCN;Initial Catalog = " + txtDatabase.Text + ";Trusted_Connection=True;Connect Timeout=" + txttimeout.Text & ""
+                    SQLConnectionString = "Data Source = " + QuoteConnValue(txtServer.Text) + ";Network Library=DBMSSOCN;Initial Catalog = " + txtDatabase.Text + ";Trusted_Connection=True;Connect Timeout=" + SQLConnectionStringTimeout().ToString() & ""
                 Else
-                    SQLConnectionString = "Server=" + txtServer.Text + ";Database=" + txtDatabase.Text + ";Trusted_Connection=True;Connect Timeout=" + txttimeout.Text & ""
+                    SQLConnectionString = "Server=" + QuoteConnValue(txtServer.Text) + ";Database=" + txtDatabase.Text + ";Trusted_Connection=True;Connect Timeout=" + SQLConnectionStringTimeout().ToString() & ""
                 End If
             Case Else
                 If txtServer.Text.Split("."c).Length - 1 >= 3 Then
-                    SQLConnectionString = "Data Source = " + txtServer.Text + ";Network Library=DBMSSOCN;Initial Catalog = " + txtDatabase.Text + ";User ID=" + txtUserName.Text + ";Password=" + txtPassword.Text + ";Connect Timeout=" + txttimeout.Text & ""
+                    SQLConnectionString = "Data Source = " + QuoteConnValue(txtServer.Text) + ";Network Library=DBMSSOCN;Initial Catalog = " + txtDatabase.Text + ";User ID=" + QuoteConnValue(txtUserName.Text) + ";Password=" + QuoteConnValue(txtPassword.Text) + ";Connect Timeout=" + SQLConnectionStringTimeout().ToString() & ""
                 Else
-                    SQLConnectionString = "Server=" + txtServer.Text + ";Database=" + txtDatabase.Text + ";User Id=" + txtUserName.Text + ";Password=" + txtPassword.Text + ";Connect Timeout=" + txttimeout.Text & ""
+                    SQLConnectionString = "Server=" + QuoteConnValue(txtServer.Text) + ";Database=" + txtDatabase.Text + ";User Id=" + QuoteConnValue(txtUserName.Text) + ";Password=" + QuoteConnValue(txtPassword.Text) + ";Connect Timeout=" + SQLConnectionStringTimeout().ToString() & ""
                 End If
         End Select
         Return SQLConnectionString
+    End Function
+    Private Function QuoteConnValue(value As String) As String
+        Return """" & value.Replace("""", """""") & """"
     End Function
     ''' <summary>
     ''' Blank, non-numeric or below-10 input gives 10. For example, "5" gives 10, "9.9" gives 10 and
