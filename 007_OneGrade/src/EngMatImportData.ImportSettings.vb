@@ -211,6 +211,7 @@ Partial Public Class EngMatImportData
                     ErrMsgbox.Show("There was a problem connecting to the SQL Server." +
                         vbNewLine & ex.Message, ex.StackTrace)
                 Finally
+                    sqlConnection1.Dispose()
                     sqlConnection1 = Nothing
                     Cursor.Current = Cursors.Default
 
@@ -237,6 +238,8 @@ Partial Public Class EngMatImportData
                 IsConnectionOK = True
             Catch ex As Exception
                 IsConnectionOK = False
+            Finally
+                sqlConnection1.Dispose()
             End Try
         End If
     End Function
@@ -556,6 +559,8 @@ Partial Public Class EngMatImportData
                     If ImportID = 13 Then
 
                         mydtSource = ReadCSVFile_KS5Pup(txtFilePathplusFile.Text, CStr(cboAcademicYearIDcsv.SelectedValue), ImportSpec)
+                        strSourceFileNameOrDetails = txtFilePathplusFile.Text
+                        strImportSource = "CSV"
                         CheckNumColumnsDT = CheckNumColumnsCSV_KS5Pup(mydtSource, ImportSpec)
 
                         If CheckNumColumnsDT.Rows.Count > 0 Then
