@@ -373,7 +373,7 @@ Partial Public Class EngMatImportData
                 For j As Integer = 0 To mdt.Rows.Count - 1
                     Dim strDate As String = ""
                     If InStr(Trim(mdt.Rows(j)(i).ToString), " ") > 0 Then
-                        strDate = LTrim(mdt.Rows(j)(i).ToString.Substring(0, InStr(mdt.Rows(j)(i), " ")))
+                        strDate = Trim(mdt.Rows(j)(i).ToString).Substring(0, InStr(Trim(mdt.Rows(j)(i).ToString), " "))
                         mdt.Rows(j)(i) = Trim(strDate)
                     End If
 
@@ -550,15 +550,20 @@ Partial Public Class EngMatImportData
         End Try
     End Sub
 
+    Private m_FieldProblemToolTip As ToolTip
+
     Private Sub ViewFilter(strTooltiptext)
-        Dim tt As New ToolTip() With {
+        If m_FieldProblemToolTip Is Nothing Then
+            m_FieldProblemToolTip = New ToolTip() With {
                     .ToolTipTitle = "Field Problem:",
                     .UseFading = True,
                     .UseAnimation = True,
                     .IsBalloon = False
                 }
-        ' Shown for 5000 ms. A new ToolTip is created on every left-click.
-        tt.Show(strTooltiptext, DataGridView1, 5000)
+            AddHandler Me.Disposed, Sub(s As Object, ev As EventArgs) m_FieldProblemToolTip.Dispose()
+        End If
+        ' Shown for 5000 ms. The same ToolTip is reused on every left-click.
+        m_FieldProblemToolTip.Show(strTooltiptext, DataGridView1, 5000)
     End Sub
     ''' <summary>
     ''' A new Copy button is added on each right-click. Close_ContextmenuStrip clears the items, so
@@ -578,11 +583,10 @@ Partial Public Class EngMatImportData
     Private Sub CopyText()
         ' copy current Event to the clipboard
         Try
-            ' Copies the cell stored at the last right-click. Any error, such as an empty cell
-            ' value, is ignored.
+            ' Copies the cell stored at the last right-click.
             Clipboard.SetText(dgviewcell.Value.ToString)
         Catch ex As Exception
-
+            ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
 
