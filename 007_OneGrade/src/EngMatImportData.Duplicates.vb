@@ -127,8 +127,8 @@ Partial Public Class EngMatImportData
                 dt.Columns.Add(New DataColumn("LearningAimRef", GetType(String)))
                 dt.Columns.Add(New DataColumn("Description", GetType(String)))
                 dt.Columns.Add(New DataColumn("Grade", GetType(String)))
-                ' Values assigned to this column must convert to DateTime, because the source is
-                ' copied in as text.
+                ' Non-blank values assigned to this column must convert to DateTime, because the
+                ' source is copied in as text. A blank cell is stored as DBNull.
                 dt.Columns.Add(New DataColumn("DateAwarded", GetType(DateTime)))
 
                 ' Columns 3 to 5 are upper-cased only for grouping, so they match regardless of
@@ -146,7 +146,8 @@ Partial Public Class EngMatImportData
                         newduplicatedatarow(2) = row(3).ToString
                         newduplicatedatarow(3) = row(4).ToString
                         newduplicatedatarow(4) = row(5).ToString
-                        newduplicatedatarow(5) = row(6).ToString
+                        Dim awardedText As String = row(6).ToString
+                        newduplicatedatarow(5) = If(String.IsNullOrWhiteSpace(awardedText), CObj(DBNull.Value), awardedText)
                         dt.Rows.Add(newduplicatedatarow)
                     Next
                     countrows += 1
