@@ -658,6 +658,7 @@ Partial Public Class EngMatImportData
             End Try
         Loop
 
+        mTextFileParser.Dispose()
         ' The ImportSpec for import 5 must produce both of these columns. Remove throws if either
         ' one is missing.
         If ImportID = 5 Then
@@ -666,7 +667,6 @@ Partial Public Class EngMatImportData
             dt.Columns.Remove("FORVUSID")
             dt.Columns.Remove("Laestab")
         End If
-        mTextFileParser.Dispose()
         ' dt is still Nothing when the file holds no records.
         Return dt
 
