@@ -7,7 +7,7 @@ Partial Public Class EngMatImportData
     ''' <summary>
     ''' Reads the Student worksheet, trying the Jet 4.0 provider and then ACE 12.0, 15.0 and 16.0.
     ''' The first one that fills the table is used, and a message box shows all four errors only
-    ''' when every one fails. The result has the ID and AcademicYearID columns first, then the
+    ''' when every one fails, and Nothing is then returned. The result has the ID and AcademicYearID columns first, then the
     ''' sheet's columns renamed to the ImportSpec names, with any columns beyond the spec count
     ''' dropped.
     ''' </summary>
@@ -61,6 +61,7 @@ Partial Public Class EngMatImportData
                            ex_2.StackTrace & vbCrLf & _
                            ex_2a.StackTrace & vbCrLf & _
                            ex_2b.StackTrace)
+                        Return Nothing
                     End Try
                 End Try
             End Try
@@ -132,12 +133,9 @@ Partial Public Class EngMatImportData
         fileReader.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
         fileReader.SetDelimiters(",")
 
+        Try
         Do While Not fileReader.EndOfData
             Try
-
-                Dim currentField As String()
-                currentField = fileReader.ReadFields()
-                If currentField IsNot Nothing Then
 
                     If dt_ColCount Is Nothing Then
                         dt_ColCount = New System.Data.DataTable("dt_ColCount")
@@ -167,6 +165,10 @@ Partial Public Class EngMatImportData
                         col_ColCount.Unique = False
                         dt_ColCount.Columns.Add(col_ColCount)
                     End If
+
+                Dim currentField As String()
+                currentField = fileReader.ReadFields()
+                If currentField IsNot Nothing Then
 
                     Dim LastColumn As Integer = currentField.GetUpperBound(0)
 
@@ -207,7 +209,9 @@ Partial Public Class EngMatImportData
 
         Loop
 
-        fileReader.Dispose()
+        Finally
+            fileReader.Dispose()
+        End Try
 
         Return dt_ColCount
 
@@ -346,6 +350,7 @@ Partial Public Class EngMatImportData
 
         Dim col_ColCount As System.Data.DataColumn
         Dim dr_ColCount As System.Data.DataRow
+        Dim strReadError As String = Nothing
 
 
         Try
@@ -359,7 +364,7 @@ Partial Public Class EngMatImportData
                 connXLS.Close()
             Catch ex_1 As Exception
                 Try
-                    connXLS = New System.Data.OleDb.OleDbConnection("provider=Microsoft.ACE.OLEDB.12.0;Data Source='" & strFilePathandName & "';Extended Properties=Excel 8.0;")
+                    connXLS = New System.Data.OleDb.OleDbConnection("provider=Microsoft.ACE.OLEDB.12.0;Data Source='" & strFilePathandName & "';Extended Properties=Excel 12.0;")
                     Dim daXLS As New System.Data.OleDb.OleDbDataAdapter("select TOP 1 * from [Student$]", connXLS)
                     daXLS.TableMappings.Add("Table", "TestTable")
                     daXLS.Fill(dt)
@@ -370,6 +375,7 @@ Partial Public Class EngMatImportData
                                    ex_2.Message, _
                                    ex_1.StackTrace & vbCrLf & _
                                    ex_2.StackTrace)
+                    strReadError = ex_2.Message
                 End Try
             End Try
 
@@ -405,6 +411,14 @@ Partial Public Class EngMatImportData
                 col_ColCount.Unique = False
                 dt_ColCount.Columns.Add(col_ColCount)
 
+            End If
+
+            If strReadError IsNot Nothing Then
+                dr_ColCount = dt_ColCount.NewRow()
+                dr_ColCount("RowNumber") = "1"
+                dr_ColCount("ExpectedColumns") = "Malformed Row"
+                dr_ColCount("ActualColumns") = strReadError
+                dt_ColCount.Rows.Add(dr_ColCount)
             End If
 
         Catch ex As Exception
@@ -502,7 +516,7 @@ Partial Public Class EngMatImportData
                                 ' carrying a time such as "05/09/2015 00:00:00" is judged on
                                 ' "05/09/2015".
                                 If InStr(Trim(dr.ItemArray(CC)), " ") > 0 Then
-                                    strDate = LTrim(dr.ItemArray(CC).ToString.Substring(0, InStr(dr.ItemArray(CC), " ")))
+                                    strDate = Trim(dr.ItemArray(CC).ToString).Substring(0, InStr(Trim(dr.ItemArray(CC).ToString), " "))
                                 Else
                                     strDate = dr.ItemArray(CC).ToString
                                 End If
@@ -537,7 +551,6 @@ Partial Public Class EngMatImportData
                     dr.Delete() ' delete good row from the errors dataTable
                     ' move onto next row....
                 End If
-            Next
             intProgRow = intProgRow + 1
 
             Try
@@ -547,6 +560,7 @@ Partial Public Class EngMatImportData
                 ProgressBar1.Value = intPercentageComplete
             Catch exProgressBar As Exception
             End Try
+            Next
 
             ' leave in the dt_errors Table all the invalid rows and provide feedback to the user of the missing fields from data which can then be corrected prior to import
 
@@ -716,6 +730,10 @@ Partial Public Class EngMatImportData
             Catch ex As Exception
             End Try
         Loop
+        If dt Is Nothing Then
+            fileReader.Dispose()
+            Return New System.Data.DataTable("TextFileTable")
+        End If
         NumCols = dt.Columns.Count
         For j = 0 To NumCols - 1
             If dt.Columns(j).ColumnName = "Forvus index - Current" Then
