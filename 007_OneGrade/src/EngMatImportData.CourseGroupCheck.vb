@@ -56,7 +56,7 @@ Partial Public Class EngMatImportData
         ' equality, so Distinct keeps one row per year, course and group, however many students
         ' share it.
         For Each uniqueCourseGroup In (From t In table
-                                       Where CStr(t.Field(Of String)("TeachingGroupCode")).Length > 1
+                                       Where CStr(If(t.Field(Of String)("TeachingGroupCode"), "")).Length > 1
                                        Select New With {Key .AcademicYearID = t.Field(Of String)("AcademicYearID"),
                                                         Key .CourseCode = t.Field(Of String)("CourseCode"),
                                                         Key .TeachingGroupCode = t.Field(Of String)("TeachingGroupCode")}).Distinct().OrderBy(Function(x) x.AcademicYearID).ThenBy(Function(x) x.TeachingGroupCode)
