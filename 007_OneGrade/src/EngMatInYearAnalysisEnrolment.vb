@@ -206,82 +206,82 @@ Public Class EngMatInYearAnalysisEnrolment
             ' matches a configured user-defined label, it is turned back into the column's system
             ' name, because the grid knows the column only by that name. Built-in entries such as
             ' "DOB" match none of these labels, so they pass through unchanged.
-            If ColumnToHide = StudentUserDefinedString1 Then
+            If ColumnToHide = StudentUserDefinedString1 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString1") Then
                 ColumnToHide = "StudentUserDefinedString1"
             End If
-            If ColumnToHide = StudentUserDefinedString2 Then
+            If ColumnToHide = StudentUserDefinedString2 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString2") Then
                 ColumnToHide = "StudentUserDefinedString2"
             End If
-            If ColumnToHide = StudentUserDefinedString3 Then
+            If ColumnToHide = StudentUserDefinedString3 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString3") Then
                 ColumnToHide = "StudentUserDefinedString3"
             End If
-            If ColumnToHide = StudentUserDefinedString4 Then
+            If ColumnToHide = StudentUserDefinedString4 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString4") Then
                 ColumnToHide = "StudentUserDefinedString4"
             End If
-            If ColumnToHide = StudentUserDefinedNumber Then
+            If ColumnToHide = StudentUserDefinedNumber AndAlso Not ColumnsToHide.Contains("StudentUserDefinedNumber") Then
                 ColumnToHide = "StudentUserDefinedNumber"
             End If
-            If ColumnToHide = StudentUserDefinedDate Then
+            If ColumnToHide = StudentUserDefinedDate AndAlso Not ColumnsToHide.Contains("StudentUserDefinedDate") Then
                 ColumnToHide = "StudentUserDefinedDate"
             End If
-            If ColumnToHide = StudentUserDefinedString5 Then
+            If ColumnToHide = StudentUserDefinedString5 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString5") Then
                 ColumnToHide = "StudentUserDefinedString5"
             End If
-            If ColumnToHide = StudentUserDefinedString6 Then
+            If ColumnToHide = StudentUserDefinedString6 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString6") Then
                 ColumnToHide = "StudentUserDefinedString6"
             End If
-            If ColumnToHide = StudentUserDefinedString7 Then
+            If ColumnToHide = StudentUserDefinedString7 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString7") Then
                 ColumnToHide = "StudentUserDefinedString7"
             End If
-            If ColumnToHide = StudentUserDefinedString8 Then
+            If ColumnToHide = StudentUserDefinedString8 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedString8") Then
                 ColumnToHide = "StudentUserDefinedString8"
             End If
-            If ColumnToHide = StudentUserDefinedNumber2 Then
+            If ColumnToHide = StudentUserDefinedNumber2 AndAlso Not ColumnsToHide.Contains("StudentUserDefinedNumber2") Then
                 ColumnToHide = "StudentUserDefinedNumber2"
             End If
-            If ColumnToHide = EnrolmentUserDefinedString1 Then
+            If ColumnToHide = EnrolmentUserDefinedString1 AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedString1") Then
                 ColumnToHide = "EnrolmentUserDefinedString1"
             End If
-            If ColumnToHide = EnrolmentUserDefinedString2 Then
+            If ColumnToHide = EnrolmentUserDefinedString2 AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedString2") Then
                 ColumnToHide = "EnrolmentUserDefinedString2"
             End If
-            If ColumnToHide = EnrolmentUserDefinedString3 Then
+            If ColumnToHide = EnrolmentUserDefinedString3 AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedString3") Then
                 ColumnToHide = "EnrolmentUserDefinedString3"
             End If
-            If ColumnToHide = EnrolmentUserDefinedString4 Then
+            If ColumnToHide = EnrolmentUserDefinedString4 AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedString4") Then
                 ColumnToHide = "EnrolmentUserDefinedString4"
             End If
-            If ColumnToHide = EnrolmentUserDefinedNumber Then
+            If ColumnToHide = EnrolmentUserDefinedNumber AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedNumber") Then
                 ColumnToHide = "EnrolmentUserDefinedNumber"
             End If
-            If ColumnToHide = EnrolmentUserDefinedDate Then
+            If ColumnToHide = EnrolmentUserDefinedDate AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedDate") Then
                 ColumnToHide = "EnrolmentUserDefinedDate"
             End If
-            If ColumnToHide = EnrolmentUserDefinedString5 Then
+            If ColumnToHide = EnrolmentUserDefinedString5 AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedString5") Then
                 ColumnToHide = "EnrolmentUserDefinedString5"
             End If
-            If ColumnToHide = EnrolmentUserDefinedString6 Then
+            If ColumnToHide = EnrolmentUserDefinedString6 AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedString6") Then
                 ColumnToHide = "EnrolmentUserDefinedString6"
             End If
-            If ColumnToHide = EnrolmentUserDefinedString7 Then
+            If ColumnToHide = EnrolmentUserDefinedString7 AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedString7") Then
                 ColumnToHide = "EnrolmentUserDefinedString7"
             End If
-            If ColumnToHide = EnrolmentUserDefinedString8 Then
+            If ColumnToHide = EnrolmentUserDefinedString8 AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedString8") Then
                 ColumnToHide = "EnrolmentUserDefinedString8"
             End If
-            If ColumnToHide = EnrolmentUserDefinedNumber2 Then
+            If ColumnToHide = EnrolmentUserDefinedNumber2 AndAlso Not ColumnsToHide.Contains("EnrolmentUserDefinedNumber2") Then
                 ColumnToHide = "EnrolmentUserDefinedNumber2"
             End If
-            If ColumnToHide = CourseUserDefinedString1 Then
+            If ColumnToHide = CourseUserDefinedString1 AndAlso Not ColumnsToHide.Contains("CourseUserDefinedString1") Then
                 ColumnToHide = "CourseUserDefinedString1"
             End If
-            If ColumnToHide = CourseUserDefinedString2 Then
+            If ColumnToHide = CourseUserDefinedString2 AndAlso Not ColumnsToHide.Contains("CourseUserDefinedString2") Then
                 ColumnToHide = "CourseUserDefinedString2"
             End If
-            If ColumnToHide = CourseUserDefinedString3 Then
+            If ColumnToHide = CourseUserDefinedString3 AndAlso Not ColumnsToHide.Contains("CourseUserDefinedString3") Then
                 ColumnToHide = "CourseUserDefinedString3"
             End If
-            If ColumnToHide = CourseUserDefinedString4 Then
+            If ColumnToHide = CourseUserDefinedString4 AndAlso Not ColumnsToHide.Contains("CourseUserDefinedString4") Then
                 ColumnToHide = "CourseUserDefinedString4"
             End If
 
@@ -1050,9 +1050,9 @@ Public Class EngMatInYearAnalysisEnrolment
 
         ' The Using disposes the connection on every exit path, including the early Exit Sub.
         Using SQLConnection2
-            SQLConnection2.Open()
 
             Try
+                SQLConnection2.Open()
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
 
