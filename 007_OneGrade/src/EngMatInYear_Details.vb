@@ -334,6 +334,7 @@ Public Class EngMatInYear_Details
             Select Case DataAction_Update()
                 Case 1
                     'Invalid data
+                    Exit Sub
                 Case 3
                     'Valid data - updated successfully
                     'Refresh the row in the main grid
@@ -383,11 +384,11 @@ Public Class EngMatInYear_Details
             ' greater than this one selects MoveNextRecord(False).
             Dim orig_RowIndex As Integer = EngMatInYear.ExtendedDataGridView1.GetRowIndex(Me.ID)
 
-            ' For result 1 nothing is saved and the grid does not move, but the current record is
-            ' still reloaded below.
+            ' For result 1 nothing is saved, the grid does not move and the edits stay on screen.
             Select Case DataAction_Update()
                 Case 1
                     'Invalid data
+                    Exit Sub
                 Case 3
                     'Valid data - updated successfully
                     'Refresh the row in the main grid
@@ -430,8 +431,8 @@ Public Class EngMatInYear_Details
     End Sub
     ''' <summary>
     ''' Writes each changed point with its own UPDATE and connection, so the twelve writes are
-    ''' independent. A failure on one point shows an error and sets the result to False, but the
-    ''' later points are still tried. Unchanged points are never written, so their _Updated flags
+    ''' independent. A failed connection check or write on one point sets the result to False (a
+    ''' write error is also shown), but the later points are still tried. Unchanged points are never written, so their _Updated flags
     ''' are left alone.
     ''' </summary>
     Private Function UpdateData(ID As Integer) As Boolean
@@ -474,6 +475,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -509,6 +512,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -544,6 +549,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -579,6 +586,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -614,6 +623,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -649,6 +660,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -684,6 +697,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -719,6 +734,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -754,6 +771,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -789,6 +808,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -824,6 +845,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -859,6 +882,8 @@ Public Class EngMatInYear_Details
                 Finally
 
                 End Try
+            Else
+                blnDataUpdated = False
             End If
         End If
 
@@ -914,12 +939,12 @@ Public Class EngMatInYear_Details
 
 #Region "Data Update Function"
     ''' <summary>
-    ''' Returns 1 when ValidateData gives a message, 3 when changes were found and written, and 4
-    ''' when nothing changed. The callers switch on these exact numbers.
+    ''' Returns 1 when ValidateData gives a message or a write fails, 3 when changes were found and
+    ''' written, and 4 when nothing changed. The callers switch on these exact numbers.
     ''' </summary>
     Private Function DataAction_Update() As Integer
         'Update the existing record and return values dependent on outcome of update
-        ' 1 = data not valid
+        ' 1 = data not valid or not saved
         ' 3 = data updated
         ' 4 = data not changed
 
@@ -931,10 +956,11 @@ Public Class EngMatInYear_Details
             'Test if the data changed
             If Me.HasDataChanged Then
                 'Update the item
-                Me.UpdateData(Me.ID)
-                ' Only the final value, 3, is returned when changes were found.
-                ReturnValue = -1
-                ReturnValue = 3    'Record updated
+                ' 1 is returned when any write fails, and 3 when every write succeeds.
+                ReturnValue = 1
+                If Me.UpdateData(Me.ID) Then
+                    ReturnValue = 3    'Record updated
+                End If
             End If
         Else
             'Data not valid
