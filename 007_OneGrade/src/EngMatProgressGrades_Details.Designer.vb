@@ -296,7 +296,7 @@ Partial Class EngMatProgressGrades_Details
         'btnSaveDisplayInWeb
         '
         Me.btnSaveDisplayInWeb.BackColor = System.Drawing.Color.SteelBlue
-        Me.btnSaveDisplayInWeb.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnSaveDisplayInWeb.DialogResult = System.Windows.Forms.DialogResult.None
         Me.btnSaveDisplayInWeb.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnSaveDisplayInWeb.ForeColor = System.Drawing.SystemColors.ButtonHighlight
         Me.btnSaveDisplayInWeb.Location = New System.Drawing.Point(24, 44)
