@@ -36,6 +36,7 @@ Public Class Enrolment
             Call GetUDFs()
             Call LoadGrid()
         Catch ex As Exception
+            ErrMsgbox.Show(ex.Message, ex.StackTrace)
 
         Finally
             Cursor.Current = Cursors.Default
@@ -299,9 +300,8 @@ Public Class Enrolment
     End Function
 
     ''' <summary>
-    ''' The steps run in a fixed order. Grade mapping runs only if QualID mapping returned an empty
-    ''' message, and the last three run only if both earlier calls returned empty. The grid
-    ''' refreshes in every case.
+    ''' The steps run in a fixed order, each only while every earlier one returned an empty
+    ''' message; a message stops the chain and is shown. The grid refreshes in every case.
     ''' </summary>
     Private Sub btnSynchroniseMappings_Click(sender As Object, e As EventArgs) Handles btnSynchroniseMappings.Click
 
@@ -319,16 +319,18 @@ Public Class Enrolment
             End If
 
             If Len(strErrMsg) = 0 Then
-                EnrolmentMapping.Run_sp_Run_MapEnrolmentwithCA_LearningAim_forallAcYrs()
+                strErrMsg = EnrolmentMapping.Run_sp_Run_MapEnrolmentwithCA_LearningAim_forallAcYrs()
             End If
 
             If Len(strErrMsg) = 0 Then
-                EnrolmentMapping.Run_sp_Run_MapEnrolmentwithGradeCA_forallAcYrs()
+                strErrMsg = EnrolmentMapping.Run_sp_Run_MapEnrolmentwithGradeCA_forallAcYrs()
             End If
 
             If Len(strErrMsg) = 0 Then
-                EnrolmentMapping.Run_sp_PopulateEnrolment_VAScope()
+                strErrMsg = EnrolmentMapping.Run_sp_PopulateEnrolment_VAScope()
             End If
+
+            If Len(strErrMsg) <> 0 Then ErrMsgbox.Show(strErrMsg, strErrMsg)
 
 
             Call GridRefresh()
@@ -357,6 +359,7 @@ Public Class Enrolment
             ' rebound to show or hide the Ofqual columns.
             ExtendedDataGridView1.ColumnsToHide = FieldsToHide()
             ExtendedDataGridView1.BindGrid()
+            Call ApplyCheckboxFilter()
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
         Finally
