@@ -250,6 +250,7 @@ Public Class Enrolment_Details
             'set the size and DC field class variables from the displayed learning aim
             Dim strSize_Var As String = SQLData.GetSingleSQLStringValue("SELECT CAST(Size AS VARCHAR) FROM vLearningAim WHERE LearningAimRef = '" & EscapeSqlLiteral(strLearningAimRef) & "'")
             ' A value CDec cannot parse is ignored without a message.
+            m_size = 0
             If Len(strSize_Var) > 0 Then 'avoids null variable
                 Try
                     m_size = CDec(strSize_Var)
@@ -517,7 +518,8 @@ Public Class Enrolment_Details
             ' grade grid filters on ID = 0, and the assign button follows that grid's row count.
             If CA_QualTypeID = 0 Then
                 'if there isn't a mapped Learningaim, the next line looks for a grade list from a matched learning aim
-                CA_QualTypeID = SQLData.GetSingleSQLIntegerValue("SELECT CA_QualTypeID FROM vLearningAimCA WHERE LearningAimRef = '" & EscapeSqlLiteral(mappedLearningAim) & "'")
+                Dim ownLearningAim As String = SQLData.GetSingleSQLStringValue("SELECT LearningAimRef FROM vEnrolment WHERE ID = " & EnrolmentID.ToString)
+                CA_QualTypeID = SQLData.GetSingleSQLIntegerValue("SELECT CA_QualTypeID FROM vLearningAimCA WHERE LearningAimRef = '" & EscapeSqlLiteral(ownLearningAim) & "'")
             End If
             Dim ColumnSpec As New DataSourceColumnSpecification
             DetailsDataGrid1.DataSource = "vCA_QualTypeGrade"
@@ -562,7 +564,7 @@ Public Class Enrolment_Details
 
                 ' This lookup only chooses the message shown after saving. Whether a row is added
                 ' is decided by the insert's NOT EXISTS.
-                Dim intNewGradeID As Integer = SQLData.GetSingleSQLIntegerValue("SELECT CA_LearningAimRef FROM CA_LearningAimEnrolmentGradeMapping WHERE CA_LearningAimRef = '" & EscapeSqlLiteral(CA_LearningAimRef) & "' AND OriginalGrade = '" & EscapeSqlLiteral(strOldGrade) & "'")
+                Dim intNewGradeID As Integer = SQLData.GetSingleSQLIntegerValue("SELECT ID FROM CA_LearningAimEnrolmentGradeMapping WHERE CA_LearningAimRef = '" & EscapeSqlLiteral(CA_LearningAimRef) & "' AND OriginalGrade = '" & EscapeSqlLiteral(strOldGrade) & "'")
                 If intNewGradeID > 0 Then
                     nouptext = "Grade is already mapped for the CA Learning Aim." & Chr(13) & Chr(10) & "See the Enrol Grade Mapping screen (CA)."
 
