@@ -36,6 +36,7 @@ Public Class EntryLearningAimTypeGrade_Details
     ''' True only after Save &amp; Close succeeds. It lets Closing skip the change check.
     ''' </summary>
     Private m_DataSaved As Boolean = False
+    Private m_UpdateFailed As Boolean = False
     Private Sub EntryLearningAimTypeGrade_Details_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             Show()
@@ -282,7 +283,7 @@ Public Class EntryLearningAimTypeGrade_Details
 
             intReturnValue = DataAction_Update()
             If intReturnValue = FormMode.Cancel Then
-                'Do nothing
+                Exit Sub
             ElseIf intReturnValue = FormMode.SaveSuccessful Then
                 ' The label on this form is hidden after 4000 ms by TimerDisplay_Tick.
                 TimerDisplay.Interval = 4000
@@ -301,8 +302,8 @@ Public Class EntryLearningAimTypeGrade_Details
             ElseIf intReturnValue = FormMode.SaveUnsuccessful Then
                 EntryLearningAimTypeGrade.ExtendedDataGridView1.MoveBackRecord(True)
             End If
-            ' This runs for every outcome, including Cancel, so the form always reloads whichever
-            ' record the grid now selects.
+            ' This runs for every outcome except Cancel, so the form reloads whichever record the
+            ' grid now selects.
             ID = EntryLearningAimTypeGrade.ExtendedDataGridView1.SelectedRecordID
             LoadData(ID)
         Catch ex As Exception
@@ -319,7 +320,7 @@ Public Class EntryLearningAimTypeGrade_Details
 
             intReturnValue = DataAction_Update()
             If intReturnValue = FormMode.Cancel Then
-                'Do nothing
+                Exit Sub
             ElseIf intReturnValue = FormMode.SaveSuccessful Then
                 TimerDisplay.Interval = 4000
                 lblSaveInfo.Text = "The record was saved successfully"
@@ -337,8 +338,8 @@ Public Class EntryLearningAimTypeGrade_Details
             ElseIf intReturnValue = FormMode.SaveUnsuccessful Then
                 EntryLearningAimTypeGrade.ExtendedDataGridView1.MoveNextRecord(True)
             End If
-            ' This runs for every outcome, including Cancel, so the form always reloads whichever
-            ' record the grid now selects.
+            ' This runs for every outcome except Cancel, so the form reloads whichever record the
+            ' grid now selects.
             ID = EntryLearningAimTypeGrade.ExtendedDataGridView1.SelectedRecordID
             LoadData(ID)
         Catch ex As Exception
@@ -348,6 +349,7 @@ Public Class EntryLearningAimTypeGrade_Details
 
     Private Function InsertData() As Integer
         InsertData = 0
+        ID = 0
 
         Dim oConnectionString As New DBConnectionString()
         Dim myConnString As String = oConnectionString.DatabaseConnectionString
@@ -470,6 +472,7 @@ Public Class EntryLearningAimTypeGrade_Details
                 End Using
             Catch ex As Exception
                 ErrMsgbox.Show("There was a problem saving the data to the database." & vbNewLine & ex.Message, ex.StackTrace)
+                m_UpdateFailed = True
             Finally
             End Try
         End If
@@ -657,7 +660,7 @@ Public Class EntryLearningAimTypeGrade_Details
                 Dim intReturnValue As Integer = DataAction_Update()
                 Select Case intReturnValue
                     ' An unchanged record counts as saved, so Save & Close still closes. Only a
-                    ' validation failure (Cancel) keeps the form open.
+                    ' validation or update failure (Cancel) keeps the form open.
                     Case FormMode.SaveSuccessful, FormMode.SaveUnsuccessful
                         SaveData = True
                         If intReturnValue = FormMode.SaveSuccessful Then
@@ -682,7 +685,7 @@ Public Class EntryLearningAimTypeGrade_Details
     End Function
 
     ''' <summary>
-    ''' Returns Cancel when validation fails, after showing the message. Returns SaveSuccessful
+    ''' Returns Cancel when validation or the update fails, after showing the message. Returns SaveSuccessful
     ''' after an update. Returns SaveUnsuccessful when nothing differs from the loaded record, so in
     ''' practice it means "no save needed".
     ''' </summary>
@@ -693,7 +696,9 @@ Public Class EntryLearningAimTypeGrade_Details
             If HasDataChanged() = True Then
                 ' UpdateData takes the ID to update as an argument, which shadows the field of the
                 ' same name inside it.
+                m_UpdateFailed = False
                 UpdateData(ID)
+                If m_UpdateFailed Then Return FormMode.Cancel
                 EntryLearningAimTypeGrade.ExtendedDataGridView1.RefreshGrid()
                 EntryLearningAimTypeGrade.ExtendedDataGridView1.SelectRecord(ID)
                 DataAction_Update = CInt(True)
