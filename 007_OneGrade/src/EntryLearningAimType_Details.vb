@@ -8,6 +8,7 @@ Public Class EntryLearningAimType_Details
     Private blnIsObsolete As Boolean = False
     Private intID As Integer = 0
     Private DataAction As Integer
+    Private m_UpdateOK As Boolean = False
 
     Private Sub EntryLearningAimType_Details_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Try
@@ -155,8 +156,9 @@ Public Class EntryLearningAimType_Details
             Dim result As Integer = DataAction_Update()
 
             Select Case result
-                ' Validation failed and the message is already shown, so no move is made here.
+                ' Validation or the save failed and the message is already shown, so no move is made here.
                 Case 1
+                    Exit Sub
                 Case 3
                     ' 4000 ms keeps the message visible for 4 seconds.
                     TimerDisplay.Interval = 4000
@@ -190,6 +192,7 @@ Public Class EntryLearningAimType_Details
 
             Select Case result
                 Case 1
+                    Exit Sub
                 Case 3
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -251,11 +254,14 @@ Public Class EntryLearningAimType_Details
             Finally
                 'Nothing
             End Try
+        Else
+            ID = 0
         End If
         Return ID
     End Function
 
     Private Sub UpdateData(ByVal ID As Integer)
+        m_UpdateOK = False
         Dim DBCon As New DBConnectionString()
         Dim connection As String = DBCon.DatabaseConnectionString
         If DBCon.ConnectionOK Then
@@ -279,6 +285,7 @@ Public Class EntryLearningAimType_Details
                         SQLComm.CommandType = Data.CommandType.Text
                         SQLConn.Open()
                         SQLComm.ExecuteNonQuery()
+                        m_UpdateOK = True
                         SQLConn.Close()
                     End Using
                 End Using
@@ -429,7 +436,7 @@ Public Class EntryLearningAimType_Details
     End Function
 
     ''' <summary>
-    ''' Returns 1 when validation fails and the message has been shown, 3 when the record changed
+    ''' Returns 1 when validation or the update fails and the message has been shown, 3 when the record changed
     ''' and UpdateData was called, and 4 when it is valid but unchanged, so nothing is written.
     ''' </summary>
     Private Function DataAction_Update() As Integer
@@ -438,6 +445,7 @@ Public Class EntryLearningAimType_Details
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 UpdateData(ID)
+                If Not m_UpdateOK Then Return 1
                 EntryLearningAimType.ExtendedDataGridView1.RefreshGrid()
                 EntryLearningAimType.ExtendedDataGridView1.SelectRecord(ID)
                 result = -1     'Null the result value
