@@ -5,11 +5,12 @@ Public Class ErrMsgbox
     ''' </summary>
     Public Shared Sub Show(Message As String, StackTrace As String)
         Try
-            Dim frm As New ErrMessagebox(Message, StackTrace)
-            frm.StartPosition = FormStartPosition.CenterScreen
-            If Not IsNothing(frm) Then
-                frm.ShowDialog()
-            End If
+            Using frm As New ErrMessagebox(Message, StackTrace)
+                frm.StartPosition = FormStartPosition.CenterScreen
+                If Not IsNothing(frm) Then
+                    frm.ShowDialog()
+                End If
+            End Using
         Catch ex As Exception
 
         End Try
