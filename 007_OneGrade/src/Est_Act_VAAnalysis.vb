@@ -228,83 +228,83 @@ Public Class Est_Act_VAAnalysis
             ' StudentUserDefinedString1 becomes "StudentUserDefinedString1".
             Dim strField As String = strColumn
             ' These are separate Ifs, not ElseIf. When two user defined fields share a display
-            ' name, the last matching check decides which system name is hidden.
-            If strField = StudentUserDefinedString1 Then
+            ' name, each entry takes the first system name not already hidden.
+            If strField = StudentUserDefinedString1 AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedString1") Then
                 strField = "StudentUserDefinedString1"
             End If
-            If strField = StudentUserDefinedString2 Then
+            If strField = StudentUserDefinedString2 AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedString2") Then
                 strField = "StudentUserDefinedString2"
             End If
-            If strField = StudentUserDefinedString3 Then
+            If strField = StudentUserDefinedString3 AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedString3") Then
                 strField = "StudentUserDefinedString3"
             End If
-            If strField = StudentUserDefinedString4 Then
+            If strField = StudentUserDefinedString4 AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedString4") Then
                 strField = "StudentUserDefinedString4"
             End If
-            If strField = StudentUserDefinedNumber Then
+            If strField = StudentUserDefinedNumber AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedNumber") Then
                 strField = "StudentUserDefinedNumber"
             End If
-            If strField = StudentUserDefinedDate Then
+            If strField = StudentUserDefinedDate AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedDate") Then
                 strField = "StudentUserDefinedDate"
             End If
-            If strField = StudentUserDefinedString5 Then
+            If strField = StudentUserDefinedString5 AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedString5") Then
                 strField = "StudentUserDefinedString5"
             End If
-            If strField = StudentUserDefinedString6 Then
+            If strField = StudentUserDefinedString6 AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedString6") Then
                 strField = "StudentUserDefinedString6"
             End If
-            If strField = StudentUserDefinedString7 Then
+            If strField = StudentUserDefinedString7 AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedString7") Then
                 strField = "StudentUserDefinedString7"
             End If
-            If strField = StudentUserDefinedString8 Then
+            If strField = StudentUserDefinedString8 AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedString8") Then
                 strField = "StudentUserDefinedString8"
             End If
-            If strField = StudentUserDefinedNumber2 Then
+            If strField = StudentUserDefinedNumber2 AndAlso Not TotalHiddenCols.Contains("StudentUserDefinedNumber2") Then
                 strField = "StudentUserDefinedNumber2"
             End If
-            If strField = EnrolmentUserDefinedString1 Then
+            If strField = EnrolmentUserDefinedString1 AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedString1") Then
                 strField = "EnrolmentUserDefinedString1"
             End If
-            If strField = EnrolmentUserDefinedString2 Then
+            If strField = EnrolmentUserDefinedString2 AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedString2") Then
                 strField = "EnrolmentUserDefinedString2"
             End If
-            If strField = EnrolmentUserDefinedString3 Then
+            If strField = EnrolmentUserDefinedString3 AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedString3") Then
                 strField = "EnrolmentUserDefinedString3"
             End If
-            If strField = EnrolmentUserDefinedString4 Then
+            If strField = EnrolmentUserDefinedString4 AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedString4") Then
                 strField = "EnrolmentUserDefinedString4"
             End If
-            If strField = EnrolmentUserDefinedNumber Then
+            If strField = EnrolmentUserDefinedNumber AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedNumber") Then
                 strField = "EnrolmentUserDefinedNumber"
             End If
-            If strField = EnrolmentUserDefinedDate Then
+            If strField = EnrolmentUserDefinedDate AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedDate") Then
                 strField = "EnrolmentUserDefinedDate"
             End If
-            If strField = EnrolmentUserDefinedString5 Then
+            If strField = EnrolmentUserDefinedString5 AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedString5") Then
                 strField = "EnrolmentUserDefinedString5"
             End If
-            If strField = EnrolmentUserDefinedString6 Then
+            If strField = EnrolmentUserDefinedString6 AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedString6") Then
                 strField = "EnrolmentUserDefinedString6"
             End If
-            If strField = EnrolmentUserDefinedString7 Then
+            If strField = EnrolmentUserDefinedString7 AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedString7") Then
                 strField = "EnrolmentUserDefinedString7"
             End If
-            If strField = EnrolmentUserDefinedString8 Then
+            If strField = EnrolmentUserDefinedString8 AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedString8") Then
                 strField = "EnrolmentUserDefinedString8"
             End If
-            If strField = EnrolmentUserDefinedNumber2 Then
+            If strField = EnrolmentUserDefinedNumber2 AndAlso Not TotalHiddenCols.Contains("EnrolmentUserDefinedNumber2") Then
                 strField = "EnrolmentUserDefinedNumber2"
             End If
-            If strField = CourseUserDefinedString1 Then
+            If strField = CourseUserDefinedString1 AndAlso Not TotalHiddenCols.Contains("CourseUserDefinedString1") Then
                 strField = "CourseUserDefinedString1"
             End If
-            If strField = CourseUserDefinedString2 Then
+            If strField = CourseUserDefinedString2 AndAlso Not TotalHiddenCols.Contains("CourseUserDefinedString2") Then
                 strField = "CourseUserDefinedString2"
             End If
-            If strField = CourseUserDefinedString3 Then
+            If strField = CourseUserDefinedString3 AndAlso Not TotalHiddenCols.Contains("CourseUserDefinedString3") Then
                 strField = "CourseUserDefinedString3"
             End If
-            If strField = CourseUserDefinedString4 Then
+            If strField = CourseUserDefinedString4 AndAlso Not TotalHiddenCols.Contains("CourseUserDefinedString4") Then
                 strField = "CourseUserDefinedString4"
             End If
             ' Standard fields pass through unchanged. "Year" has already become "Duration" in
@@ -1384,7 +1384,7 @@ Public Class Est_Act_VAAnalysis
     ''' Points/Grades".
     ''' </summary>
     Private Sub cboAcademicYearID_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cboAcademicYearID.SelectedIndexChanged
-        Dim st As String = cboAcademicYearID.SelectedValue.ToString
+        Dim st As String = Convert.ToString(cboAcademicYearID.SelectedValue)
         chkAcYrGradesPoints.Text = "Show " & st & " Points/Grades"
 
     End Sub
@@ -1586,10 +1586,9 @@ Public Class Est_Act_VAAnalysis
 
             'sql connect to database
             Using sqlConn As New SqlClient.SqlConnection(connectionString)
-                sqlConn.Open()
-
                 Try
 
+                    sqlConn.Open()
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
                     Using sqlCmd As New SqlClient.SqlCommand("EXEC sp_populate_EstActVA @AcademicYearID", sqlConn)
