@@ -303,8 +303,8 @@ Public Class Est_Act_VAAnalysis_Details
 
         Else
             txtQOEGCSE.Text = Ttl_QOEPointsGCSEOnly.ToString
-            lblEditPointsInfo.Text = "Points from Import / Edited directly are being used"
-            IsSELAP = True
+            lblEditPointsInfo.Text = "Calculated Points from QOE are used"
+            IsSELAP = False
         End If
 
         Try
@@ -802,7 +802,7 @@ Public Class Est_Act_VAAnalysis_Details
 
                     stripline.BackColor = Color.Yellow
                     stripline.ToolTip = "Entry Points = " & Universal_Avg_points
-                    Me.Chart1.ChartAreas.Item(0).AxisX.StripLines.Add(stripline)
+                    If Not Me.Chart1.ChartAreas.Item(0).AxisX.StripLines.Contains(stripline) Then Me.Chart1.ChartAreas.Item(0).AxisX.StripLines.Add(stripline)
                 End If
 
             Else
