@@ -395,6 +395,7 @@ Partial Public Class ExtendedDataGridView
             For j_minus = 0 To ExtractDupDt.Rows.Count - 1
                 rowDelete = ExtractDupDt.Rows(j_minus)(0).ToString()
                 rowCompare = ExtractDupDt.Rows(j_minus)(1).ToString()
+                foundDup = False
 
                 For i = 0 To dt.Rows.Count - 1
                     If dt.Rows(i)(0).ToString() = rowDelete And dt.Rows(i)(1).ToString() = rowCompare And foundDup = False Then
