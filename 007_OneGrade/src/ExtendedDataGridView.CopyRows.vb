@@ -19,7 +19,7 @@ Partial Public Class ExtendedDataGridView
             For Each col As DataGridViewColumn In DataGridView1.Columns
                 ' Same filter as the row loop, so titles and cell values stay in matching
                 ' positions.
-                If col.Index <> 0 AndAlso col.Visible Then strClipboard = strClipboard & """" & Convert.ToString(col.HeaderText) & ""","
+                If col.Index <> 0 AndAlso col.Visible Then strClipboard = strClipboard & """" & Replace(Convert.ToString(col.HeaderText), """", """""") & ""","
             Next
             ' Drops the comma after the last title.
             If Len(strClipboard) > 0 Then strClipboard = Mid(strClipboard, 1, Len(strClipboard) - 1)
@@ -33,7 +33,7 @@ Partial Public Class ExtendedDataGridView
                 ' collection's order.
                 For intRowPosition As Integer = intTotalRowsToCopy - 1 To 0 Step -1
                     For Each col As DataGridViewColumn In DataGridView1.Columns
-                        If col.Index <> 0 AndAlso col.Visible Then strClipboard = strClipboard & """" & Convert.ToString(DataGridView1.SelectedRows(intRowPosition).Cells(col.Name).Value) & ""","
+                        If col.Index <> 0 AndAlso col.Visible Then strClipboard = strClipboard & """" & Replace(Convert.ToString(DataGridView1.SelectedRows(intRowPosition).Cells(col.Name).Value), """", """""") & ""","
                     Next
                     If Len(strClipboard) > 0 Then strClipboard = Mid(strClipboard, 1, Len(strClipboard) - 1)
                     If intCurrentRow < DataGridView1.SelectedRows.Count - 1 Then strClipboard = strClipboard & NewLine                                                          'Remove the last newline, otherwise an extra row is added
