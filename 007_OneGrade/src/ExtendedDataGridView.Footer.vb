@@ -3352,6 +3352,7 @@ Partial Public Class ExtendedDataGridView
             End If
 
             'select cell to paint footer column correctly!
+            RemoveHandler DataGridView1.CellPainting, AddressOf DataGridView1_CellPainting
             AddHandler DataGridView1.CellPainting, AddressOf DataGridView1_CellPainting
 
         Else  'number of rows exceeds limit for displaying footer
