@@ -36,8 +36,8 @@ Partial Public Class ExtendedDataGridView
 
     End Sub
     Private Sub positiongenerictb(ColName As String, tb As TextBox)
-        If Not IsNothing(DataGridView1.Columns.Item("ColName")) Then
-            SetPosition("ColName", tb, Color.LightCyan)
+        If Not IsNothing(DataGridView1.Columns.Item(ColName)) Then
+            SetPosition(ColName, tb, Color.LightCyan)
         End If
     End Sub
     Private Sub DataGridView1_CellPainting(ByVal sender As Object, ByVal e As DataGridViewCellPaintingEventArgs) Handles DataGridView1.CellPainting
