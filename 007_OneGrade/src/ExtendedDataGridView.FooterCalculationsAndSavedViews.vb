@@ -144,7 +144,7 @@ Partial Public Class ExtendedDataGridView
             For I = 0 To DataGridView1.Rows.Count - 1
                 ' A blank ID excludes the row from the average and marks the result with "(!)" and
                 ' a red warning tooltip.
-                If String.IsNullOrWhiteSpace(DataGridView1(IDcolumnname, I).Value) Then
+                If IsDBNull(DataGridView1(IDcolumnname, I).Value) OrElse String.IsNullOrWhiteSpace(DataGridView1(IDcolumnname, I).Value) Then
                     blnIDmissing = True
                 Else
                     If Not IsDBNull(DataGridView1(Valuecolumnname, I).Value) Then
@@ -389,7 +389,7 @@ Partial Public Class ExtendedDataGridView
                 BindGrid()
             End If
         Catch ex As Exception
-
+            ErrMsgbox.Show("There was a problem loading the default saved view (Bind_and_LoadDefaultSavedViewFilter)." & vbNewLine & ex.Message, ex.StackTrace)
         End Try
     End Sub
 
