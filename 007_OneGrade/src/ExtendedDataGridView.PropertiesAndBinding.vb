@@ -474,10 +474,10 @@ Partial Public Class ExtendedDataGridView
                     Next
                 End If
                 If skip = False Then
-                    ' Only the exact lowercase text "system.string" gets the string treatment. The
+                    ' The type text "System.String", in any casing, gets the string treatment. The
                     ' column is re-aliased under its own name so DataPropertyName still binds,
                     ' NULL arrives as "" and trailing blanks are trimmed.
-                    If ColumnArrayList(i)(2) = "system.string" Then
+                    If String.Equals(ColumnArrayList(i)(2), "System.String", StringComparison.OrdinalIgnoreCase) Then
                         temp = "ISNULL(RTRIM(" & ColumnArrayList(i)(0) & "),'') AS " & ColumnArrayList(i)(0) & ", "
                     Else
                         temp = ColumnArrayList(i)(0) & ", "
