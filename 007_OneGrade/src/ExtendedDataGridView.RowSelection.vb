@@ -37,6 +37,7 @@ Partial Public Class ExtendedDataGridView
                         RowIndex = e.RowIndex
                         FormHandler.OpenForm(mParentGridForm, mDetailsForm)
                     Catch ex As Exception
+                        If e.RowIndex >= 0 Then ErrMsgbox.Show(ex.Message, ex.StackTrace)
                     End Try
                 End If
             Else
@@ -71,6 +72,7 @@ Partial Public Class ExtendedDataGridView
                 RowIndex = e.RowIndex
             End If
         Catch ex As Exception
+            If e.RowIndex >= 0 Then ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
 
