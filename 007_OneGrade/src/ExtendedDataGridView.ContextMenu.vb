@@ -1,6 +1,8 @@
 Partial Public Class ExtendedDataGridView
     Inherits System.Windows.Forms.UserControl
 
+    Private m_filterTip As System.Windows.Forms.ToolTip
+
     ''' <summary>
     ''' Builds the menu from scratch each time it opens, because which items appear depends on the
     ''' current filter and sort counts. Close_ContextmenuStrip clears the items afterwards, so
@@ -321,7 +323,9 @@ Partial Public Class ExtendedDataGridView
 
     Private Sub ViewFilter()
 
-        Dim t As New System.Windows.Forms.ToolTip
+        If m_filterTip IsNot Nothing Then m_filterTip.Dispose()
+        m_filterTip = New System.Windows.Forms.ToolTip
+        Dim t As System.Windows.Forms.ToolTip = m_filterTip
         t.ToolTipTitle = "Filter"
         t.UseFading = True
         t.UseAnimation = True
@@ -352,7 +356,9 @@ Partial Public Class ExtendedDataGridView
                 ' that worked before.
                 filterlistarray.RemoveAt(filterlistarray.Count - 1)
                 ApplyFilter()
-                Dim t As New System.Windows.Forms.ToolTip
+                If m_filterTip IsNot Nothing Then m_filterTip.Dispose()
+                m_filterTip = New System.Windows.Forms.ToolTip
+                Dim t As System.Windows.Forms.ToolTip = m_filterTip
                 t.ToolTipTitle = "Filter"
                 t.UseFading = True
                 t.UseAnimation = True
