@@ -82,15 +82,15 @@ Partial Public Class ExtendedDataGridView
                 If (Trim(Filtertext).ToUpper.Contains("IN") And Trim(Filtertext).ToUpper.Contains("(") And Trim(Filtertext).ToUpper.Contains(")")) Then
                     If (Trim(Filtertext).ToUpper.Contains("NOT IN")) Then
                         ' NOT IN also admits rows with no value.
-                        ColumnFilter = String.Format(dgviewcolumnname & " " & Trim(Filtertext).ToUpper) & " OR " & String.Format(dgviewcolumnname & " IS NULL")
+                        ColumnFilter = "(" & String.Format(dgviewcolumnname & " " & Trim(Filtertext).ToUpper) & " OR " & String.Format(dgviewcolumnname & " IS NULL)")
                     Else
                         ColumnFilter = String.Format(dgviewcolumnname & " " & Trim(Filtertext).ToUpper)
                     End If
 
                 End If
 
-                ' This step runs after every other branch and appends its parenthesised group to
-                ' ColumnFilter as it stands. "5 OR 7" gives "(col = 5 OR col = 7)".
+                ' This step runs after every other branch and replaces ColumnFilter with its
+                ' parenthesised group. "5 OR 7" gives "(col = 5 OR col = 7)".
                 If Trim(Filtertext).ToUpper.Contains("OR") Then
 
                     Dim ORstringarr() As String
@@ -99,7 +99,7 @@ Partial Public Class ExtendedDataGridView
                     ' gives a single part.
                     ORstringarr = Split(Trim(Filtertext).ToUpper, " OR ", , vbTextCompare)
                     If ORstringarr.Length > 0 Then
-                        ColumnFilter = ColumnFilter & "("
+                        ColumnFilter = "("
                     End If
                     For i = 0 To ORstringarr.Length - 1
                         If (ORstringarr(i).ToUpper = "IS NULL") Or (ORstringarr(i).ToUpper = "IS BLANK") Then
@@ -120,6 +120,8 @@ Partial Public Class ExtendedDataGridView
                                 ColumnFilter = ColumnFilter & String.Format(dgviewcolumnname & " {0}", ORstringarr(i)) & " OR "
                             ElseIf Mid(Trim(ORstringarr(i)), 1, 1) = "<" Then
                                 ColumnFilter = ColumnFilter & String.Format(dgviewcolumnname & " {0}", ORstringarr(i)) & " OR "
+                            ElseIf Trim(ORstringarr(i)).Contains("(") Then
+                                ColumnFilter = ColumnFilter & String.Format(dgviewcolumnname & " {0}", Trim(ORstringarr(i))) & " OR "
                             Else
                                 ' A part with no operator becomes an equality test.
                                 ColumnFilter = ColumnFilter & String.Format(dgviewcolumnname & " = {0}", ORstringarr(i)) & " OR "
@@ -177,7 +179,7 @@ Partial Public Class ExtendedDataGridView
                 If Trim(FilterText).Substring(0, 2) Like "<>" Then
                     If IsDate(Trim(FilterText).Substring(2, Len(Trim(FilterText)) - 2)) Then
                         ' Not-equal also admits rows with no date.
-                        ColumnFilter = String.Format(dgviewcolumnname & " <> '{0}'", Trim(FilterText).Substring(2, Len(Trim(FilterText)) - 2) & StartTime) & " OR " & String.Format(dgviewcolumnname & " IS NULL")
+                        ColumnFilter = "(" & String.Format(dgviewcolumnname & " <> '{0}'", Trim(FilterText).Substring(2, Len(Trim(FilterText)) - 2) & StartTime) & " OR " & String.Format(dgviewcolumnname & " IS NULL)")
                     End If
 
                 End If
@@ -259,7 +261,7 @@ Partial Public Class ExtendedDataGridView
                         ' closing quote of the last item.
                         ColumnFilter = Mid(ColumnFilter, 1, Len(ColumnFilter) - 3)
                     End If
-                    ColumnFilter = ColumnFilter & ")" + " OR " & String.Format(dgviewcolumnname & " IS NULL")
+                    ColumnFilter = "(" & ColumnFilter & ")" + " OR " & String.Format(dgviewcolumnname & " IS NULL)")
                 Else
                     ColumnFilter = String.Format(dgviewcolumnname) & " " & Mid(Trim(FilterText), 1, InStr(Trim(FilterText), "(", CompareMethod.Binary))
                     Dim inarrstr() As String
@@ -283,7 +285,7 @@ Partial Public Class ExtendedDataGridView
                 ' The parts are uppercased before they are tested.
                 ORstringarr = Split(Trim(FilterText).ToUpper, " OR ", , vbTextCompare)
                 If ORstringarr.Length > 0 Then
-                    ColumnFilter = ColumnFilter & "("
+                    ColumnFilter = "("
                 End If
                 For i = 0 To ORstringarr.Length - 1
                     If (ORstringarr(i).ToUpper = "IS NULL") Or (ORstringarr(i).ToUpper = "IS BLANK") Then
