@@ -28,7 +28,7 @@ Partial Public Class ExtendedDataGridView
                             rtn = String.Format(dgviewcolumnname + " IS NOT NULL AND " + dgviewcolumnname + " <> ''")
                         ElseIf (Trim(Filtertext).ToUpper() = "[IS BLANK]") Then
                             ' Blank means null or empty string.
-                            rtn = String.Format(dgviewcolumnname + " IS NULL OR " + dgviewcolumnname + " = ''")
+                            rtn = String.Format("(" + dgviewcolumnname + " IS NULL OR " + dgviewcolumnname + " = '')")
                         Else
                             'no not so just treat it as equals
                             rtn = String.Format(dgviewcolumnname + " = '{0}'", Replace(Filtertext, "'", "''"))
