@@ -230,6 +230,7 @@ Public Class FilterDetails
             End If
         Else
             MsgBox("The Saved Filter name already exists")
+            SaveOK = False
         End If
 
         Return SaveOK
