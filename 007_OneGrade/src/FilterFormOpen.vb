@@ -9,6 +9,7 @@ Public Class FilterFormOpen
         ' appears.
         FilterForm.StartPosition = FormStartPosition.CenterScreen
         FilterForm.ShowDialog()
+        FilterForm.Dispose()
     End Sub
 
 End Class
