@@ -354,8 +354,8 @@ Module FormHandler
             Next
 
             If IsDetailsFormOpen = True Then
-                ' A new ToolTip is created on every call that finds the form open.
-                Dim t As New ToolTip()
+                ' One ToolTip is created on the first call that finds the form open and reused after.
+                Static t As New ToolTip()
                 t.ToolTipTitle = "Cannot Open Form"
                 t.UseFading = True
                 t.UseAnimation = True
