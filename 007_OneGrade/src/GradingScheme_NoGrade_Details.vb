@@ -68,11 +68,15 @@ Public Class GradingScheme_NoGrade_Details
 
         ' An empty box counts as 0, so clearing a field whose stored value is 0 is not a change.
         ' The text is compared numerically, so "2.50" against a stored 2.5 is also not a change.
-        If decPoints <> IIf(Len(txtPoints.Text) = 0, 0, txtPoints.Text) Then
+        If Len(txtPoints.Text) > 0 AndAlso Not IsNumeric(txtPoints.Text) Then
+            blnDataChanged = True
+        ElseIf decPoints <> IIf(Len(txtPoints.Text) = 0, 0, txtPoints.Text) Then
             blnDataChanged = True
         End If
 
-        If intGradeNo <> IIf(Len(txtGradeNo.Text) = 0, 0, txtGradeNo.Text) Then
+        If Len(txtGradeNo.Text) > 0 AndAlso Not IsNumeric(txtGradeNo.Text) Then
+            blnDataChanged = True
+        ElseIf intGradeNo <> IIf(Len(txtGradeNo.Text) = 0, 0, txtGradeNo.Text) Then
             blnDataChanged = True
         End If
 
@@ -370,6 +374,7 @@ Public Class GradingScheme_NoGrade_Details
 
             Catch ex As Exception
                 ErrMsgbox.Show("There was a problem saving the data to the database." & vbNewLine & ex.Message, ex.StackTrace)
+                Throw
             Finally
 
             End Try
