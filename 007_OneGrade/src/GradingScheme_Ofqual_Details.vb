@@ -325,6 +325,8 @@ Public Class GradingScheme_Ofqual_Details
             Finally
                 'Nothing to do
             End Try
+        Else
+            blnOK = False
         End If
         '
         UpdateData = blnOK
@@ -399,7 +401,9 @@ Public Class GradingScheme_Ofqual_Details
         If ValidateData() = "" Then
             'Data is valid so save it
             If HasDataChanged() = True Then   'Changed record so update
-                UpdateData(ID)
+                If UpdateData(ID) = False Then
+                    Return 1
+                End If
                 'Update the main grid's data source so that the saved record is incorporated into the datasource 
                 GradingScheme_Ofqual.ExtendedDataGridView1.RefreshGrid()
                 ' RefreshGrid reloads the grid's data, so the edited record is selected again by
