@@ -178,14 +178,11 @@ Partial Public Class ImportData
 						' happens once with the right columns.
 						cboAcademicYearID.ValueMember = "AcademicYearID"
 						cboAcademicYearID.DisplayMember = "AcademicYearID"
-						' Both combos are bound to the same DataTable on the same form, so they
-						' share one CurrencyManager and choosing a year in one also moves the
-						' other.
 						cboAcademicYearID.DataSource = dt
 
 						cboAcademicYearIDcsv.ValueMember = "AcademicYearID"
 						cboAcademicYearIDcsv.DisplayMember = "AcademicYearID"
-						cboAcademicYearIDcsv.DataSource = dt
+						cboAcademicYearIDcsv.DataSource = dt.Copy()
 					End Using
 				End Using
 			Catch ex As Exception
@@ -395,14 +392,12 @@ Partial Public Class ImportData
 					lblSystemSettingInfo.Text = "Any Users not in the import dataset will not be changed."
 				End If
 
-				If CBool(SQLData.GetSingleSQLStringValue("Select [Value] FROM SystemSettingFlag WHERE [ID] = 34")) = True Then
+				If CBool(SQLData.GetSingleSQLStringValue("Select [Value] FROM SystemSettingFlag WHERE [ID] = 33")) = True AndAlso CBool(SQLData.GetSingleSQLStringValue("Select [Value] FROM SystemSettingFlag WHERE [ID] = 34")) = True Then
 					lblSystemSettingInfo.Text = "Any Users not in the import dataset will be set to Obsolete.  Administrator Users will not be affected."
-				Else
-					lblSystemSettingInfo.Text = "Any Users not in the import dataset will not be changed."
 				End If
 			End If
 			If rbStudentUser.Checked Then
-				lblSystemSettingInfo.Text = "Existing Courses will be updated And new ones added from the import Dataset."
+				lblSystemSettingInfo.Text = "Existing Student Users will be updated And new ones added from the import Dataset."
 			End If
 			If rbStaffTeachingGroup.Checked Then
 				btnSystemSettings.Visible = True
