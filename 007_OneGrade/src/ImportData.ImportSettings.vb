@@ -37,8 +37,7 @@ Partial Public Class ImportData
         End Try
     End Sub
     ''' <summary>
-    ''' The timeout text is placed into the string unchanged. The callers that build it first check
-    ''' that the timeout is numeric and at least 10.
+    ''' The timeout is the whole number SQLConnectionStringTimeout gives, so "12.5" becomes 12.
     ''' </summary>
     Private Function SQLConnectionString() As String
         Const ConStringGenerated As Boolean = True
@@ -48,21 +47,21 @@ Partial Public Class ImportData
         Dim bolWinAuth As Boolean = chkWinAuth.Checked
         Dim strUserName As String = txtUserName.Text
         Dim strPword As String = txtPassword.Text
-        Dim strTimeOut As String = txttimeout.Text
+        Dim strTimeOut As String = SQLConnectionStringTimeout().ToString
 Select Case bolWinAuth
     ' ConStringGenerated is True, so this case is the Windows authentication branch, and Case Else
     ' is SQL authentication.
     Case ConStringGenerated
         If ((strServerName.Split(New Char() {"."c})).Length - 1 >= 3) Then
             'serverName is an IP address
-            strConnection = "Data Source = " & strServerName & ";" &
+            strConnection = "Data Source = " & QuoteConnValue(strServerName) & ";" &
                             "Network Library=DBMSSOCN;" &
                             "Initial Catalog = " & strDatabase & ";" &
                             "Trusted_Connection=True;" &
                             "Connect Timeout=" & strTimeOut & ""
         Else
             'serverName is a name of a server 
-            strConnection = "Server=" & strServerName & ";" &
+            strConnection = "Server=" & QuoteConnValue(strServerName) & ";" &
                             "Database=" & strDatabase & ";" &
                             "Trusted_Connection=True;" &
                             "Connect Timeout=" & strTimeOut & ""
@@ -72,24 +71,28 @@ Select Case bolWinAuth
         'SQL Authentication
         If ((strServerName.Split(New Char() {"."c})).Length - 1 >= 3) Then
             'serverName is an IP address
-            strConnection = "Data Source = " & strServerName & ";" &
+            strConnection = "Data Source = " & QuoteConnValue(strServerName) & ";" &
                             "Network Library=DBMSSOCN;" &
                             "Initial Catalog = " & strDatabase & ";" &
-                            "User ID=" & strUserName & ";" &
-                            "Password=" & strPword & ";" &
+                            "User ID=" & QuoteConnValue(strUserName) & ";" &
+                            "Password=" & QuoteConnValue(strPword) & ";" &
                             "Connect Timeout=" & strTimeOut & ""
         Else
             'serverName is a name of a server 
-            strConnection = "Server=" & strServerName & ";" &
+            strConnection = "Server=" & QuoteConnValue(strServerName) & ";" &
                         "Database=" & strDatabase & ";" &
-                        "User Id=" & strUserName & ";" &
-                        "Password=" & strPword & ";" &
+                        "User Id=" & QuoteConnValue(strUserName) & ";" &
+                        "Password=" & QuoteConnValue(strPword) & ";" &
                         "Connect Timeout=" & strTimeOut & ""
         End If
 
 End Select
 SQLConnectionString = strConnection
 End Function
+
+    Private Function QuoteConnValue(value As String) As String
+        Return """" & value.Replace("""", """""") & """"
+    End Function
 
     ''' <summary>
     ''' Any input below the minimum falls back to 10 seconds. For example, blank, "abc" and "5" all
@@ -284,6 +287,7 @@ End Function
                 Catch ex As Exception
                     ErrMsgbox.Show("There was a problem connecting To the SQL Server." & vbCrLf & ex.Message, ex.StackTrace)
                 Finally
+                    conn.Dispose()
                     conn = Nothing
                     Cursor.Current = Cursors.Default
                 End Try
@@ -306,6 +310,8 @@ End Function
                 IsConnectionOK = True
             Catch ex As Exception
                 IsConnectionOK = False
+            Finally
+                conn.Dispose()
             End Try
         End If
     End Function
