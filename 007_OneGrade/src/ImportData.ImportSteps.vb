@@ -108,6 +108,10 @@ Partial Public Class ImportData
                     If ImportID = 8 Then
                         'Get the contents of the csv file:
                         dtImportData = ReadCSVFile_KS5Pup(txtFilePathplusFile.Text, CStr(cboAcademicYearIDcsv.SelectedValue), ImportSpec)
+                        'Used later in the Track trail for the import
+                        strSourceDetails = txtFilePathplusFile.Text
+                        'Track Details the Source type was a csv file
+                        strSourceType = "CSV"
 
 
                         'Check the number and order of column  names of the selected datasource meet the requirements of the ImportSpec
