@@ -15,7 +15,7 @@ Partial Public Class ImportData
                     If InStr(Trim(mdt.Rows(row).Item(index).ToString), " ") > 0 Then
                         ' InStr is 1-based, so this length keeps the trailing space, which the
                         ' Trim below removes: "01/02/2020 00:00:00" becomes "01/02/2020".
-                        strDate = LTrim(mdt.Rows(row).Item(index).ToString.Substring(0, InStr(CStr(mdt.Rows(row).Item(index)), " ")))
+                        strDate = LTrim(Trim(mdt.Rows(row).Item(index).ToString).Substring(0, InStr(Trim(mdt.Rows(row).Item(index).ToString), " ")))
                         mdt.Rows(row).Item(index) = Trim(strDate)
                     End If
                     If Len(LTrim((mdt.Rows(row).Item(index).ToString))) = 0 Then
@@ -179,8 +179,10 @@ Partial Public Class ImportData
         Catch ex As Exception
         End Try
     End Sub
+    Private infoTipB As System.Windows.Forms.ToolTip
     Private Sub ViewFilter(strTooltiptext As Object)
-        Dim infoTipB As New System.Windows.Forms.ToolTip
+        If infoTipB IsNot Nothing Then infoTipB.Dispose()
+        infoTipB = New System.Windows.Forms.ToolTip
         infoTipB.ToolTipTitle = "Field Problem:"
         infoTipB.UseFading = True
         infoTipB.UseAnimation = True
@@ -205,6 +207,7 @@ Partial Public Class ImportData
         Try
             Clipboard.SetText(dgviewcell.Value.ToString)
         Catch ex As Exception
+            ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub Close_ContextmenuStrip(sender As Object, e As ToolStripDropDownClosingEventArgs) Handles ContextMenuStrip1.Closing
