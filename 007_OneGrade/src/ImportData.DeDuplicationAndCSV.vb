@@ -208,7 +208,7 @@ Partial Public Class ImportData
                                                 If mdt.Rows.Item(qRow).Item(1).ToString = qAcademicYearID And
                                                     mdt.Rows.Item(qRow).Item(2).ToString = qStudentRef And
                                                     mdt.Rows.Item(qRow).Item(3).ToString.ToUpper = qLearningAimRef And
-                                                    mdt.Rows.Item(qRow).Item(6).ToString <> Replace(latestDate.ToString, " 00:00:00", "").ToString Then
+                                                    (Not IsDate(mdt.Rows.Item(qRow).Item(6).ToString) OrElse CDate(mdt.Rows.Item(qRow).Item(6).ToString) <> latestDate) Then
                                                     mdt.Rows.RemoveAt(qRow)
                                                     qRow = qRow - 1
                                                 End If
@@ -682,11 +682,11 @@ Partial Public Class ImportData
         ' An ImportID 5 table must contain both columns, because Remove throws on a missing name
         ' and nothing here catches it. If the file yielded no records, dt is still Nothing at this
         ' point.
-        If ImportID = 5 Then
+        MyReader.Dispose()
+        If ImportID = 5 AndAlso dt IsNot Nothing Then
             dt.Columns.Remove("FORVUSID")
             dt.Columns.Remove("Laestab")
         End If
-        MyReader.Dispose()
         Return dt
 
     End Function
