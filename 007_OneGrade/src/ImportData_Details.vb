@@ -77,8 +77,8 @@ Public Class ImportData_Details
         Try
             Dim objDBConnection As DBConnectionString = New DBConnectionString
             Dim strConnstring As String = objDBConnection.DatabaseConnectionString
-            ' When the connection check fails no UPDATE runs, yet the text box below is still
-            ' filled and the dialog closes.
+            ' When the connection check fails no UPDATE runs, the error is shown and the dialog
+            ' stays open.
             If objDBConnection.ConnectionOK Then
                 Try
                     Using SQLconn = New SqlConnection(strConnstring)
@@ -98,9 +98,13 @@ Public Class ImportData_Details
 
                 Catch ex As Exception
                     Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
+                    Return
                 End Try
+            Else
+                MessageBox.Show("There was a problem connecting to the application database. The data source was not saved.")
+                Return
             End If
-            ' Runs even if the UPDATE threw, because the inner Catch only reports the error.
+            ' Runs only after the UPDATE succeeded.
             ImportData.txtDataSource.Text = cboDataSource.SelectedValue
             ImportData.Enabled = True
             Me.Close()
