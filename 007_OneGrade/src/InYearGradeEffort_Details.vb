@@ -24,6 +24,7 @@ Public Class InYearGradeEffort_Details
     ''' </summary>
     Private DataAction As Integer 'To set whether the data should be loaded or a new record (add mode)
     Private m_DataSaved As Boolean = False
+    Private m_UpdateFailed As Boolean = False 'Set by UpdateData when the database update does not complete.
 
 
     'Task - Load the Details form, populate the form with the currently selected record
@@ -67,7 +68,7 @@ Public Class InYearGradeEffort_Details
         ' string means the data is valid.
         If String.IsNullOrWhiteSpace(txtDescription.Text.ToString) Then ValidateData = "A Grade must be entered."
         If Len(txtDescription.Text.ToString) > 100 Then ValidateData = "The Grade is longer than 100 characters."
-        If Not IsNumeric(txtOrderBy.Text.ToString) Then ValidateData = "Order By must be numeric."
+        If Not Integer.TryParse(txtOrderBy.Text.ToString, Nothing) Then ValidateData = "Order By must be numeric."
         If String.IsNullOrWhiteSpace(txtOrderBy.Text.ToString) Then ValidateData = "Order By must be entered."
         If chkObsolete.Checked = False And chkObsolete.Checked = True Then ValidateData = "The Checkbox must be ticked or unticked."
     End Function
@@ -218,8 +219,10 @@ Public Class InYearGradeEffort_Details
                 ID = 0
             Finally
             End Try
+        Else
+            ID = 0
         End If
-        ' If the connection check fails, no insert runs and the current ID is returned unchanged.
+        ' If the connection check fails, no insert runs and 0 is returned.
         Return ID
     End Function
 
@@ -251,11 +254,14 @@ Public Class InYearGradeEffort_Details
                     End Using
                 End Using
             Catch ex As Exception
-                ' The error is only shown here, and the caller carries on as if the update
-                ' succeeded.
+                ' The error is shown here, and the flag tells the caller that the update
+                ' did not succeed.
                 ErrMsgbox.Show("There was a problem saving the data to the database." & vbNewLine & ex.Message, ex.StackTrace)
+                m_UpdateFailed = True
             Finally
             End Try
+        Else
+            m_UpdateFailed = True
         End If
     End Sub
 
@@ -388,7 +394,9 @@ Public Class InYearGradeEffort_Details
         ' was edited.
         If ValidateData() = "" Then
             If HasDataChanged() Then
-                UpdateData(ID) : InYearGradeEffort.ExtendedDataGridView1.RefreshGrid() : InYearGradeEffort.ExtendedDataGridView1.SelectRecord(ID) : intOrialResult = -1 : intOrialResult = 3
+                m_UpdateFailed = False : UpdateData(ID)
+                If m_UpdateFailed Then Return 1
+                InYearGradeEffort.ExtendedDataGridView1.RefreshGrid() : InYearGradeEffort.ExtendedDataGridView1.SelectRecord(ID) : intOrialResult = -1 : intOrialResult = 3
                 If InYearGradeEffort.ExtendedDataGridView1.RowCount = 0 Then 'Empty table, so set flag to disable buttons.
                     btnBack.Enabled = False : btnNext.Enabled = False : btnAddAnother.Enabled = False : btnSaveandClose.Enabled = False
                 End If
