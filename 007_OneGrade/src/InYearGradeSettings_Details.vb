@@ -249,7 +249,7 @@ Public Class InYearGradeSettings_Details
     End Sub
 
     ''' <summary>
-    ''' Returns False only when the update throws, after the error has been shown.
+    ''' Returns False when the connection check fails, or when the update throws after the error has been shown.
     ''' </summary>
     Private Function UpdateData(ID As Integer) As Boolean
         Dim rValue As Boolean = True
@@ -279,6 +279,8 @@ Public Class InYearGradeSettings_Details
                 rValue = False
             Finally
             End Try
+        Else
+            rValue = False
         End If
         UpdateData = rValue
     End Function
@@ -339,16 +341,19 @@ Public Class InYearGradeSettings_Details
 
     ''' <summary>
     ''' Returns NoAction when the data is valid and unchanged, ActionComplete after an update, and
-    ''' DoNothing after showing the validation message.
+    ''' DoNothing after showing the validation message or when the update fails.
     ''' </summary>
     Private Function DataAction_Update() As Integer
         Dim rValue As Integer = MoveAction.NoAction
         If ValidateData() = "" Then
             If HasDataChanged() = True Then
                 'Data has been entered and data changed so save and move to the next record
-                UpdateData(ID)
                 rValue = MoveAction.Ignore
-                rValue = MoveAction.ActionComplete
+                If UpdateData(ID) Then
+                    rValue = MoveAction.ActionComplete
+                Else
+                    rValue = MoveAction.DoNothing
+                End If
                 If InYearGradeSettings.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False
                     btnNext.Enabled = False
