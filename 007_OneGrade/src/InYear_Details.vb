@@ -355,11 +355,12 @@ Public Class InYear_Details
             Dim intOriginalID As Integer = InYear.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intReturn As Integer = DataAction_Update()
 
-            ' DataAction_Update returns 1 (validation failed), 3 (changes written) or 4 (nothing
+            ' DataAction_Update returns 1 (validation or save failed), 3 (changes written) or 4 (nothing
             ' to write). Only 3 and 4 move the record.
             Select Case intReturn
                 Case 1
-                    'Do nothing
+                    'Do nothing; keep the current record and its edits on screen
+                    Exit Sub
                 Case 3
                     'Set Info label and show
                     TimerDisplay.Interval = 4000
@@ -380,7 +381,7 @@ Public Class InYear_Details
                     'If not updated then just move to the previous record 
                     InYear.ExtendedDataGridView1.MoveBackRecord(True)
             End Select
-            ' Whatever the outcome, the row index and ID are re-read from InYear's grid and the
+            ' After 3 or 4, the row index and ID are re-read from InYear's grid and the
             ' record reloaded. LoadData resets the baseline, so the next comparison is against the
             ' record now shown.
             SelectedRowIndex = InYear.ExtendedDataGridView1.SelectedRowIndex
@@ -403,7 +404,8 @@ Public Class InYear_Details
 
             Select Case intReturn
                 Case 1
-                    'Do nothing
+                    'Do nothing; keep the current record and its edits on screen
+                    Exit Sub
                 Case 3
                     'Set Info label and show
                     TimerDisplay.Interval = 4000
@@ -423,7 +425,7 @@ Public Class InYear_Details
                     'If not updated then just move to the next record 
                     InYear.ExtendedDataGridView1.MoveNextRecord(True)
             End Select
-            ' As in Back, the record is reloaded after every outcome so the boxes and baseline
+            ' As in Back, the record is reloaded after 3 or 4 so the boxes and baseline
             ' match the new current row.
             SelectedRowIndex = InYear.ExtendedDataGridView1.SelectedRowIndex
             ID = InYear.ExtendedDataGridView1.SelectedRecordID
@@ -481,6 +483,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -515,6 +519,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -547,6 +553,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -579,6 +587,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -609,6 +619,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -639,6 +651,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -669,6 +683,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -699,6 +715,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -729,6 +747,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -759,6 +779,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -789,6 +811,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -819,6 +843,8 @@ Public Class InYear_Details
                     blnReturn = False
                 Finally
                 End Try
+            Else
+                blnReturn = False
             End If
 
         End If
@@ -891,9 +917,9 @@ Public Class InYear_Details
         If ValidateData() = "" Then
             'Validation passed then update 
             If HasDataChanged() = True Then
-                UpdateData(ID)
+                Dim blnUpdated As Boolean = UpdateData(ID)
                 intReturn = -1
-                intReturn = 3
+                intReturn = If(blnUpdated, 3, 1)
                 If InYear.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False
                     btnNext.Enabled = False
@@ -910,7 +936,7 @@ Public Class InYear_Details
             intReturn = 1
         End If
 
-        'Returns 3 if changes were saved, 4 if there was nothing to update, 1 if validation failed
+        'Returns 3 if changes were saved, 4 if there was nothing to update, 1 if validation or saving failed
         Return intReturn
     End Function
 
