@@ -555,6 +555,9 @@ Public Class L3VAAnalysis
 
         Next
 
+        Dim cboOwnSelected As String = ""
+        If Not IsNothing(cbo.SelectedItem) AndAlso cbo.Text = cbo.SelectedItem.ToString Then cboOwnSelected = cbo.Text
+
         cbo.Items.Clear()
 
         ' The refill uses the full list with blank names included, which is why blank items are
@@ -616,6 +619,9 @@ Public Class L3VAAnalysis
                 cboGrouping4.Items.RemoveAt(i)
             End If
         Next
+
+        ' The opened combo keeps the choice it had before its items were rebuilt.
+        If cboOwnSelected <> "" Then cbo.SelectedItem = cboOwnSelected
 
 
     End Sub
