@@ -1489,19 +1489,20 @@ Public Class L3VAAnalysisAllGrouping
 
         ' now insert data
         For Each row In dt.Rows
-            ' Data starts on row 2. Within a row, cells follow the result set's column order and
-            ' keep only columns named in the field list.
+            ' Data starts on row 2. Within a row, each cell goes under the header of the same name
+            ' in the field list, and only columns named in the field list are kept.
             r = r + 1
             c = 0
             For Each column In dt.Columns
+                c = 0
                 For Each drC As DataRow In ColHeader.Rows
+                    c = c + 1
                     If column.ColumnName.ToString = drC.itemarray(0).ToString Then
                         bExists = True
                         Exit For
                     End If
                 Next
                 If bExists Then
-                    c = c + 1
                     xlsApp.Cells(r + 1, c) = row(column.ColumnName)
                 End If
                 bExists = False
@@ -1652,10 +1653,10 @@ Public Class L3VAAnalysisAllGrouping
             Dim MyConnection As New DBConnectionString
             Dim ConnStr As String = MyConnection.DatabaseConnectionString
             Using conn = New SqlClient.SqlConnection(ConnStr)
-                conn.Open()
                 Try
 
                     Cursor.Current = Cursors.WaitCursor
+                    conn.Open()
 
                     Using cmd As New SqlClient.SqlCommand("EXEC sp_populate_EstActVA @AcademicYearID", conn)
                         With cmd
