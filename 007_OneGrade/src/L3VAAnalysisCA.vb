@@ -434,6 +434,8 @@ Public Class L3VAAnalysisCA
         Next
         ' The list is rebuilt from the full sorted list each time. An item freed in another box
         ' comes back on the next drop-down.
+        ' The box's own choice is put back after the refill, unless its text was edited away from it.
+        Dim SelectedGrouping As Object = If(cbo.Text = CStr(cbo.SelectedItem), cbo.SelectedItem, Nothing)
         cbo.Items.Clear()
         For Each GroupingField In L3VAAnalysisGroupingList
             cbo.Items.Add(GroupingField)
@@ -484,6 +486,9 @@ Public Class L3VAAnalysisCA
                 cboGrouping4.Items.RemoveAt(i)
             End If
         Next
+        If Not IsNothing(SelectedGrouping) Then
+            cbo.SelectedItem = SelectedGrouping
+        End If
     End Sub
 
 End Class
