@@ -174,6 +174,12 @@ Public Class LearningAim_Details
 
                 'Populate other Data
                 PopulateOtherData(SelectedID)
+            Else
+                For Each ser In Chart1.Series
+                    ser.Points.Clear()
+                Next
+                txtCases.Text = ""
+                txtBands.Text = ""
             End If
 
 
@@ -402,11 +408,15 @@ Public Class LearningAim_Details
                 DetailsDataGrid4.WhereClause = "CA_QualTypeID = " & CA_QualTypeID
             End If
 
+            If LearningAim.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "L3VANationalData") <> "Y" AndAlso LearningAim.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "CANationalData") <> "Y" Then
+                DetailsDataGrid4.Visible = False
+                Exit Sub
+            End If
+
             'Bind grid
             DetailsDataGrid4.DefaultSortOrder = "GradeNo ASC"
-            ' This runs whatever the flags are. If both flags are Y, the CA settings set last are
-            ' used. If neither is Y, the source, columns and filter from the previous call stay in
-            ' place.
+            ' This runs when at least one flag is Y. If both flags are Y, the CA settings set last are
+            ' used. If neither is Y, the grid is hidden and not rebound.
             DetailsDataGrid4.BindGrid()
 
         Catch ex As Exception
