@@ -40,7 +40,7 @@ Public Class Login
                 End If
             End If
         Catch eX As Exception
-            MsgBox("Please Ensure your UserName and Password have been entered correctly.", MsgBoxStyle.Information + MsgBoxStyle.SystemModal, ApplicationName)
+            ErrMsgbox.Show(eX.Message, eX.StackTrace)
         End Try
     End Sub
 
