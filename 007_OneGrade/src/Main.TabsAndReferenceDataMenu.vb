@@ -242,6 +242,7 @@ Partial Class Main
     ''' </summary>
     Private WithEvents toolStripItem1 As New ToolStripMenuItem()
     Private lastclickpos As New Point
+    Private lastcms As ContextMenuStrip
 
     Private Sub tabControl1_MouseClick(sender As Object, e As MouseEventArgs) Handles TabControl1.MouseClick
 
@@ -250,7 +251,14 @@ Partial Class Main
 
             Dim cms As New ContextMenuStrip()
 
+            ' The shared item leaves the last menu before that menu is disposed, as disposing a
+            ' menu disposes the items it still holds.
+            If lastcms IsNot Nothing Then
+                lastcms.Items.Remove(toolStripItem1)
+                lastcms.Dispose()
+            End If
             cms.Items.Add(toolStripItem1)
+            lastcms = cms
             If e.Button = MouseButtons.Right Then
                 ' Stored at right-click time because the cursor will have moved by the time Close
                 ' is clicked.
