@@ -200,7 +200,7 @@ Public Class MarkbookDataTransfer
 
     Private Sub btnTransfer_Click(sender As Object, e As EventArgs) Handles btnTransfer.Click
 
-        Dim strSelectedAcYrID As String = cboAcademicYearID.SelectedValue
+        Dim strSelectedAcYrID As String = Convert.ToString(cboAcademicYearID.SelectedValue)
         Dim strServer_DB As String = txtServerDB.Text
         ' Both the year and the linked Server.Database text are required before anything is run.
         If strSelectedAcYrID.Length > 0 And strServer_DB.Length > 0 Then
@@ -236,10 +236,9 @@ Public Class MarkbookDataTransfer
 
         Using SqlDBConn As New SqlClient.SqlConnection(strConnection)
 
-            ' Open the db connection
-            SqlDBConn.Open()
-
             Try
+                ' Open the db connection
+                SqlDBConn.Open()
                 'Change Cursor to an hour-glass type
                 Cursor.Current = Cursors.WaitCursor
 
@@ -282,10 +281,9 @@ Public Class MarkbookDataTransfer
 
         Using SqlDBConn As New SqlClient.SqlConnection(strConnection)
 
-            ' Open the db connection
-            SqlDBConn.Open()
-
             Try
+                ' Open the db connection
+                SqlDBConn.Open()
                 'Change Cursor to an hour-glass type
                 Cursor.Current = Cursors.WaitCursor
 
@@ -330,10 +328,9 @@ Public Class MarkbookDataTransfer
 
         Using SqlDBConn As New SqlClient.SqlConnection(strConnection)
 
-            ' Open the db connection
-            SqlDBConn.Open()
-
             Try
+                ' Open the db connection
+                SqlDBConn.Open()
                 'Change Cursor to an hour-glass type
                 Cursor.Current = Cursors.WaitCursor
 
@@ -378,10 +375,9 @@ Public Class MarkbookDataTransfer
 
         Using SqlDBConn As New SqlClient.SqlConnection(strConnection)
 
-            ' Open the db connection
-            SqlDBConn.Open()
-
             Try
+                ' Open the db connection
+                SqlDBConn.Open()
                 'Change Cursor to an hour-glass type
                 Cursor.Current = Cursors.WaitCursor
 
@@ -426,10 +422,9 @@ Public Class MarkbookDataTransfer
 
         Using SqlDBConn As New SqlClient.SqlConnection(strConnection)
 
-            ' Open the db connection
-            SqlDBConn.Open()
-
             Try
+                ' Open the db connection
+                SqlDBConn.Open()
                 'Change Cursor to an hour-glass type
                 Cursor.Current = Cursors.WaitCursor
 
@@ -474,10 +469,9 @@ Public Class MarkbookDataTransfer
 
         Using SqlDBConn As New SqlClient.SqlConnection(strConnection)
 
-            ' Open the db connection
-            SqlDBConn.Open()
-
             Try
+                ' Open the db connection
+                SqlDBConn.Open()
                 'Change Cursor to an hour-glass type
                 Cursor.Current = Cursors.WaitCursor
 
