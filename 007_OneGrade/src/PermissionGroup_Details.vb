@@ -13,6 +13,7 @@ Public Class PermissionGroup_Details
     Private intID As Integer = 0
     Private DataAction As Integer 'New, Update
     Private m_DataSaved As Boolean = False
+    Private m_UpdateFailed As Boolean = False
 
     Private Sub InYearGradeEffort_Details_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
@@ -336,15 +337,18 @@ Public Class PermissionGroup_Details
             Finally
             End Try
 
+        Else
+            PermissionGroupID = 0
         End If
 
-        ' When ConnectionOK is false no insert runs, and the current field value is returned
-        ' unchanged.
+        ' When ConnectionOK is false no insert runs, and 0 is returned.
         Return PermissionGroupID
 
     End Function
 
     Private Sub UpdateData(ByVal PermissionGroupID As Integer)
+
+        m_UpdateFailed = False
 
         Dim DBCS As New DBConnectionString
         Dim strDatabaseConnectionString As String = DBCS.DatabaseConnectionString
@@ -376,9 +380,12 @@ Public Class PermissionGroup_Details
 
             Catch ex As Exception
                 ErrMsgbox.Show("There was a problem saving the data to the database." & vbCrLf & ex.Message, ex.StackTrace)
+                m_UpdateFailed = True
             Finally
             End Try
 
+        Else
+            m_UpdateFailed = True
         End If
 
     End Sub
@@ -571,7 +578,7 @@ Public Class PermissionGroup_Details
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 ' UpdateData shows its own database errors and returns nothing, so 3 is returned
-                ' once the update has been attempted.
+                ' once the update has been attempted, or 1 if it failed.
                 UpdateData(PermissionGroupID)
                 'Reload the Datagrid to refresh the records
                 PermissionGroup.ExtendedDataGridView1.RefreshGrid()
@@ -580,6 +587,7 @@ Public Class PermissionGroup_Details
 
                 intOutcome = -1
                 intOutcome = 3
+                If m_UpdateFailed Then intOutcome = 1
 
                 If PermissionGroup.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.enabled = False
