@@ -33,12 +33,12 @@ Public Class ProcessCSV
         Cursor.Current = Cursors.WaitCursor
 
         Try
-            Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser =
+            Dim processedFile As String = "" 'to hold the processed rows
+            Dim malFormedFile As String = ""
+            Using parser As Microsoft.VisualBasic.FileIO.TextFieldParser =
                 New Microsoft.VisualBasic.FileIO.TextFieldParser(strFilePathandName)
 
             Dim currentFields As String() = New String() {} 'to retrieve each row of data.
-            Dim processedFile As String = "" 'to hold the processed rows
-            Dim malFormedFile As String = ""
 
             parser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
             parser.Delimiters = New String() {","}
@@ -51,7 +51,7 @@ Public Class ProcessCSV
                     ' Fields a and b c become "a","b c". The parser has already removed enclosing
                     ' quotes, so quoted input is not quoted twice.
                     processedFile = processedFile & Chr(34) & String.Join(Chr(34) +
-                     "," + Chr(34), currentFields) & Chr(34) & System.Environment.NewLine
+                     "," + Chr(34), Array.ConvertAll(currentFields, Function(f) f.Replace(Chr(34), Chr(34) & Chr(34)))) & Chr(34) & System.Environment.NewLine
                 Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
 
                     ' Only the exception message is kept, not the raw row; the parser moves past
@@ -60,6 +60,7 @@ Public Class ProcessCSV
 
                 End Try
             Loop
+            End Using
 
             ' Drops the last four characters, taking them as ".csv": C:\data\marks.csv becomes
             ' C:\data\marks_formatted.csv. An existing file of that name is overwritten.
@@ -94,6 +95,7 @@ Public Class ProcessCSV
             End If
         Catch ex As Exception
             Cursor.Current = Cursors.Default
+            MsgBox(ex.Message)
         End Try
         Cursor.Current = Cursors.Default
     End Sub
