@@ -244,6 +244,8 @@ Public Class QualificationCodeGrade_Details
             Finally
 
             End Try
+        Else
+            blnReturn = False
         End If
 
         Return blnReturn
@@ -295,7 +297,7 @@ Public Class QualificationCodeGrade_Details
     End Function
 
     ''' <summary>
-    ''' Return codes: 1 means validation failed and nothing was written, 3 means the text differed
+    ''' Return codes: 1 means validation or the update failed and nothing was written, 3 means the text differed
     ''' and an update was issued, and 4 means nothing had changed. The Back, Next and Save handlers
     ''' all branch on these values.
     ''' </summary>
@@ -304,7 +306,9 @@ Public Class QualificationCodeGrade_Details
 
         If ValidateData() = "" Then
             If HasDataChanged() = True Then
-                UpdateData(ID)
+                If UpdateData(ID) = False Then
+                    Return 1
+                End If
                 ' The grid is refreshed so it shows the new value, then the edited record is
                 ' selected again so the following navigation starts from it.
                 QualificationCodeGrade.ExtendedDataGridView1.RefreshGrid()
