@@ -37,6 +37,9 @@ Public Class QualificationCode_Details
         Dim DBConnectionString As New DBConnectionString
         Dim connectionstring As String = DBConnectionString.DatabaseConnectionString
 
+        intGradeBoundaryInflation = 0
+        intID = 0
+
         If DBConnectionString.ConnectionOK Then
             Try
                 Using connection As New SqlClient.SqlConnection(connectionstring)
@@ -72,7 +75,8 @@ Public Class QualificationCode_Details
             End Try
         End If
 
-        ' The controls are written only when a row with a positive ID was read.
+        ' The controls are filled only when a row with a positive ID was read; otherwise the box shows
+        ' the reset value and the heading is cleared.
         If intID > 0 Then
             'The record was found. Populate the form.
             txtGradeBoundaryInflation.Text = CType(intGradeBoundaryInflation, String)
@@ -82,6 +86,9 @@ Public Class QualificationCode_Details
             SelectedRowIndex = QualificationCode.ExtendedDataGridView1.SelectedRowIndex
             Dim temp As String = CType(QualificationCode.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "QualificationCode") & " - " & QualificationCode.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "QualificationCodeDescription"), String)
             txtQualificationCode.Text = temp
+        Else
+            txtGradeBoundaryInflation.Text = CType(intGradeBoundaryInflation, String)
+            txtQualificationCode.Text = ""
         End If
     End Sub
 
@@ -295,7 +302,7 @@ Public Class QualificationCode_Details
         End Try
     End Sub
     ''' <summary>
-    ''' Returns False only when an exception is raised while writing.
+    ''' Returns False when the connection check fails or an exception is raised while writing.
     ''' </summary>
     Private Function UpdateData(ID As Integer) As Boolean
         Dim result As Boolean = True
@@ -335,6 +342,8 @@ Public Class QualificationCode_Details
                 result = False
             Finally
             End Try
+        Else
+            result = False
         End If
         UpdateData = result
     End Function
@@ -411,7 +420,10 @@ Public Class QualificationCode_Details
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 'The data has changed. Update the data.
-                UpdateData(ID)
+                If Not UpdateData(ID) Then
+                    DataAction_Update = UpdateReturnCode.SaveError
+                    Exit Function
+                End If
 
                 'Refresh the datagridview
                 QualificationCode.ExtendedDataGridView1.RefreshGrid()
