@@ -80,7 +80,8 @@ Public Class QualificationLearningAimMapping
 
                             'If a mapping was deleted then reset the original grades in the Enrolment that were forced to the system processing grade and map again.
                             If ResetEnrolmentGrades(lngQualificationID) Then
-                                strErr = EnrolmentMapping.Run_sp_Run_MapEnrolmentwithQualID_forallAcYrs()
+                                Dim strErr2 As String = EnrolmentMapping.Run_sp_Run_MapEnrolmentwithQualID_forallAcYrs()
+                                If Len(strErr2) > 0 Then strErr = If(Len(strErr) > 0, strErr & vbCrLf & strErr2, strErr2)
                             End If
 
                             If Len(strErr) > 0 Then
