@@ -172,6 +172,8 @@ Public Class Qualification_Details
 
         Catch ex As Exception
 
+            ErrMsgbox.Show(ex.Message, ex.StackTrace)
+
         End Try
 
     End Sub
@@ -298,6 +300,8 @@ Public Class Qualification_Details
             DetailsDataGrid4.BindGrid()
 
         Catch ex As Exception
+
+            ErrMsgbox.Show(ex.Message, ex.StackTrace)
 
         End Try
 
