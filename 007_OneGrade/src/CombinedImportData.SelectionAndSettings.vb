@@ -25,6 +25,7 @@ Partial Public Class CombinedImportData
                 EnableDisableSaveSettingsBtn()
                 rbSQLServer.Enabled = True
                 rbXLS.Enabled = False
+                rbFolder.Enabled = Not rbStudentImage.Checked
                 lblL3VAInfo.Visible = False
                 ImgInformation.Visible = False
                 ' Student images hide the CSV choice; the data source handler also disables CSV
@@ -125,12 +126,10 @@ Partial Public Class CombinedImportData
                 lblSystemSettingInfo.Location = New Point(447, 160)
                 If SQLData.GetSingleSQLStringValue("Select [Value] FROM SystemSettingFlag WHERE [ID] = 33") Then
                     lblSystemSettingInfo.Text = "Any Users not in the import dataset will be set to Obsolete."
-                Else
-                    lblSystemSettingInfo.Text = "Any Users not in the import dataset will not be changed."
-                End If
-                If SQLData.GetSingleSQLStringValue("Select [Value] FROM SystemSettingFlag WHERE [ID] = 34") Then
-                    lblSystemSettingInfo.Location = New Point(447, 153)
-                    lblSystemSettingInfo.Text = "Any Users not in the import dataset will be set to Obsolete." & vbCrLf & "Administrator Users will not be affected."
+                    If SQLData.GetSingleSQLStringValue("Select [Value] FROM SystemSettingFlag WHERE [ID] = 34") Then
+                        lblSystemSettingInfo.Location = New Point(447, 153)
+                        lblSystemSettingInfo.Text = "Any Users not in the import dataset will be set to Obsolete." & vbCrLf & "Administrator Users will not be affected."
+                    End If
                 Else
                     lblSystemSettingInfo.Text = "Any Users not in the import dataset will not be changed."
                 End If
@@ -138,7 +137,7 @@ Partial Public Class CombinedImportData
             '-------------------------------------------
 
             If rbStudentUser.Checked = True Then
-                lblSystemSettingInfo.Text = "Existing Courses will be updated And new ones added from the import Dataset."
+                lblSystemSettingInfo.Text = "Existing Student Users will be updated And new ones added from the import Dataset."
             End If
             If rbStaffTeachingGroup.Checked = True Then
                 btnSystemSettings.Visible = True
@@ -306,10 +305,11 @@ Partial Public Class CombinedImportData
                 gb_XLSSettings.Visible = rbXLS.Checked
                 gb_FolderSettings.Visible = rbFolder.Checked
                 btnSaveSettings.Enabled = True
-                ' CSV and SQL Server are enabled first and then restricted below, so a restriction
+                ' CSV, SQL Server and Folder are enabled first and then restricted below, so a restriction
                 ' left by the previous import type or source does not stick.
                 rbCSV.Enabled = True
                 rbSQLServer.Enabled = True
+                rbFolder.Enabled = True
                 ' Student images cannot come from CSV or a folder. With XLS disabled by the import
                 ' handler, SQL Server is the only source left.
                 If rbStudentImage.Checked Then
@@ -394,7 +394,7 @@ Partial Public Class CombinedImportData
         Dim bolWinAuthentication As Boolean = chkWinAuth.Checked
         Dim strUsername As String = txtUserName.Text
         Dim strPassword As String = txtPassword.Text
-        Dim strTimeout As String = txttimeout.Text
+        Dim strTimeout As String = SQLConnectionStringTimeout().ToString
 
 
         Select Case bolWinAuthentication
@@ -402,11 +402,11 @@ Partial Public Class CombinedImportData
                 If bolWinAuthentication = bolExit Then
                     'Windows Authentication
                     If strServer.Split(CChar(".")).Length - 1 >= 3 Then
-                        sqlConnect = "Data Source = " & strServer & ";Network Library=DBMSSOCN;" &
+                        sqlConnect = "Data Source = " & QuoteConnValue(strServer) & ";Network Library=DBMSSOCN;" &
                                      "Initial Catalog = " & strDatabase &
                                      ";Trusted_Connection=True;Connect Timeout=" & strTimeout
                     Else
-                        sqlConnect = "Server=" & strServer &
+                        sqlConnect = "Server=" & QuoteConnValue(strServer) &
                                      ";Database=" & strDatabase &
                                      ";Trusted_Connection=True;Connect Timeout=" & strTimeout
 
@@ -416,13 +416,13 @@ Partial Public Class CombinedImportData
 
             Case Else
                 If strServer.Split(CChar(".")).Length - 1 >= 3 Then
-                    sqlConnect = "Data Source = " & strServer & ";Network Library=DBMSSOCN;" &
-                                 "Initial Catalog = " & strDatabase & ";User ID=" & strUsername & ";Password=" & strPassword &
+                    sqlConnect = "Data Source = " & QuoteConnValue(strServer) & ";Network Library=DBMSSOCN;" &
+                                 "Initial Catalog = " & strDatabase & ";User ID=" & QuoteConnValue(strUsername) & ";Password=" & QuoteConnValue(strPassword) &
                                  ";Connect Timeout=" & strTimeout
                 Else
-                    sqlConnect = "Server=" & strServer &
+                    sqlConnect = "Server=" & QuoteConnValue(strServer) &
                                  ";Database=" & strDatabase &
-                                 ";User Id=" & strUsername & ";Password=" & strPassword &
+                                 ";User Id=" & QuoteConnValue(strUsername) & ";Password=" & QuoteConnValue(strPassword) &
                                  ";Connect Timeout=" & strTimeout
                 End If
 
@@ -430,6 +430,10 @@ Partial Public Class CombinedImportData
 
         SQLConnectionString = sqlConnect
 
+    End Function
+
+    Private Function QuoteConnValue(value As String) As String
+        Return """" & value.Replace("""", """""") & """"
     End Function
 
     ''' <summary>
@@ -656,6 +660,7 @@ Partial Public Class CombinedImportData
                 Catch ex As Exception
                     ErrMsgbox.Show("There was a problem connecting To the SQL Server." & vbCrLf & ex.Message, ex.StackTrace)
                 Finally
+                    dbConnect.Dispose()
                     dbConnect = Nothing
                     ' The cursor is reset here so it returns to normal even when the connection
                     ' fails.
@@ -686,6 +691,8 @@ Partial Public Class CombinedImportData
                 IsConnectionOK = True
             Catch ex As Exception
                 IsConnectionOK = False
+            Finally
+                dbConnect.Dispose()
             End Try
         End If
 
