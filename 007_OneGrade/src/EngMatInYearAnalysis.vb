@@ -188,37 +188,37 @@ Public Class EngMatInYearAnalysis
             ' columns are named StudentUserDefinedString1 and so on. Each display name is mapped
             ' back to its column name here before it goes into the hidden list. A display name
             ' that matches none of the fields passes through unchanged.
-            If strField = StudentUserDefinedString1 Then
+            If strField = StudentUserDefinedString1 AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedString1") Then
                 strField = "StudentUserDefinedString1"
             End If
-            If strField = StudentUserDefinedString2 Then
+            If strField = StudentUserDefinedString2 AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedString2") Then
                 strField = "StudentUserDefinedString2"
             End If
-            If strField = StudentUserDefinedString3 Then
+            If strField = StudentUserDefinedString3 AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedString3") Then
                 strField = "StudentUserDefinedString3"
             End If
-            If strField = StudentUserDefinedString4 Then
+            If strField = StudentUserDefinedString4 AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedString4") Then
                 strField = "StudentUserDefinedString4"
             End If
-            If strField = StudentUserDefinedNumber Then
+            If strField = StudentUserDefinedNumber AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedNumber") Then
                 strField = "StudentUserDefinedNumber"
             End If
-            If strField = StudentUserDefinedDate Then
+            If strField = StudentUserDefinedDate AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedDate") Then
                 strField = "StudentUserDefinedDate"
             End If
-            If strField = StudentUserDefinedString5 Then
+            If strField = StudentUserDefinedString5 AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedString5") Then
                 strField = "StudentUserDefinedString5"
             End If
-            If strField = StudentUserDefinedString6 Then
+            If strField = StudentUserDefinedString6 AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedString6") Then
                 strField = "StudentUserDefinedString6"
             End If
-            If strField = StudentUserDefinedString7 Then
+            If strField = StudentUserDefinedString7 AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedString7") Then
                 strField = "StudentUserDefinedString7"
             End If
-            If strField = StudentUserDefinedString8 Then
+            If strField = StudentUserDefinedString8 AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedString8") Then
                 strField = "StudentUserDefinedString8"
             End If
-            If strField = StudentUserDefinedNumber2 Then
+            If strField = StudentUserDefinedNumber2 AndAlso Not strArrayFieldsToHide.Contains("StudentUserDefinedNumber2") Then
                 strField = "StudentUserDefinedNumber2"
             End If
             strArrayFieldsToHide = strArrayFieldsToHide.Concat({strField}).ToArray
@@ -836,8 +836,8 @@ Public Class EngMatInYearAnalysis
         Dim strSQLConnectionString As String = objDBConnectionString.DatabaseConnectionString
 
         Using objSQLConnection As SqlConnection = New SqlConnection(strSQLConnectionString)
-            objSQLConnection.Open()
             Try
+                objSQLConnection.Open()
                 Cursor.Current = Cursors.WaitCursor
 
                 Using objSQLCommand As SqlCommand = New SqlCommand("EXEC sp_EngMat_Run_Populate_Summary_Tables", objSQLConnection)
