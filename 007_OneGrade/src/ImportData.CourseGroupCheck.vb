@@ -34,7 +34,7 @@ Partial Public Class ImportData
 
         ' Only group codes longer than one character are checked. The server queries use the same
         ' LEN > 1 rule, so both sources filter alike.
-        Dim query = (From t1 In table Where t1.Field(Of String)("TeachingGroupCode").Length > 1 Select New With {
+        Dim query = (From t1 In table Where If(t1.Field(Of String)("TeachingGroupCode"), "").Length > 1 Select New With {
                      Key .AcademicYearID = t1.Field(Of String)("AcademicYearID"),
                      Key .CourseCode = t1.Field(Of String)("CourseCode"),
                      Key .TeachingGroupCode = t1.Field(Of String)("TeachingGroupCode")
