@@ -67,6 +67,8 @@ Public Class JobSchedule_Details
 
     Private Sub LoadSchedule(ID As Integer)
 
+        intID = 0
+
         Dim DBConnectionString = New DBConnectionString
         Dim strConnectionSQL As String = DBConnectionString.DatabaseConnectionString
 
@@ -140,7 +142,8 @@ Public Class JobSchedule_Details
         End If
 
         ' intID is set only when a row was read, so the controls are filled only after a
-        ' successful read.
+        ' successful read; otherwise the job heading is cleared and DataAction_Update saves
+        ' nothing.
         If intID > 0 Then
             lblJobDescription.Text = strJobType & " - " & strJobDescription
             txtStartDate.Text = dtStartDate.Value
@@ -176,6 +179,8 @@ Public Class JobSchedule_Details
 
             txtExecutionMessage.Text = strExecutionMessage.ToString()
             txtImportDetails.Text = strImportDetails.ToString()
+        Else
+            lblJobDescription.Text = ""
         End If
 
     End Sub
@@ -216,8 +221,8 @@ Public Class JobSchedule_Details
                 If Len(txtStartDate.Value.ToString()) > 0 Then blnHasDataChanged = True
             End If
         Else
-            ' Both sides are formatted without a time, so only the calendar date is compared.
-            If CDate(dtStartDate.Value.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) <> CDate(txtStartDate.Value.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) Then blnHasDataChanged = True
+            ' Both sides are reduced to the date alone, so only the calendar date is compared.
+            If dtStartDate.Value.Date <> txtStartDate.Value.Date Then blnHasDataChanged = True
             ' Unticking a start date that was loaded with a value counts as a change.
             If Not txtStartDate.Checked Then blnHasDataChanged = True
         End If
@@ -227,7 +232,7 @@ Public Class JobSchedule_Details
                 If Len(txtEndDate.Value.ToString()) > 0 Then blnHasDataChanged = True
             End If
         Else
-            If CDate(dtEndDate.Value.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) <> CDate(txtEndDate.Value.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) Then blnHasDataChanged = True
+            If dtEndDate.Value.Date <> txtEndDate.Value.Date Then blnHasDataChanged = True
             If Not txtEndDate.Checked Then blnHasDataChanged = True
         End If
 
@@ -389,7 +394,7 @@ Public Class JobSchedule_Details
 
     Private Function UpdateData(ID As Integer) As Boolean
 
-        ' Starts True and becomes False only when the update throws.
+        ' Starts True and becomes False when the connection check fails or the update throws.
         UpdateData = True
 
         Dim DBConnectionString = New DBConnectionString
@@ -421,7 +426,7 @@ Public Class JobSchedule_Details
                         UpdateSQL.Parameters.Add("@StopExecution", SqlDbType.DateTime)
                         ' An unticked end date is stored as NULL. A ticked one is stored as the
                         ' date alone, with no time of day.
-                        UpdateSQL.Parameters("@StopExecution").Value = IIf(txtEndDate.Checked, CDate(txtEndDate.Value.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)), System.DBNull.Value)
+                        UpdateSQL.Parameters("@StopExecution").Value = IIf(txtEndDate.Checked, txtEndDate.Value.Date, System.DBNull.Value)
                         UpdateSQL.Parameters.Add("@ExecuteSunday", SqlDbType.Bit)
                         UpdateSQL.Parameters("@ExecuteSunday").Value = chkSunday.Checked
                         UpdateSQL.Parameters.Add("@ExecuteMonday", SqlDbType.Bit)
@@ -453,6 +458,8 @@ Public Class JobSchedule_Details
             Finally
             End Try
 
+        Else
+            UpdateData = False
         End If
 
     End Function
@@ -506,17 +513,17 @@ Public Class JobSchedule_Details
 
     Private Function DataAction_Update() As Integer
 
-        ' Result codes: 4 means nothing changed and nothing was written, 3 means the update ran,
-        ' and 1 means validation returned a message. The Back, Next and Save handlers branch on
-        ' these values.
+        ' Result codes: 4 means nothing changed (or no record was read) and nothing was written, 3
+        ' means the update ran, 1 means validation returned a message, and -1 that the update
+        ' failed. The Back, Next and Save handlers branch on these values.
         DataAction_Update = 4
 
         ' An empty message means the data is valid. Any other text blocks the save and is shown to
         ' the user.
         If ValidateData() = "" Then
-            If HasDataChanged() Then
+            If HasDataChanged() And intID > 0 Then
 
-                UpdateData(ID)
+                If Not UpdateData(ID) Then Return -1
 
                 JobSchedule.ExtendedDataGridView1.RefreshGrid()
                 JobSchedule.ExtendedDataGridView1.SelectRecord(ID)
