@@ -30,8 +30,8 @@ Public Class OGPErrorLog_Details
 
         Dim connectionstr As New DBConnectionString
         Dim _strconnection As String = connectionstr.DatabaseConnectionString
-        ' With no working connection nothing is queried, and the text boxes keep what they showed
-        ' before.
+        ' With no working connection nothing is queried, and the text boxes are cleared.
+        intID = 0
         If connectionstr.ConnectionOK Then
             Try
                 Using sqlConnection1 As New SqlConnection(_strconnection)
@@ -63,14 +63,20 @@ Public Class OGPErrorLog_Details
             Finally
             End Try
         End If
-        ' The fields are never reset, so an ID with no row shows the previous record's values
-        ' again; on the first load the boxes stay empty.
+        ' The ID is reset before each query, so an ID with no row or a failed read clears the
+        ' boxes; on the first load the boxes stay empty.
         If intID > 0 Then
             txtDate.Text = strErrorWhen
             txtUserName.Text = strUserName
             txtCallingRoutine.Text = strCallingRoutine
             txtErrorDetails.Text = strErrorDetails
             txtCallStack.Text = strCallStack
+        Else
+            txtDate.Text = ""
+            txtUserName.Text = ""
+            txtCallingRoutine.Text = ""
+            txtErrorDetails.Text = ""
+            txtCallStack.Text = ""
         End If
     End Sub
 
