@@ -118,7 +118,8 @@ Public Class StaffAccount
                                                 BEGIN CATCH
 
                                                     IF @@TRANCOUNT > 0
-                                                        ROLLBACK
+                                                        ROLLBACK;
+                                                    THROW;
                                                 END CATCH", conn)
                         ' The ID is passed as a typed Int parameter, not joined into the SQL text.
                         cmd.Parameters.Add("@StaffID", SqlDbType.Int)
