@@ -143,6 +143,7 @@ Public Class Statistics
             Me.QOEDetail.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub LoadQOESummaryGrid()
@@ -281,6 +282,7 @@ Public Class Statistics
             Me.EnrolmentSummary.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub LoadEnrolmentsGroupedByLearningAimGrid()
@@ -309,6 +311,7 @@ Public Class Statistics
             Me.EnrolmentsGroupedByLearningAim.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub LoadEnrolmentsUnmappedGrid()
@@ -335,6 +338,7 @@ Public Class Statistics
             Me.EnrolmentsUnmapped.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub LoadEnrolmentsCollegeGenericGrid()
@@ -361,6 +365,7 @@ Public Class Statistics
             Me.EnrolmentsCollegeGeneric.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub EnrolmentsGroupedByLearningAim_ExtendedGridSelectionChanged(SelectedID As Integer) Handles EnrolmentsGroupedByLearningAim.ExtendedGridSelectionChanged
@@ -489,6 +494,7 @@ Public Class Statistics
             Me.EnrolmentGradeSummary.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub LoadEnrolmentGradesGroupedByLearningAimGrid()
@@ -515,6 +521,7 @@ Public Class Statistics
             Me.EnrolmentGradesGroupedByLearningAim.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub LoadEnrolmentGradesUnmappedGrid()
@@ -541,6 +548,7 @@ Public Class Statistics
             Me.EnrolmentGradesNotMapped.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub EnrolmentGradesGroupedByLearningAim_ExtendedGridSelectionChanged(SelectedID As Integer) Handles EnrolmentGradesGroupedByLearningAim.ExtendedGridSelectionChanged
@@ -685,6 +693,7 @@ Public Class Statistics
             Me.InYearGradeSummary.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub LoadInYearGradesGroupedByLearningAimGrid()
@@ -712,6 +721,7 @@ Public Class Statistics
             Me.InYearGradesGroupedByLearningAim.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub LoadInYearGradesNotMappedGrid()
@@ -739,6 +749,7 @@ Public Class Statistics
             Me.InYearGradesNotMapped.BindGrid()
 
         Catch ex As Exception
+            Call ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
     Private Sub InYearGradesGroupedByLearningAim_ExtendedGridSelectionChanged(SelectedID As Integer) Handles InYearGradesGroupedByLearningAim.ExtendedGridSelectionChanged
