@@ -15,6 +15,7 @@ Public Class StudentAccount_Details
     Private AcademicYearID As String = ""
     Private DataAction As Integer
     Private m_DataSaved As Boolean = False
+    Private m_StudentUserSaveFailed As Boolean = False
     Friend WithEvents TimerDisplay As New Timer
     Friend WithEvents MainFormTimerDisplay As New Timer
 
@@ -226,6 +227,7 @@ Public Class StudentAccount_Details
                     SelectedRowIndex = StudentAccount.ExtendedDataGridView1.SelectedRowIndex
                 ElseIf retVal = 4 Then
                     StudentAccount.ExtendedDataGridView1.MoveBackRecord(True)
+                    SelectedRowIndex = StudentAccount.ExtendedDataGridView1.SelectedRowIndex
                 End If
                 ID = StudentAccount.ExtendedDataGridView1.SelectedRecordID
                 If ID > 0 Then
@@ -278,6 +280,7 @@ Public Class StudentAccount_Details
                     SelectedRowIndex = StudentAccount.ExtendedDataGridView1.SelectedRowIndex
                 ElseIf retVal = 4 Then
                     StudentAccount.ExtendedDataGridView1.MoveNextRecord(True)
+                    SelectedRowIndex = StudentAccount.ExtendedDataGridView1.SelectedRowIndex
                 End If
                 ID = StudentAccount.ExtendedDataGridView1.SelectedRecordID
                 If ID > 0 Then
@@ -309,11 +312,12 @@ Public Class StudentAccount_Details
     End Sub
     ''' <summary>
     ''' Writes the link between the student, found by StudentRef and AcademicYearID, and the chosen
-    ''' user. Both batches run in a transaction whose CATCH block rolls back without rethrowing, so
-    ''' SQL errors inside the batch do not reach the Catch below; that Catch sees connection and
-    ''' command failures.
+    ''' user. Both batches run in a transaction whose CATCH block rolls back and rethrows, so
+    ''' SQL errors inside the batch reach the Catch below, which also sees connection and
+    ''' command failures and sets m_StudentUserSaveFailed.
     ''' </summary>
     Private Sub InsertDeleteStudentUser()
+        m_StudentUserSaveFailed = False
         ' ################################
         ' ## Insert or Update StudentUser data into the database ##
         ' ################################
@@ -338,7 +342,8 @@ Public Class StudentAccount_Details
                         BEGIN CATCH
 
                             IF @@TRANCOUNT > 0
-                                ROLLBACK
+                                ROLLBACK;
+                            THROW;
                         END CATCH"
         Else
             ' No user is selected, so the link to the previously loaded user is deleted for this
@@ -352,11 +357,13 @@ Public Class StudentAccount_Details
                         BEGIN CATCH
 
                             IF @@TRANCOUNT > 0
-                                ROLLBACK
+                                ROLLBACK;
+                            THROW;
                         END CATCH"
         End If
 
-        ' When ConnectionOK is false, nothing is written and no message is shown.
+        ' When ConnectionOK is false, nothing is written, no message is shown and the save counts
+        ' as failed.
         If DBC.ConnectionOK Then
             Try
                 Using connection As New SqlClient.SqlConnection(connectionString)
@@ -386,10 +393,13 @@ Public Class StudentAccount_Details
                     End Using
                 End Using
             Catch ex As Exception
+                m_StudentUserSaveFailed = True
                 ErrMsgbox.Show("There was a problem saving the StudentUser data to the database." & vbNewLine & ex.Message, ex.StackTrace)
             Finally
 
             End Try
+        Else
+            m_StudentUserSaveFailed = True
         End If
     End Sub
     Private Sub LoadData()
@@ -501,8 +511,9 @@ Public Class StudentAccount_Details
         End If
     End Function
     ''' <summary>
-    ''' Returns 1 when ValidateData gives a message, 4 when nothing changed, and 3 once a change was
-    ''' detected. Back, Next and SaveData all treat 3 and 4 as clear to move on.
+    ''' Returns 1 when ValidateData gives a message or the change is not saved, 4 when nothing
+    ''' changed, and 3 once a change was saved. Back, Next and SaveData all treat 3 and 4 as clear
+    ''' to move on.
     ''' </summary>
     Private Function DataAction_Update() As Integer
         DataAction_Update = 4
@@ -520,10 +531,14 @@ Public Class StudentAccount_Details
                         InsertDeleteStudentUser()
                     Else
                         SaveToGrid = False
+                        Return 1
                     End If
                 Else
                     'Save to database and update grid
                     InsertDeleteStudentUser()
+                End If
+                If m_StudentUserSaveFailed Then
+                    Return 1
                 End If
 
                 If SaveToGrid Then
