@@ -13,6 +13,7 @@ Public Class StudentQOE
             Load_cboAcademicYearID()
             LoadGrid()
         Catch ex As Exception
+            ErrMsgbox.Show("There was a problem loading the grid." & vbNewLine & ex.Message, ex.StackTrace)
 
         Finally
             Cursor.Current = Cursors.Default
@@ -71,6 +72,7 @@ Public Class StudentQOE
             ' for the new rows.
             ApplyCheckboxFilter()
         Catch ex As Exception
+            ErrMsgbox.Show("There was a problem loading the grid." & vbNewLine & ex.Message, ex.StackTrace)
 
         Finally
             Cursor.Current = Cursors.Default
