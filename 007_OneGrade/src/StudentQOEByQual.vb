@@ -18,7 +18,7 @@ Public Class StudentQOEByQual
                 .BindGrid()
             End With
         Catch ex As Exception
-
+            ErrMsgbox.Show(ex.Message, ex.StackTrace)
         Finally
             Cursor.Current = Cursors.Default
         End Try
