@@ -253,7 +253,7 @@ Public Class StudentQOEByQual_Details
 
         Dim m_ConnectionString As New DBConnectionString
         Dim ConnectionString = m_ConnectionString.DatabaseConnectionString
-        If Not m_ConnectionString.ConnectionOK Then Exit Function
+        If Not m_ConnectionString.ConnectionOK Then Return False
 
         Try
             Using SQLConnection As New SqlConnection(ConnectionString)
@@ -417,7 +417,7 @@ Public Class StudentQOEByQual_Details
     ''' </summary>
     Private Sub RecordAudit()
         Try
-            Dim myLearningAimTypeID As String = cboEntryLearningAimTypeID.SelectedValue.ToString
+            Dim myLearningAimTypeID As String = Convert.ToString(cboEntryLearningAimTypeID.SelectedValue)
             Dim myLearningAimTitle As String = SQLData.GetSingleSQLStringValue("SELECT ISNULL(LearningAimRefTitle,'') FROM LearningAim WHERE LearningAimRef = '" + Replace(EntryLearningAimRef.ToString, "'", "''") + "'")
             Dim NewType As String = ""
             If String.IsNullOrWhiteSpace(myLearningAimTypeID.ToString) Then
@@ -442,7 +442,7 @@ Public Class StudentQOEByQual_Details
 
             End If
         Catch ex As Exception
-
+            ErrMsgbox.Show("There was a problem recording the audit trail." + vbCrLf + ex.Message, ex.StackTrace)
         End Try
 
     End Sub
