@@ -38,10 +38,11 @@ Public Class StudentQOEPoints
     ''' Draws a fixed 800 by 800 outline on every paint, whatever the form's size.
     ''' </summary>
     Private Sub DrawRect(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
-        Dim myPen As New System.Drawing.Pen(System.Drawing.Color.Black, 3)
-        Dim bounds As Rectangle = New Rectangle(0, 0, 800, 800)
+        Using myPen As New System.Drawing.Pen(System.Drawing.Color.Black, 3)
+            Dim bounds As Rectangle = New Rectangle(0, 0, 800, 800)
 
-        e.Graphics.DrawRectangle(myPen, bounds)
+            e.Graphics.DrawRectangle(myPen, bounds)
+        End Using
     End Sub
 
 
@@ -222,13 +223,14 @@ Public Class StudentQOEPoints
             If MsgBox("Are you sure you want to delete all records for the selected Academic Year (" & cboAcademicYearID.SelectedValue & ")?",
                       vbQuestion Or MsgBoxStyle.OkCancel,
                       "Delete?") = MsgBoxResult.Ok Then
-                DeleteRecordsForAcademicYear(cboAcademicYearID.SelectedValue)
-                'Set up timer to display message after screen is refreshed:
-                Me.TimerDisplay.Interval = 4000
-                Me.lblSaveInfo.Text = "The records were deleted successfully"
-                Me.lblSaveInfo.Visible = True
-                Me.TimerDisplay.Enabled = True
-                Me.ExtendedDataGridView1.RefreshGrid()
+                If DeleteRecordsForAcademicYear(cboAcademicYearID.SelectedValue) Then
+                    'Set up timer to display message after screen is refreshed:
+                    Me.TimerDisplay.Interval = 4000
+                    Me.lblSaveInfo.Text = "The records were deleted successfully"
+                    Me.lblSaveInfo.Visible = True
+                    Me.TimerDisplay.Enabled = True
+                    Me.ExtendedDataGridView1.RefreshGrid()
+                End If
             End If
         Else
             MsgBox(GetSelectedAcYrID, MsgBoxStyle.Information, "Delete")
@@ -301,6 +303,11 @@ Public Class StudentQOEPoints
     Private Sub btnGenerateAvgPoints_Click(sender As Object, e As EventArgs) Handles btnGenerateAvgPoints.Click
         Dim strError As String = ""
 
+        If IsNothing(cboAcademicYearID_Generate.SelectedValue) Then
+            MsgBox("Please select an Academic Year from the list.", MsgBoxStyle.Information, "Generate Average QOE")
+            Exit Sub
+        End If
+
         If MsgBox("For students with no QOE Points, this will generate QOE Points for students based upon the average " _
                   & "Imported QOE / QOE Points scores of other students.  Average QOE Points will be calculated based on " _
                   & "other students QOE scores sharing the same Learning Aims appearing in the Estimated vs Actual screen.  " _
@@ -314,16 +321,20 @@ Public Class StudentQOEPoints
                 ' This function catches its own exceptions and hands back the message text
                 ' instead; an empty string means the procedure ran without raising an error.
                 strError = Run_sp_Populate_StudentEntryLearningAimPoints_Avg(cboAcademicYearID_Generate.SelectedValue)
+                If Len(strError) > 0 Then MsgBox(strError, MsgBoxStyle.Critical, "Generate Average QOE")
 
             Catch ex As Exception
                 ErrMsgbox.Show(strError & vbNewLine & ex.Message, ex.StackTrace)
+                strError = ex.Message
             Finally
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-                'Set up timer to display message after screen is refreshed:
-                Me.TimerDisplay.Interval = 4000
-                Me.lblSaveInfo.Text = "The records were created successfully"
-                Me.lblSaveInfo.Visible = True
-                Me.TimerDisplay.Enabled = True
+                If Len(strError) = 0 Then
+                    'Set up timer to display message after screen is refreshed:
+                    Me.TimerDisplay.Interval = 4000
+                    Me.lblSaveInfo.Text = "The records were created successfully"
+                    Me.lblSaveInfo.Visible = True
+                    Me.TimerDisplay.Enabled = True
+                End If
                 Me.ExtendedDataGridView1.RefreshGrid()
 
                 ' Generating can add points rows for a year that had none, and the delete-by-year
