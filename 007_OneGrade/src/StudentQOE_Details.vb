@@ -216,7 +216,7 @@ Public Class StudentQOE_Details
 
     ''' <summary>
     ''' Saves the combo's type against this entry's ref and writes an audit entry. It returns False
-    ''' only when the save throws.
+    ''' when the save throws or the connection check fails.
     ''' </summary>
     Private Function UpdateData(ID As Integer) As Boolean
 
@@ -290,8 +290,10 @@ Public Class StudentQOE_Details
             Finally
 
             End Try
+        Else
+            UpdateData = False
         End If
-        ' When the connection check fails, nothing is written and True is still returned.
+        ' When the connection check fails, nothing is written and False is returned.
         Return UpdateData
     End Function
 
@@ -401,9 +403,9 @@ Public Class StudentQOE_Details
 
     Private Sub RecordAudit()
         Try
-            ' If no type is selected, SelectedValue is Nothing and this line throws. The empty
-            ' catch then skips the audit entry.
-            Dim sNewID As String = cboEntryLearningAimTypeID.SelectedValue.ToString
+            ' If no type is selected, SelectedValue is Nothing and the new ID is logged as
+            ' empty.
+            Dim sNewID As String = If(cboEntryLearningAimTypeID.SelectedValue Is Nothing, "", cboEntryLearningAimTypeID.SelectedValue.ToString)
             Dim sTitle As String = SQLData.GetSingleSQLStringValue("SELECT ISNULL(LearningAimRefTitle,'') FROM LearningAim WHERE LearningAimRef = '" & Replace(EntryLearningAimRef.ToString, "'", "''") & "'")
             Dim sNewTitle As String = ""
             If String.IsNullOrWhiteSpace(sNewID.ToString) Then
