@@ -37,6 +37,10 @@ Public Class SystemSettingFlag_Details
     End Sub
 
     Private Sub LoadData(ID As Integer)
+        blnSystemSettingFlag = False
+        strSettingName = ""
+        strCategory = ""
+        intID = 0
 
 
         Dim objConnectionString As New DBConnectionString
@@ -83,11 +87,15 @@ Public Class SystemSettingFlag_Details
 
         End If
 
-        ' The controls are only filled once a row with a positive ID has been read.
+        ' The controls are filled once a row with a positive ID has been read, and cleared otherwise.
         If intID > 0 Then
             chkSystemSettingFlag.Checked = blnSystemSettingFlag
             chkSystemSettingFlag.Text = strSettingName
             lblCategory.Text = "Category: " & strCategory
+        Else
+            chkSystemSettingFlag.Checked = False
+            chkSystemSettingFlag.Text = ""
+            lblCategory.Text = ""
         End If
 
     End Sub
@@ -284,6 +292,8 @@ ExitMod:
 
             End Try
 
+        Else
+            UpdateData = False
         End If
 
         Return UpdateData
@@ -343,7 +353,7 @@ ExitMod:
 
     ''' <summary>
     ''' Return codes used by the callers: 4 means nothing changed, 3 means an update was attempted
-    ''' and the grid refreshed, and 1 means the validation message was shown.
+    ''' and the grid refreshed, and 1 means the validation or save error message was shown.
     ''' </summary>
     Private Function DataAction_Update() As Integer
 
@@ -351,7 +361,7 @@ ExitMod:
 
         If ValidateData() = "" Then 'Valid
             If HasDataChanged() Then
-                UpdateData(ID)
+                If Not UpdateData(ID) Then Return 1
                 ' The grid is refreshed and then ID is reselected, so the edited record stays
                 ' selected even if the refresh re-sorts it.
                 SystemSettingFlag.ExtendedDataGridView1.RefreshGrid()
