@@ -153,6 +153,8 @@ Public Class SystemUserAccount_Details
                     SelectedRowIndex = SystemUserAccount.ExtendedDataGridView1.SelectedRowIndex
                 Case ClsErrCodes.DataNotChanged
                     SystemUserAccount.ExtendedDataGridView1.MoveBackRecord(True)
+                Case ClsErrCodes.SystemError
+                    Exit Sub
                 Case ClsErrCodes.DataChangedNotSaved
                     Exit Sub
             End Select
@@ -184,6 +186,8 @@ Public Class SystemUserAccount_Details
                     SelectedRowIndex = SystemUserAccount.ExtendedDataGridView1.SelectedRowIndex
                 Case ClsErrCodes.DataNotChanged
                     SystemUserAccount.ExtendedDataGridView1.MoveNextRecord(True)
+                Case ClsErrCodes.SystemError
+                    Exit Sub
                 Case ClsErrCodes.DataChangedNotSaved
                     Exit Sub
             End Select
@@ -230,12 +234,14 @@ Public Class SystemUserAccount_Details
                 ID = 0
             Finally
             End Try
+        Else
+            ID = 0
         End If
         Return ID
     End Function
 
     Private Function UpdateData(ByVal ID As Integer) As Boolean
-        Dim blnReturn As Boolean = True
+        Dim blnReturn As Boolean = False
         Dim db As New DBConnectionString
         Dim connectionString As String = db.DatabaseConnectionString
         If db.ConnectionOK = True Then
@@ -264,6 +270,7 @@ Public Class SystemUserAccount_Details
 
                         connection.Open()
                         command.ExecuteNonQuery()
+                        blnReturn = True
                         connection.Close()
                     End Using
                 End Using
