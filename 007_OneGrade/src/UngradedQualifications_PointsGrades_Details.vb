@@ -18,6 +18,7 @@ Public Class UngradedQualifications_PointsGrades_Details
     Dim intID As Integer = 0
     Dim DataAction As Integer
     Dim m_DataSaved As Boolean = False
+    Dim m_UpdateSaved As Boolean = False
 
     Private Sub UngradedQualifications_PointsGrades_Details_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
@@ -160,6 +161,8 @@ Public Class UngradedQualifications_PointsGrades_Details
             End If
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
+            UngradedQualifications_PointsGrades.Enabled = True
+            UngradedQualifications_PointsGrades.FormMode = FormMode.Edit
         End Try
     End Sub
 
@@ -295,6 +298,8 @@ Public Class UngradedQualifications_PointsGrades_Details
                 ID = 0
             Finally
             End Try
+        Else
+            ID = 0
         End If
 
         InsertData = ID
@@ -302,6 +307,7 @@ Public Class UngradedQualifications_PointsGrades_Details
     End Function
 
     Private Sub UpdateData(ByVal ID As Integer)
+        m_UpdateSaved = False
         Dim DBCON As New DBConnectionString
         Dim DBCONstr As [String] = DBCON.DatabaseConnectionString
         If DBCON.ConnectionOK Then
@@ -329,6 +335,7 @@ Public Class UngradedQualifications_PointsGrades_Details
                         command.CommandType = CommandType.Text
                         connection.Open()
                         command.ExecuteNonQuery()
+                        m_UpdateSaved = True
                         connection.Close()
                     End Using
                 End Using
@@ -489,8 +496,8 @@ Public Class UngradedQualifications_PointsGrades_Details
 
     ''' <summary>
     ''' Returns NoChangeNotMoved when the input is valid but matches the loaded values, and nothing
-    ''' is written then. UpdateData shows its own database errors and returns nothing, so valid,
-    ''' changed input always yields UserNotifiedOfDataHasBeenSaved.
+    ''' is written then. UpdateData shows its own database errors, and a failed update yields
+    ''' UserNotifiedOfDataSaveError instead of UserNotifiedOfDataHasBeenSaved.
     ''' </summary>
     Private Function DataAction_Update() As Integer
         Dim returnValue As Integer = DataSaveStatus.NoChangeNotMoved
@@ -502,8 +509,10 @@ Public Class UngradedQualifications_PointsGrades_Details
                 ' continue from it.
                 UngradedQualifications_PointsGrades.ExtendedDataGridView1.RefreshGrid()
                 UngradedQualifications_PointsGrades.ExtendedDataGridView1.SelectRecord(ID)
-                returnValue = DataSaveStatus.UserNotifiedOfError
-                returnValue = DataSaveStatus.UserNotifiedOfDataHasBeenSaved
+                returnValue = DataSaveStatus.UserNotifiedOfDataSaveError
+                If m_UpdateSaved Then
+                    returnValue = DataSaveStatus.UserNotifiedOfDataHasBeenSaved
+                End If
                 If UngradedQualifications_PointsGrades.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False
                     btnNext.Enabled = False
