@@ -104,7 +104,8 @@ Public Class UserAccount
                                                 BEGIN CATCH
 
                                                     IF @@TRANCOUNT > 0
-                                                        ROLLBACK
+                                                        ROLLBACK;
+                                                    THROW;
                                                 END CATCH", conn)
 
                         DeleteCommand.Parameters.Add("@UserID", SqlDbType.Int)
