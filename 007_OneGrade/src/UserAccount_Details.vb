@@ -46,7 +46,7 @@ Public Class UserAccount_Details
                 dtAllocatedColumnID.DataType = Type.GetType("System.Int32")
 
                 Dim dtAllocatedColumnName = New DataColumn("PermissionGroupName")
-                dtAllocatedColumnID.DataType = Type.GetType("System.String")
+                dtAllocatedColumnName.DataType = Type.GetType("System.String")
 
                 dtAllocated.Columns.Add(dtAllocatedColumnID)
                 dtAllocated.Columns.Add(dtAllocatedColumnName)
@@ -478,6 +478,8 @@ Public Class UserAccount_Details
                 Next
             End If
 
+        Else
+            ID = 0
         End If
         'Here we can check if ID > 0 and refresh the data grid view and (or) select the row with the returned ID:
         InsertData = ID
@@ -578,6 +580,8 @@ Public Class UserAccount_Details
                 End If
             End If
 
+        Else
+            blnSuccess = False
         End If
 
         UpdateData = blnSuccess
@@ -717,6 +721,8 @@ Public Class UserAccount_Details
             txtOAuthUserName.Text = IIf(String.IsNullOrWhiteSpace(strOAuthUserName), "", strOAuthUserName)
 
             cboPermissionGroupType.SelectedValue = PermissionGroupTypeID
+            'Setting the combo above runs its change handler; loading a record is not a user change.
+            HasPermissionDataChanged = False
 
             If String.IsNullOrWhiteSpace(strPassword) Then
                 txtPassword.Text = ""
