@@ -39,6 +39,11 @@ Public Class UserDefinedFields_Details
 
     Private Sub LoadData(ID As Integer)
 
+        strUserDefinedName = ""
+        strSystemName = ""
+        strTableName = ""
+        intID = 0
+
         'Create new instance of DBConnectionString class
         Dim objDBconstr As New DBConnectionString
         Dim strConstr As String = objDBconstr.DatabaseConnectionString
@@ -86,6 +91,9 @@ Public Class UserDefinedFields_Details
             txtSystemName.Text = IIf(String.IsNullOrWhiteSpace(strSystemName), "", strSystemName) &
                                     " (" _
                                     & IIf(String.IsNullOrWhiteSpace(strTableName), "", strTableName) & ")"
+        Else
+            txtUserDefinedName.Text = ""
+            txtSystemName.Text = ""
         End If
 
     End Sub
@@ -314,7 +322,7 @@ Public Class UserDefinedFields_Details
 
     Private Function UpdateData(ByVal ID As Integer) As Boolean
 
-        Dim blnUpdateResponse As Boolean = True
+        Dim blnUpdateResponse As Boolean = False
 
         'Create new instance of DBConnectionString class
         Dim objDBconstr As New DBConnectionString
@@ -340,6 +348,7 @@ Public Class UserDefinedFields_Details
 
                         sqlConnection.Open()
                         sqlCommand.ExecuteNonQuery()
+                        blnUpdateResponse = True
                         sqlConnection.Close()
                     End Using
                 End Using
@@ -357,6 +366,8 @@ Public Class UserDefinedFields_Details
         End If
 
         'Save field in WebPlusTableColumn table
+        If Not blnUpdateResponse Then Return (blnUpdateResponse)
+
         If strSystemName = "NationalTargetGrade" And strTableName = "n/a" Then
             UpdateWebPlusTableColumn("VASTUDENT", "NTG", txtUserDefinedName.Text.ToString)
         End If
@@ -500,8 +511,11 @@ Public Class UserDefinedFields_Details
 
             If HasDataChanged() Then
 
-                Call UpdateData(ID)
-                intActionResult = ActionResult.DataSaved
+                If UpdateData(ID) Then
+                    intActionResult = ActionResult.DataSaved
+                Else
+                    intActionResult = ActionResult.InvalidData
+                End If
 
                 If UserDefinedFields.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False
