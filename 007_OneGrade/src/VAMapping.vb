@@ -150,17 +150,18 @@ Public Class VAMapping
                 ErrMsg = EnrolmentMapping.Run_sp_Run_MapEnrolmentwithGrade_forallAcYrs
             End If
             If Len(ErrMsg) = 0 Then
-                EnrolmentMapping.Run_sp_Run_MapEnrolmentwithCA_LearningAim_forallAcYrs()
+                ErrMsg = EnrolmentMapping.Run_sp_Run_MapEnrolmentwithCA_LearningAim_forallAcYrs()
             End If
             If Len(ErrMsg) = 0 Then
-                EnrolmentMapping.Run_sp_Run_MapEnrolmentwithGradeCA_forallAcYrs()
+                ErrMsg = EnrolmentMapping.Run_sp_Run_MapEnrolmentwithGradeCA_forallAcYrs()
             End If
             If Len(ErrMsg) = 0 Then
-                EnrolmentMapping.Run_sp_PopulateEnrolment_VAScope()
+                ErrMsg = EnrolmentMapping.Run_sp_PopulateEnrolment_VAScope()
             End If
             ' The grid is refreshed even when a step returned a message, so it shows whatever the
             ' finished steps wrote.
             Me.GridRefresh()
+            If Len(ErrMsg) > 0 Then ErrMsgbox.Show(ErrMsg, ErrMsg)
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
         Finally
