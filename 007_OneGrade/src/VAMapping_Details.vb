@@ -17,6 +17,7 @@ Public Class VAMapping_Details
     Private m_blnMappedtoL3VA_and_CA As Boolean = False
     Private m_EnrolmentQualificationID As Integer = 0
     Private m_EnrolmentCA_LearningAimRef As String = ""
+    Private ReadOnly m_ToolTip As New ToolTip
 
     ''' <summary>
     ''' Reads the current selection from the VAMapping grid. LoadInformation must run before
@@ -161,7 +162,7 @@ Public Class VAMapping_Details
             End If
             ' The mapping panel is offered only while no college mapping exists, so an existing
             ' mapping must be unassigned before a new one can be assigned.
-            If btnUnAssign.Visible = True Then
+            If Len(LearningAimRefCA) > 0 Or Len(L3VA_WholeQualID) > 0 Or Len(L3VAWholeQualIDCourse) > 0 Then
                 Panel_QualMapping.Visible = False
                 ' add mapping information to tooltip
                 btnUnassignTooltipInfo()
@@ -187,7 +188,7 @@ Public Class VAMapping_Details
             m_EnrolmentCA_LearningAimRef = GetStringValue("SELECT TOP(1) ISNULL(CA_LearningAimRef,'') FROM Enrolment WHERE AcademicYearID = @AcademicYearID AND LearningAimRef = @LearningAimRef", TextParameter("@AcademicYearID", m_strAcademicYearID), TextParameter("@LearningAimRef", m_strLearningAimRef))
 
             ' Add tooltip info
-            Dim newToolTip As New ToolTip
+            Dim newToolTip As ToolTip = m_ToolTip
             newToolTip.SetToolTip(Me.btnSuggestGradeRange, "By looking at the Ofqual Grade Scale for this Learning Aim, this will apply a filter to display records in the grid with suggested grade ranges.")
 
         Catch ex As Exception
@@ -712,6 +713,7 @@ Public Class VAMapping_Details
                             VAMapping.ExtendedDataGridView1.Select()
                         Catch ex As Exception
                             ErrMsgbox.Show(ex.Message, ex.StackTrace)
+                            Exit Sub
                         Finally
                             objCS = Nothing
                         End Try
@@ -772,6 +774,7 @@ Public Class VAMapping_Details
                                 VAMapping.ExtendedDataGridView1.Select()
                             Catch ex As Exception
                                 ErrMsgbox.Show(ex.Message, ex.StackTrace)
+                                Exit Sub
                             Finally
                                 objCS = Nothing
                             End Try
@@ -916,7 +919,7 @@ Public Class VAMapping_Details
     ''' interrupting the caller. Empty values show as n/a.
     ''' </summary>
     Private Sub btnUnassignTooltipInfo()
-        If btnUnAssign.Visible = True Then
+        If Len(m_strMappingTable) > 0 Then
             Try
                 Dim strCreatedBy As String = ""
                 Dim strCreatedDate As String = ""
@@ -937,7 +940,7 @@ Public Class VAMapping_Details
                 If strCreatedBy = "" Then strCreatedBy = "n/a"
                 If strCreatedDate = "" Then strCreatedDate = "n/a"
                 ' Add info to ToolTip
-                Dim newToolTip As New ToolTip
+                Dim newToolTip As ToolTip = m_ToolTip
                 newToolTip.SetToolTip(Me.btnUnAssign, "Mapping created by: " & strCreatedBy & vbNewLine & "Created Date: " & strCreatedDate)
             Catch ex As Exception
 
