@@ -187,6 +187,7 @@ Public Class VAMapping_Details_Qualification_Details
                 txtBands.Text = item.itemarray(3).ToString
             Next
         Catch ex As Exception
+            ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
 
     End Sub
@@ -252,7 +253,7 @@ Public Class VAMapping_Details_Qualification_Details
             DetailsDataGrid4.BindGrid()
 
         Catch ex As Exception
-
+            ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
 End Class
