@@ -153,6 +153,7 @@ Partial Public Class ImportData
                         oleDBConnection.Close()
                     Catch ex16_1 As Exception
                         ErrMsgbox.Show("There was a problem connecting to and reading from the Excel spreadsheet" & vbNewLine & ex8.Message & vbNewLine & ex12.Message & vbNewLine & ex16.Message & vbNewLine & ex16_1.Message, ex8.StackTrace & vbNewLine & ex12.StackTrace & vbNewLine & ex16.StackTrace & vbNewLine & ex16_1.StackTrace)
+                        Return Nothing
                     End Try
                 End Try
             End Try
@@ -270,16 +271,30 @@ Partial Public Class ImportData
                     End Try
                 End If
             Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
+                If dt Is Nothing Then dt = NewColumnCountTable()
                 Dim drErrors As DataRow = dt.NewRow
                 drErrors("RowNumber") = cnt_RowID + 1
                 drErrors("ExpectedColumns") = "Malformed Row"
                 drErrors("ActualColumns") = ex.Message
                 dt.Rows.Add(drErrors)
+                cnt_RowID = cnt_RowID + 1
             End Try
         Loop
 
         tfp.Dispose()
         Return dt
+    End Function
+
+    Private Function NewColumnCountTable() As DataTable
+        Dim dtNew As New DataTable("dt_ColCount")
+        For Each colNames As String() In {New String() {"RowNumber", "RowNumber"}, New String() {"ExpectedColumns", "Expected Columns"}, New String() {"ActualColumns", "Actual Columns"}}
+            Dim dcErrors As New DataColumn(colNames(0), System.Type.GetType("System.String"))
+            dcErrors.Caption = colNames(1)
+            dcErrors.ReadOnly = True
+            dcErrors.Unique = False
+            dtNew.Columns.Add(dcErrors)
+        Next
+        Return dtNew
     End Function
 
     Private Function CheckNumColumnsSQL(ByVal strConnectionString As String, ByVal strDataSource As String, ByVal NumCols As Integer) As DataTable
@@ -396,7 +411,7 @@ Partial Public Class ImportData
                 oledbconn.Close()
             Catch ex8 As Exception
                 Try
-                    oledbconn = New OleDb.OleDbConnection("provider=Microsoft.ACE.OLEDB.12.0;Data Source='" & strFilePathandName & "';Extended Properties=Excel 8.0;")
+                    oledbconn = New OleDb.OleDbConnection("provider=Microsoft.ACE.OLEDB.12.0;Data Source='" & strFilePathandName & "';Extended Properties=Excel 12.0;")
                     adapter = New OleDb.OleDbDataAdapter("select TOP 1 * from [Student$]", oledbconn)
                     adapter.TableMappings.Add("Table", "TestTable")
                     adapter.Fill(dt_Uncategorised_Data)
@@ -507,7 +522,7 @@ Partial Public Class ImportData
                                 ' is ignored. For example, "12/03/2020 00:00:00" is checked as
                                 ' "12/03/2020 ", and IsValidDate trims the trailing space.
                                 If InStr(Trim(dRow.ItemArray(i)), " ") > 0 Then
-                                    strDate1 = LTrim(dRow.ItemArray(i).ToString.Substring(0, InStr(dRow.ItemArray(i), " ")))
+                                    strDate1 = LTrim(Trim(dRow.ItemArray(i).ToString).Substring(0, InStr(Trim(dRow.ItemArray(i)), " ")))
                                 Else
                                     strDate1 = dRow.ItemArray(i).ToString
                                 End If
@@ -536,15 +551,15 @@ Partial Public Class ImportData
                 ' removes the marked rows. An Added row would be removed at once and break the
                 ' enumeration.
                 If Not DataOK Then dRow.Delete()
-            Next
-            RowID = RowID + 1
-            Try
-                ' This step's share of the bar runs from 40 to 60.
-                SettingProgressBarValue = 40 + (SettingProgressBarMaxValue / TotalRows * RowID)
-                Me.ProgressBar1.Value = SettingProgressBarValue
-            Catch ex As Exception
+                RowID = RowID + 1
+                Try
+                    ' This step's share of the bar runs from 40 to 60.
+                    SettingProgressBarValue = 40 + (SettingProgressBarMaxValue / TotalRows * RowID)
+                    Me.ProgressBar1.Value = SettingProgressBarValue
+                Catch ex As Exception
 
-            End Try
+                End Try
+            Next
         End If
 
         'remove remaining records without change.  Can cause an error.
