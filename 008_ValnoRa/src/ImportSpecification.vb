@@ -1362,7 +1362,7 @@ Public Class ImportSpecification
         arr(2).Add("24")
         arr(2).Add("True")
 
-        arr(3).Add("UserName")
+        arr(3).Add("QOEPoints")
         arr(3).Add("System.Decimal")
         arr(3).Add("1")
         arr(3).Add("False")
