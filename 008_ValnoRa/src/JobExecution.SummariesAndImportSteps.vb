@@ -28,8 +28,8 @@ Partial Public Module JobExecution
                     strLastImportedAcYrIDs = strLastImportedAcYrIDs.Trim().Substring(0, strLastImportedAcYrIDs.Length - 1)
                     Using mySQLConn As New SqlConnection(m_strDBConnectionString)
                         mySQLConn.Open()
-                        ' Errors from the UPDATE itself are swallowed here. Only failures to open
-                        ' the connection or build the list reach the caller.
+                        ' Errors from the UPDATE, from opening the connection or from building
+                        ' the list all reach the caller.
                         Try
                             Using mySQLComm = New SqlCommand("UPDATE Import SET LastImportedAcYrIDs = @LastImportedAcYrIDs WHERE ID = @ID", mySQLConn)
                                 mySQLComm.Parameters.AddWithValue("@LastImportedAcYrIDs", strLastImportedAcYrIDs)
@@ -39,6 +39,7 @@ Partial Public Module JobExecution
                                 mySQLComm.ExecuteNonQuery()
                             End Using
                         Catch ex As Exception
+                            Throw
                         End Try
                     End Using
                 End If
@@ -66,6 +67,7 @@ Partial Public Module JobExecution
                                 mySQLComm.ExecuteNonQuery()
                             End Using
                         Catch ex As Exception
+                            Throw
                         End Try
                     End Using
                 End If
@@ -249,8 +251,8 @@ Partial Public Module JobExecution
                     SQLConn.Open()
                     Dim reader As SqlDataReader = SQLcomm.ExecuteReader()
                     ' m_strJobType and m_intJobTypeRefID are not cleared before this query. If no
-                    ' Job row matches, or the query throws and the Catch swallows it, they keep
-                    ' the previous job's values because the module is shared state.
+                    ' Job row matches, they keep the previous job's values because the module is
+                    ' shared state. A failed query is passed on to the caller.
                     While reader.Read()
                         m_strJobType = reader("JobType").ToString()
                         m_intJobTypeRefID = 0
@@ -272,6 +274,7 @@ Partial Public Module JobExecution
             End Using
         Catch ex As Exception
             intResultCount = 0
+            Throw
         End Try
     End Sub
 
@@ -362,9 +365,9 @@ Partial Public Module JobExecution
                         'a fully qualified server name (e.g. when connecting via VPN) is reached over TCP/IP
                         Dim arr As String() = strDBServer.Split(New Char() {"."c})
                         If (arr.Length - 1) >= 3 Then
-                            m_strDBConnectionStringSource = "Data Source = " & strDBServer & ";Network Library=DBMSSOCN;Initial Catalog = " & strDBName & ";User ID=" & strDBUsername & ";Password=" & strDBPassword & ";Connect Timeout=" & connectionTimeout & ""
+                            m_strDBConnectionStringSource = "Data Source = " & strDBServer & ";Network Library=DBMSSOCN;Initial Catalog = " & strDBName & ";User ID=" & strDBUsername & ";Password=""" & strDBPassword.Replace("""", """""") & """;Connect Timeout=" & connectionTimeout & ""
                         Else
-                            m_strDBConnectionStringSource = "Server=" & strDBServer & ";Database=" & strDBName & ";User Id=" & strDBUsername & ";Password=" & strDBPassword & ";Connect Timeout=" & connectionTimeout & ""
+                            m_strDBConnectionStringSource = "Server=" & strDBServer & ";Database=" & strDBName & ";User Id=" & strDBUsername & ";Password=""" & strDBPassword.Replace("""", """""") & """;Connect Timeout=" & connectionTimeout & ""
                         End If
                     End If
                     m_strDataSource = strDataSource
@@ -607,8 +610,8 @@ Partial Public Module JobExecution
     Public Function P_UpdateImportTableWithLastImportedAcYrIDs() As String
         Dim sScript As String = ""
         Try
-            ' UPDATE failures are swallowed inside the call, so an empty return does not prove the
-            ' rows were written.
+            ' UPDATE failures inside the call reach the Catch below and are returned as the
+            ' message text.
             UpdateImportTableWithLastImportedAcYrIDs(m_ImportLib_VAImportID, m_ImportLib_EMImportID)
         Catch ex As Exception
             sScript = ex.Message & vbNewLine & ex.StackTrace

@@ -49,9 +49,11 @@ Public Class ImportTests
     End Sub
 
     <Fact>
-    Public Sub DoJobRefusesNonUkDateFormat()
+    Public Sub DoJobReportsAJobItCannotLoad()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
-        Assert.StartsWith("ERROR: date locale must be UK format", JobExecution.DoJob(1, NoServer, 1, False))
+        Dim result = JobExecution.DoJob(1, NoServer, 1, False)
+        Assert.StartsWith("ERROR:", result)
+        Assert.DoesNotContain("date locale", result)
     End Sub
 
     <Theory>
