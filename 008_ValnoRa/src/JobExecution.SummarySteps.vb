@@ -67,8 +67,8 @@ Partial Public Module JobExecution
             If Acyrs.Count > 1 Then
                 Result = Result & "Data in the Student Values import must be for a single Academic Year." & vbNewLine
             End If
-            ' A multi-year import is compared using its first year only.
-            If Acyrs(0).ToString <> m_strDeltaValueAcademicYearID Then
+            ' A multi-year import is compared using its first year only; one with no years matches none.
+            If Acyrs.Count = 0 OrElse Acyrs(0).ToString <> m_strDeltaValueAcademicYearID Then
                 Result = Result & "The Academic Year in the Import data does not match the Academic Year selected for the Student Values Import."
             End If
         End If
