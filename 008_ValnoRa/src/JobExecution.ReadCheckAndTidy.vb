@@ -10,6 +10,7 @@ Partial Public Module JobExecution
     Dim row As DataRow
     parser.TextFieldType = FileIO.FieldType.Delimited
     parser.SetDelimiters(",")
+    Try
     Do While Not parser.EndOfData
       Try
         Dim fields As String()
@@ -58,6 +59,7 @@ Partial Public Module JobExecution
           neof += 1
         End If
       Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
+        If dt_ColCount Is Nothing Then dt_ColCount = NewColCountTable()
         row = dt_ColCount.NewRow
         row.Item("RowNumber") = neof + 1
         row.Item("ExpectedColumns") = "Malformed Row"
@@ -65,8 +67,23 @@ Partial Public Module JobExecution
         dt_ColCount.Rows.Add(row)
       End Try
     Loop
-    parser.Dispose()
+    Finally
+      parser.Dispose()
+    End Try
     Return dt_ColCount
+  End Function
+
+  Private Function NewColCountTable() As DataTable
+    Dim t As New DataTable("dt_ColCount")
+    Dim c As DataColumn = t.Columns.Add("RowNumber", GetType(String))
+    c.ReadOnly = True
+    c = t.Columns.Add("ExpectedColumns", GetType(String))
+    c.Caption = "Expected Columns"
+    c.ReadOnly = True
+    c = t.Columns.Add("ActualColumns", GetType(String))
+    c.Caption = "Actual Columns"
+    c.ReadOnly = True
+    Return t
   End Function
 
   Private Function ReadSQLDataSource(ByVal strConnectionString As String, ByVal strDataSource As String, ByVal ImportSpec As List(Of List(Of String)), Optional ImportID As Integer = 0) As DataTable
@@ -379,7 +396,7 @@ Partial Public Module JobExecution
           If posSpace > 0 Then
             ' Keeps the text before the first space, so "05/03/2024 00:00:00" becomes
             ' "05/03/2024". A value that ends up blank becomes DBNull below.
-            date_No_Time = LTrim(_importTable.Rows(row).Item(i).ToString.Substring(0, InStr(_importTable.Rows(row).Item(i), " ")))
+            date_No_Time = LTrim(Trim(_importTable.Rows(row).Item(i).ToString).Substring(0, posSpace))
             _importTable.Rows(row).Item(i) = Trim(date_No_Time)
           End If
           If Len(LTrim(_importTable.Rows(row).Item(i).ToString)) = 0 Then
@@ -468,12 +485,12 @@ Partial Public Module JobExecution
           If Len(LTrim(_importTable.Rows(row).Item(i).ToString)) = 0 Then
             _importTable.Rows(row).Item(i) = 0
           End If
-          ' A blank cell is first set to 0, which then maps to "False". Only the exact values Y,
-          ' N, 1, 2 and 0 are rewritten; anything else, such as "True", is left as it is.
-          Select Case _importTable.Rows(row).Item(i).ToString
-            Case "Y", "1", "2"
+          ' A blank cell is first set to 0, which then maps to "False". Values are trimmed and
+          ' upper-cased before matching, as in IsValidBoolean, and rewritten as "True" or "False".
+          Select Case Trim(_importTable.Rows(row).Item(i).ToString).ToUpper
+            Case "TRUE", "Y", "1", "2"
               _importTable.Rows(row).Item(i) = "True"
-            Case "N", "0"
+            Case "FALSE", "N", "0"
               _importTable.Rows(row).Item(i) = "False"
           End Select
         Next row
