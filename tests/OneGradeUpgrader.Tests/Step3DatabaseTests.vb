@@ -13,21 +13,25 @@ Public Class Step3DatabaseTests
         Assert.Equal({expected, NoConnection}, TestConnection(database, server, timeout, winAuth).Select(Function(s) s.Trim()))
     End Sub
 
-    <Fact>
-    Public Sub TestConnection_WithoutServer_ReportsItInItsOwnWordsAndKeepsNextOff()
-        Dim shown = TestConnection("OneGrade", "localhost", "10", True)
+    <Theory>
+    <InlineData(True, "")>
+    <InlineData(False, "pa;ss=""1")>
+    Public Sub TestConnection_WithoutServer_ReportsItInItsOwnWordsAndKeepsNextOff(winAuth As Boolean, password As String)
+        Dim shown = TestConnection("OneGrade", "localhost", "10", winAuth, password)
         Assert.StartsWith("There was a problem connecting To the SQL Server.", shown(0))
         Assert.Equal(NoConnection, shown(1))
         Assert.False(CType(Find(DefaultForm(Of Main)(), "btnNext"), Button).Enabled)
     End Sub
 
-    Private Function TestConnection(database As String, server As String, timeout As String, winAuth As Boolean) As List(Of String)
+    Private Function TestConnection(database As String, server As String, timeout As String, winAuth As Boolean, Optional password As String = "") As List(Of String)
         Dim wizard = DefaultForm(Of Main)()
         wizard.Show()
         Find(wizard, "txtDatabase").Text = database
         Find(wizard, "txtServer").Text = server
         Find(wizard, "txttimeout").Text = timeout
         Find(wizard, "chkWinAuth").Checked = winAuth
+        Find(wizard, "txtUserName").Text = If(password = "", "", "sa")
+        Find(wizard, "txtPassword").Text = password
         Return Answer(AddressOf CType(Find(wizard, "btnTestConnection"), Button).PerformClick)
     End Function
 End Class
