@@ -23,6 +23,13 @@ Public Class Step3DatabaseTests
         Assert.False(CType(Find(DefaultForm(Of Main)(), "btnNext"), Button).Enabled)
     End Sub
 
+    <Fact>
+    Public Sub VersionCheck_RefusesAnUnreadableVersion()
+        Dim result = ""
+        Answer(Sub() result = New Step3_Database().VersionCheck())
+        Assert.StartsWith("The Database Version (0.0.0.0) is lower than expected.", result)
+    End Sub
+
     Private Function TestConnection(database As String, server As String, timeout As String, winAuth As Boolean, Optional password As String = "") As List(Of String)
         Dim wizard = DefaultForm(Of Main)()
         wizard.Show()
