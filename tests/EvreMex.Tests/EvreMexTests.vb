@@ -62,6 +62,15 @@ Public Class EvreMexTests
     End Function
 
     <Fact>
+    Public Sub ClientInstall_StopsWhenTheProgramFilesCannotBeCopied()
+        GlobalVariables.StopInstall = False
+        GlobalVariables.GUIFolder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+        Using page As New Step5_Finish
+            Assert.StartsWith("There was a problem copying the Application files", Answer(AddressOf page.InstallGUI).Single())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ClientInstall_GoesFromStartToFinish_AndLeavesTheConnectionFileWhere007ReadsIt()
         Dim baseDir = AppDomain.CurrentDomain.BaseDirectory
         Dim payload = Path.Combine(baseDir, "SamplePayload")
