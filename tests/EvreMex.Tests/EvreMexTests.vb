@@ -44,19 +44,24 @@ Public Class EvreMexTests
         Assert.Equal({expected}, TestConnection(database, server, timeout).Select(Function(s) s.Trim()))
     End Sub
 
-    <Fact>
-    Public Sub TestConnection_WithoutServer_ReportsItInItsOwnWords()
-        Dim shown = TestConnection("OneGrade", "localhost", "10")
+    <Theory>
+    <InlineData("")>
+    <InlineData("pa;ss=""1")>
+    Public Sub TestConnection_WithoutServer_ReportsItInItsOwnWords(password As String)
+        Dim shown = TestConnection("OneGrade", "localhost", "10", password)
         Assert.StartsWith("There was a problem connecting To the SQL Server.", shown.Single())
     End Sub
 
-    Private Function TestConnection(database As String, server As String, timeout As String) As List(Of String)
+    Private Function TestConnection(database As String, server As String, timeout As String, Optional password As String = "") As List(Of String)
         Using host As New Form, page As New Step3_Database
             host.Controls.Add(page)
             host.Show()
             Find(page, "txtDatabase").Text = database
             Find(page, "txtServer").Text = server
             Find(page, "txttimeout").Text = timeout
+            Find(page, "chkWinAuth").Checked = password = ""
+            Find(page, "txtUserName").Text = "sa"
+            Find(page, "txtPassword").Text = password
             Return Answer(AddressOf CType(Find(page, "btnTestConnection"), Button).PerformClick)
         End Using
     End Function
