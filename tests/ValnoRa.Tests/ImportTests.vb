@@ -49,6 +49,14 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub ColumnCountCheckReportsAMalformedFirstLine()
+        Dim file = Path.GetTempFileName()
+        IO.File.WriteAllText(file, """2425,S1,C1,20/01/2025,x")
+        SetCsvSource(file, New ImportSpecification().DeltaStudentInterventionImportColumnList)
+        Assert.Equal("Malformed Row", JobExecution.P_dtError_ColumnCount().Rows.Cast(Of DataRow).Single()("ExpectedColumns"))
+    End Sub
+
+    <Fact>
     Public Sub DoJobReportsAJobItCannotLoad()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
         Dim result = JobExecution.DoJob(1, NoServer, 1, False)
