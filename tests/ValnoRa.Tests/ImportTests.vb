@@ -57,6 +57,17 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub TidyTurnsLowerCaseYIntoTrue()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("en-GB")
+        Dim file = Path.GetTempFileName()
+        IO.File.WriteAllText(file, "2425,S1,Smith,Ann,01/09/2008,WBRI,,F,y")
+        SetCsvSource(file, New ImportSpecification().StudentImportColumnList)
+        JobExecution.P_ReadDataSource()
+        Assert.Equal("", JobExecution.P_TidyUpData(1))
+        Assert.Equal("True", ImportTable().Rows(0)("FreeSchoolMeal"))
+    End Sub
+
+    <Fact>
     Public Sub DoJobReportsAJobItCannotLoad()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
         Dim result = JobExecution.DoJob(1, NoServer, 1, False)
