@@ -68,6 +68,15 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub DeltaValuesCheckRefusesDataWithNoYears()
+        Dim m = GetType(ImportJob).Assembly.GetType("ValnoRa.JobExecution"), noRows As New DataTable
+        noRows.Columns.Add("AcademicYearID")
+        m.GetField("_importTable", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, noRows)
+        m.GetField("m_strDBConnectionString", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, NoServer)
+        Assert.Contains("does not match", JobExecution.P_CheckDeltaStudentValuesImportAcYrValidity(27))
+    End Sub
+
+    <Fact>
     Public Sub DoJobReportsAJobItCannotLoad()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
         Dim result = JobExecution.DoJob(1, NoServer, 1, False)
