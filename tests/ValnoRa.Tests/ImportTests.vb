@@ -77,6 +77,11 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub DecryptOfPlainTextThrows()
+        Assert.ThrowsAny(Of Exception)(Function() EncryptDecrypt.Decrypt("secret", "<passphrase>"))
+    End Sub
+
+    <Fact>
     Public Sub DoJobReportsAJobItCannotLoad()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
         Dim result = JobExecution.DoJob(1, NoServer, 1, False)
