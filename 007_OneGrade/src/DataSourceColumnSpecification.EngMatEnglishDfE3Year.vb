@@ -440,7 +440,7 @@ Partial Public Class DataSourceColumnSpecification
         columnsList(65).Add("True")
         columnsList(66).Add("DfE3Yr_BaselinePoints")
         columnsList(66).Add("20")
-        columnsList(66).Add("system.string")
+        columnsList(66).Add("system.decimal")
         columnsList(66).Add("DfE Baseline Points")
         columnsList(66).Add("True")
         columnsList(67).Add("DfE3Yr_HighestPoints")
