@@ -1,0 +1,58 @@
+Imports System.Data.SqlClient
+
+' The Import Data screen's checks of a read file run here without a database, on the screen as the program makes it
+' (en-GB, as the import screens need).
+Public Class ImportDataTests
+    Implements IDisposable
+    Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
+    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
+
+    Sub Dispose() Implements IDisposable.Dispose
+        If savedSettings IsNot Nothing Then
+            File.WriteAllBytes(XmlPath, savedSettings)
+        ElseIf File.Exists(XmlPath) Then
+            File.Delete(XmlPath)
+        End If
+    End Sub
+
+    Shared Sub OnImportScreen(act As Action(Of ImportData))
+        OneGradeTests.WriteSettings()
+        OneGradeTests.RunUi(Sub()
+                                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+                                Using f As New ImportData
+                                    act(f)
+                                End Using
+                            End Sub)
+    End Sub
+
+    Shared Function Run(f As ImportData, name As String, ParamArray args As Object()) As Object
+        Return GetType(ImportData).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(f, args)
+    End Function
+
+    Shared Function Table(columns As String(), ParamArray rows As String()()) As DataTable
+        Dim dt As New DataTable
+        For Each c In columns
+            dt.Columns.Add(c, GetType(String))
+        Next
+        For Each r In rows
+            dt.Rows.Add(r)
+        Next
+        Return dt
+    End Function
+
+    <Fact>
+    Sub DateWithLeadingSpaceAndTimePassesTheFieldCheckAndKeepsItsDay()
+        Dim spec As New List(Of List(Of String)) From {New List(Of String) From {"ID", "System.Int32", "10", "False"},
+                                                       New List(Of String) From {"DateAwarded", "System.DateTime", "20", "True"}}
+        Dim dt = Table({"ID", "DateAwarded"}, {"1", " 12/03/2020 00:00:00"})
+        Dim errors As DataTable = Nothing, kept As String = Nothing
+        OnImportScreen(Sub(f)
+                           errors = CType(Run(f, "IdentifyDataFieldErrors", dt, spec), DataTable)
+                           GetType(ImportData).GetField("mdt", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, dt)
+                           Run(f, "RemoveTimeFromDate", spec)
+                           kept = dt.Rows(0)(1).ToString()
+                       End Sub)
+        Assert.Equal(0, errors.Rows.Count)
+        Assert.Equal("12/03/2020", kept)
+    End Sub
+End Class
