@@ -55,4 +55,17 @@ Public Class ImportDataTests
         Assert.Equal(0, errors.Rows.Count)
         Assert.Equal("12/03/2020", kept)
     End Sub
+
+    ' Import 3 keeps, of the rows sharing year, student and aim, the one awarded last; dates as a file may write them.
+    <Fact>
+    Sub DeDuplicationKeepsTheLatestAwardWhateverTheDatePadding()
+        Dim mdt = Table({"ID", "AcademicYearID", "StudentRef", "LearningAimRef", "Grade", "Points", "DateAwarded"},
+                        {"1", "2020", "S1", "AIM1", "B", "", "1/9/2020"}, {"2", "2020", "S1", "aim1", "A", "", "2/9/2021"},
+                        {"3", "2020", "S2", "AIM1", "C", "", "1/9/2020"})
+        OnImportScreen(Sub(f)
+                           GetType(ImportData).GetField("mdt", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, mdt)
+                           f.DeDuplicateImportData(f.GetTableDuplicates(mdt, 3), 3)
+                       End Sub)
+        Assert.Equal({"2", "3"}, mdt.AsEnumerable().Select(Function(r) r(0).ToString()))
+    End Sub
 End Class
