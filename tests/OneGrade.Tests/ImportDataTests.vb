@@ -68,4 +68,19 @@ Public Class ImportDataTests
                        End Sub)
         Assert.Equal({"2", "3"}, mdt.AsEnumerable().Select(Function(r) r(0).ToString()))
     End Sub
+
+    ' An enrolment row without a teaching group is left out of the group check, which still reports a group under two courses.
+    <Fact>
+    Sub GroupCheckSkipsRowsWithoutAGroup()
+        Dim enrolments = Table({"AcademicYearID", "CourseCode", "TeachingGroupCode"},
+                               {"2020", "C1", "G1"}, {"2020", "C2", "G1"}, {"2020", "C3", Nothing})
+        Dim stopped As Boolean, text As String = Nothing
+        OnImportScreen(Sub(f)
+                           Run(f, "CheckTGDoesNotBelongtoMoreThanOneCourse", enrolments)
+                           stopped = CBool(GetType(ImportData).GetField("m_bln_CheckGroups_StopImport", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                           text = CStr(GetType(ImportData).GetField("m_str_CheckGroups_ReturnText", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                       End Sub)
+        Assert.True(stopped)
+        Assert.StartsWith("There was a problem with the data being imported.", text)
+    End Sub
 End Class
