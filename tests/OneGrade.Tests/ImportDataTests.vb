@@ -83,4 +83,20 @@ Public Class ImportDataTests
         Assert.True(stopped)
         Assert.StartsWith("There was a problem with the data being imported.", text)
     End Sub
+
+    ' The SQL Server source's settings reach the connection as entered, a password with ; = and " and a timeout of 12.5.
+    <Fact>
+    Sub SqlServerSourceSettingsReachTheConnectionAsEntered()
+        Dim conn As String = Nothing
+        OnImportScreen(Sub(f)
+                           For Each pair In {"txtServer=localhost", "txtDatabase=OneGrade", "txtUserName=importer", "txtPassword=p;w=1""x", "txttimeout=12.5"}
+                               f.Controls.Find(pair.Split("="c)(0), True)(0).Text = pair.Substring(pair.IndexOf("="c) + 1)
+                           Next
+                           CType(f.Controls.Find("chkWinAuth", True)(0), CheckBox).Checked = False
+                           conn = f.SQLConnString
+                       End Sub)
+        Dim b As New SqlConnectionStringBuilder(conn)
+        Assert.Equal({"localhost", "importer", "p;w=1""x"}, {b.DataSource, b.UserID, b.Password})
+        Assert.Equal(12, b.ConnectTimeout)
+    End Sub
 End Class
