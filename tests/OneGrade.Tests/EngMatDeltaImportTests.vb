@@ -1,0 +1,57 @@
+' The Eng/Mat and Delta import screens and the Markbook transfer, run as a user does with no database: CSV files
+' are read and checked here, and a step that needs SQL Server reaches it and reports its own failure.
+Public Class EngMatDeltaImportTests
+    Implements IDisposable
+    Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
+    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
+    ReadOnly csv As String = Path.GetTempFileName()
+
+    Sub Dispose() Implements IDisposable.Dispose
+        If savedSettings IsNot Nothing Then
+            File.WriteAllBytes(XmlPath, savedSettings)
+        ElseIf File.Exists(XmlPath) Then
+            File.Delete(XmlPath)
+        End If
+        File.Delete(csv)
+    End Sub
+
+    Shared Function Find(Of T As Control)(f As Form, name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    Shared Sub Click(b As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(b, {EventArgs.Empty})
+    End Sub
+
+    ' A CSV whose header has an unclosed quote: the column check reports it in the grid instead of failing the import.
+    ' The KS5 Pupil import of an empty file reports its missing columns the same way.
+    <Theory>
+    <InlineData(GetType(EngMatImportData), "rbStudent", """StudentRef,Surname" & vbCrLf & "A1,Smith" & vbCrLf)>
+    <InlineData(GetType(DeltaImportData), "rbEnrolmentInformation", """StudentRef,Value" & vbCrLf & "A1,1" & vbCrLf)>
+    <InlineData(GetType(EngMatImportData), "rbKS5Pup", "")>
+    Sub ImportOfABadCsvShowsItsColumnReport(screen As Type, import As String, content As String)
+        OneGradeTests.WriteSettings()
+        File.WriteAllText(csv, content)
+        Dim info As String = Nothing, gridRows As Integer = -1
+        Dim shown = OneGradeTests.RunUi(Sub()
+                                            Using f = CType(Activator.CreateInstance(screen), Form)
+                                                f.Show()
+                                                Dim years As New DataTable
+                                                years.Columns.Add("AcademicYearID")
+                                                years.Rows.Add("18/19")
+                                                Dim combo = Find(Of ComboBox)(f, "cboAcademicYearIDcsv")
+                                                combo.ValueMember = "AcademicYearID"
+                                                combo.DataSource = years
+                                                Find(Of RadioButton)(f, import).Checked = True
+                                                Find(Of RadioButton)(f, "rbCSV").Checked = True
+                                                Find(Of TextBox)(f, "txtFilePathplusFile").Text = csv
+                                                Click(Find(Of Button)(f, "btnImportData"))
+                                                info = Find(Of Label)(f, "lblImportInformation").Text
+                                                gridRows = Find(Of DataGridView)(f, "DataGridView1").Rows.Count
+                                            End Using
+                                        End Sub)
+        Assert.DoesNotContain(shown, Function(s) s IsNot Nothing AndAlso s.StartsWith("There was a problem"))
+        Assert.StartsWith("The number of Columns in the selected datasource is incorrect", info)
+        Assert.Equal(1, gridRows)
+    End Sub
+End Class
