@@ -54,4 +54,26 @@ Public Class EngMatDeltaImportTests
         Assert.StartsWith("The number of Columns in the selected datasource is incorrect", info)
         Assert.Equal(1, gridRows)
     End Sub
+
+    ' With no year chosen the transfer asks for one; with a year and no database, its first step shows its own error.
+    <Fact>
+    Sub MarkbookTransferAsksForAYearAndReportsAFailedConnection()
+        OneGradeTests.WriteSettings()
+        Dim shown = OneGradeTests.RunUi(Sub()
+                                            Using f As New MarkbookDataTransfer
+                                                f.Show()
+                                                Find(Of TextBox)(f, "txtServerDB").Text = "MKBK.Markbook"
+                                                Click(Find(Of Button)(f, "btnTransfer"))
+                                                Dim years As New DataTable
+                                                years.Columns.Add("AcademicYearID")
+                                                years.Rows.Add("18/19")
+                                                Dim combo = Find(Of ComboBox)(f, "cboAcademicYearID")
+                                                combo.ValueMember = "AcademicYearID"
+                                                combo.DataSource = years
+                                                Click(Find(Of Button)(f, "btnTransfer"))
+                                            End Using
+                                        End Sub)
+        Assert.Contains(shown, Function(s) s IsNot Nothing AndAlso s.StartsWith("Please select an AcademicYear"))
+        Assert.Contains(shown, Function(s) s IsNot Nothing AndAlso s.StartsWith("There was a problem executing sp_MarkbookDataTransfer_0"))
+    End Sub
 End Class
