@@ -1,0 +1,33 @@
+' Analysis and QOE points screens, opened with no database server (their lists then stay empty).
+Public Class AnalysisTests
+    Implements IDisposable
+    Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
+    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
+
+    Sub Dispose() Implements IDisposable.Dispose
+        If savedSettings IsNot Nothing Then
+            File.WriteAllBytes(XmlPath, savedSettings)
+        ElseIf File.Exists(XmlPath) Then
+            File.Delete(XmlPath)
+        End If
+    End Sub
+
+    ' Opening a grouping list that already has a choice, and closing it again, keeps that choice.
+    <Theory>
+    <InlineData(GetType(L3VAAnalysis))>
+    <InlineData(GetType(L3VAAnalysisCA))>
+    Sub ReopeningAGroupingListKeepsItsChoice(screen As Type)
+        OneGradeTests.WriteSettings()
+        Dim kept As Object = Nothing
+        OneGradeTests.RunUi(Sub()
+                                Using f = CType(Activator.CreateInstance(screen), Form)
+                                    f.Show()
+                                    Dim cbo = CType(f.Controls.Find("cboGrouping1", True)(0), ComboBox)
+                                    cbo.SelectedItem = "Gender"
+                                    GetType(ComboBox).GetMethod("OnDropDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(cbo, {EventArgs.Empty})
+                                    kept = cbo.SelectedItem
+                                End Using
+                            End Sub)
+        Assert.Equal("Gender", kept)
+    End Sub
+End Class
