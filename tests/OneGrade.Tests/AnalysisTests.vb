@@ -30,4 +30,17 @@ Public Class AnalysisTests
                             End Sub)
         Assert.Equal("Gender", kept)
     End Sub
+
+    ' With no year to generate for, the button asks for one instead of failing.
+    <Fact>
+    Sub GenerateAveragePointsWithNoYearAsksForOne()
+        OneGradeTests.WriteSettings()
+        Dim shown = OneGradeTests.RunUi(Sub()
+                                            Using f As New StudentQOEPoints
+                                                f.Show()
+                                                CType(f.Controls.Find("btnGenerateAvgPoints", True)(0), Button).PerformClick()
+                                            End Using
+                                        End Sub)
+        Assert.Contains("Please select an Academic Year from the list.", shown)
+    End Sub
 End Class
