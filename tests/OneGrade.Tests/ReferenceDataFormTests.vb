@@ -39,4 +39,25 @@ Public Class ReferenceDataFormTests
         Assert.Contains("Are you sure you wish to close?", shown)
         Assert.True(enabled)
     End Sub
+
+    ' With no database to write to, a changed record is not reported as saved and the form stays open.
+    <Theory>
+    <InlineData("AcademicYear", "chkVisible")>
+    <InlineData("CAQualTypeGrade", "txtAlternativeGrade2")>
+    <InlineData("EngMatInYear", "txtPoint1Grade")>
+    Sub SaveOfAChangeThatCannotBeWrittenKeepsTheFormOpen(screen As String, box As String)
+        OneGradeTests.WriteSettings()
+        Dim open As Boolean = False, saved As Boolean = True
+        OneGradeTests.RunUi(Sub()
+                                Dim f = OpenDetails(screen)
+                                Dim c = f(1).Controls.Find(box, True)(0)
+                                If TypeOf c Is CheckBox Then CType(c, CheckBox).Checked = Not CType(c, CheckBox).Checked Else c.Text = "B"
+                                CType(f(1).Controls.Find("btnSave", True)(0), Button).PerformClick()
+                                open = f(1).Visible
+                                saved = f(0).Controls.Find("lblSaveInfo", True)(0).Visible
+                                f(1).Dispose()
+                            End Sub)
+        Assert.True(open)
+        Assert.False(saved)
+    End Sub
 End Class
