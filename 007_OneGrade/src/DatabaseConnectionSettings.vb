@@ -212,10 +212,10 @@ Public Class DatabaseConnectionSettings
                             SQLConnectionString = "Data Source = " & strServerName &
                                     ";Network Library=DBMSSOCN" &
                                     ";Initial Catalog = " & strDatabaseName &
-                                    ";User ID=" & strSQLUserName & ";Password=" & strSQLPassword & ";Connect Timeout=" & strTimeout & ""
+                                    ";User ID=" & strSQLUserName & ";Password=""" & strSQLPassword.Replace("""", """""") & """;Connect Timeout=" & strTimeout & ""
                         Else
                             SQLConnectionString = "Server=" & strServerName & ";Database=" & strDatabaseName &
-                            ";User Id=" & strSQLUserName & ";Password=" & strSQLPassword & ";Connect Timeout=" & strTimeout & ""
+                            ";User Id=" & strSQLUserName & ";Password=""" & strSQLPassword.Replace("""", """""") & """;Connect Timeout=" & strTimeout & ""
                         End If
                 End Select
         End Select
