@@ -140,9 +140,7 @@ Partial Public Class CombinedImportData
                         Dim table As New DataTable()
                         table.Load(reader)
 
-                        ' Both combos bind the same DataTable on the same form, so they share one
-                        ' CurrencyManager and choosing a year in one also moves the other. The
-                        ' members are set before DataSource so the first bind already uses the
+                        ' The members are set before DataSource so the first bind already uses the
                         ' AcademicYearID column.
                         cboAcademicYearID.ValueMember = "AcademicYearID"
                         cboAcademicYearID.DisplayMember = "AcademicYearID"
@@ -150,7 +148,7 @@ Partial Public Class CombinedImportData
 
                         cboAcademicYearIDcsv.ValueMember = "AcademicYearID"
                         cboAcademicYearIDcsv.DisplayMember = "AcademicYearID"
-                        cboAcademicYearIDcsv.DataSource = table
+                        cboAcademicYearIDcsv.DataSource = table.Copy()
 
                     End Using
                 End Using
