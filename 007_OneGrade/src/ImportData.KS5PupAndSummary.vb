@@ -136,6 +136,10 @@ Partial Public Class ImportData
                 'This catches any problems with the length of the line being greater than a 2000 which errors the import bottoms out
             End Try
         End While
+        If ImportTable Is Nothing Then
+            MyReader.Dispose()
+            Return New DataTable("TextFileTable")
+        End If
 
         'Change the name of the column from 'Forvus index - Current' to 'Forvus index'
         Dim colcount As Integer = ImportTable.Columns.Count - 1
