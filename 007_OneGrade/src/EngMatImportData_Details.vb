@@ -100,8 +100,8 @@ Public Class EngMatImportData_Details
             Dim strConnectionString As String = ""
 
             strConnectionString = cDBcs.DatabaseConnectionString
-            ' If the connection check fails or the update throws, nothing is saved, yet the text
-            ' box is still set and the dialog closes.
+            ' If the connection check fails or the update throws, nothing is saved, the error is
+            ' shown and the dialog stays open.
             If cDBcs.ConnectionOK Then
 
                 Try
@@ -121,9 +121,12 @@ Public Class EngMatImportData_Details
 
                 Catch ex As Exception
                     ErrMsgbox.Show(ex.Message, ex.StackTrace)
-                    Exit Try
+                    Exit Sub
                 End Try
 
+            Else
+                MessageBox.Show("There was a problem connecting to the application database. The data source was not saved.")
+                Exit Sub
             End If
 
             EngMatImportData.txtDataSource.Text = cboDataSource.SelectedValue
