@@ -86,13 +86,15 @@ Public Class DeltaImportData_Details
                     End Using
                 Catch ex As Exception
                     ErrMsgbox.Show(ex.Message, ex.StackTrace)
+                    Exit Sub
                 End Try
 
+            Else
+                MessageBox.Show("There was a problem connecting to the application database. The data source was not saved.")
+                Exit Sub
             End If
 
-            ' The parent text box is set whether the update ran or not: it still runs when
-            ' ConnectionOK is false, and the inner Catch keeps a failed update from stopping the
-            ' close.
+            ' The parent text box is set only when the update ran.
             DeltaImportData.txtDataSource.Text = cboDataSource.SelectedValue
 
             DeltaImportData.Enabled = True
