@@ -99,4 +99,27 @@ Public Class ImportDataTests
         Assert.Equal({"localhost", "importer", "p;w=1""x"}, {b.DataSource, b.UserID, b.Password})
         Assert.Equal(12, b.ConnectTimeout)
     End Sub
+
+    ' The KS5 Pupil import of an empty CSV reports its missing columns in the grid instead of failing.
+    <Fact>
+    Sub EmptyKS5PupilCsvShowsItsColumnReport()
+        Dim csv = Path.GetTempFileName(), info As String = Nothing, gridRows As Integer = -1
+        OneGradeTests.WriteSettings()
+        Dim shown = OneGradeTests.RunUi(Sub()
+                                            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+                                            Using f As New ImportData
+                                                f.Show()
+                                                EngMatDeltaImportTests.Find(Of RadioButton)(f, "rbKS5Pup").Checked = True
+                                                EngMatDeltaImportTests.Find(Of RadioButton)(f, "rbCSV").Checked = True
+                                                EngMatDeltaImportTests.Find(Of TextBox)(f, "txtFilePathplusFile").Text = csv
+                                                EngMatDeltaImportTests.Click(EngMatDeltaImportTests.Find(Of Button)(f, "btnImportData"))
+                                                info = EngMatDeltaImportTests.Find(Of Label)(f, "lblImportInformation").Text
+                                                gridRows = EngMatDeltaImportTests.Find(Of DataGridView)(f, "DataGridView1").Rows.Count
+                                            End Using
+                                        End Sub)
+        File.Delete(csv)
+        Assert.DoesNotContain(shown, Function(s) s IsNot Nothing AndAlso s.StartsWith("There was a problem"))
+        Assert.StartsWith("The number of Columns in the selected datasource is incorrect", info)
+        Assert.Equal(1, gridRows)
+    End Sub
 End Class
