@@ -25,6 +25,7 @@ Public Class DeltaCategory_Details
     ''' </summary>
     Dim DataAction As Integer
     Private m_DataSaved As Boolean = False
+    Private m_UpdateFailed As Boolean = False
     ''' <summary>
     ''' TimerDisplay hides this form's save message, and MainFormTimerDisplay hides the one on the
     ''' DeltaCategory form.
@@ -325,10 +326,9 @@ Public Class DeltaCategory_Details
             ' refreshes the grid and the row may move.
             Dim intGridRowIndex As Integer = DeltaCategory.ExtendedDataGridView1.GetRowIndex(ID)
             Dim retval As Integer = DataAction_Update()
-            ' On 1 the selection is not moved. The steps after the If still run, reloading
-            ' whatever record the grid has selected.
+            ' On 1 nothing is moved or reloaded, so the edits stay on the form.
             If retval = 1 Then
-
+                Exit Sub
             ElseIf retval = 3 Then
                 TimerDisplay.Interval = 4000
                 lblSaveInfo.Text = "The record was saved successfully"
@@ -363,10 +363,9 @@ Public Class DeltaCategory_Details
         Try
             Dim intGridRowIndex As Integer = DeltaCategory.ExtendedDataGridView1.GetRowIndex(ID)
             Dim retval As Integer = DataAction_Update()
-            ' On 1 the selection is not moved. The steps after the If still run, reloading
-            ' whatever record the grid has selected.
+            ' On 1 nothing is moved or reloaded, so the edits stay on the form.
             If retval = 1 Then
-
+                Exit Sub
             ElseIf retval = 3 Then
                 TimerDisplay.Interval = 4000
                 lblSaveInfo.Text = "The record was saved successfully"
@@ -471,6 +470,7 @@ Public Class DeltaCategory_Details
     ''' The ID parameter shadows the form's ID field. Callers pass that field.
     ''' </summary>
     Private Sub UpdateData(ID As Integer)
+        m_UpdateFailed = False
         Dim objDatabaseConnectionString As New DBConnectionString
         Dim strConnectionString As String = objDatabaseConnectionString.DatabaseConnectionString
         If objDatabaseConnectionString.ConnectionOK Then
@@ -520,6 +520,8 @@ Public Class DeltaCategory_Details
                 ErrMsgbox.Show("There was a problem saving the data to the database." & Chr(13) & Chr(10) & ex.Message, ex.StackTrace)
             Finally
             End Try
+        Else
+            m_UpdateFailed = True
         End If
     End Sub
 
@@ -677,6 +679,7 @@ Public Class DeltaCategory_Details
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 UpdateData(ID)
+                If m_UpdateFailed Then Return 1
                 DeltaCategory.ExtendedDataGridView1.RefreshGrid()
                 DeltaCategory.ExtendedDataGridView1.SelectRecord(ID)
                 retval = -1
