@@ -229,9 +229,9 @@ Public Class StaffAccount_Details
             ' after RefreshRow. A save can change the sort key and move the row.
             Dim CurrentPosition As Integer = StaffAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim DataAction_Update_Result As Integer = DataAction_Update()
-            ' Only a validation failure (1) keeps the form on the current record. Every other
-            ' result reaches the reload below. For 2 the grid is not moved first.
-            If DataAction_Update_Result <> 1 Then
+            ' A validation failure (1) or a failed update (2) keeps the form on the current record
+            ' with its edits. Every other result reaches the reload below.
+            If DataAction_Update_Result <> 1 And DataAction_Update_Result <> 2 Then
                 If DataAction_Update_Result = 3 Then
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -278,7 +278,7 @@ Public Class StaffAccount_Details
             ' after RefreshRow.
             Dim CurrentPosition As Integer = StaffAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim DataAction_Update_Result As Integer = DataAction_Update()
-            If DataAction_Update_Result <> 1 Then
+            If DataAction_Update_Result <> 1 And DataAction_Update_Result <> 2 Then
                 If DataAction_Update_Result = 3 Then
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -360,6 +360,8 @@ Public Class StaffAccount_Details
             Finally
 
             End Try
+        Else
+            ID = 0
         End If
 
         Return ID
@@ -408,6 +410,8 @@ Public Class StaffAccount_Details
             Finally
 
             End Try
+        Else
+            blnResult = False
         End If
 
         Return blnResult
