@@ -346,6 +346,8 @@ Public Class SystemSettingValue_Details
                 blnUpdateOK = False
             Finally
             End Try
+        Else
+            blnUpdateOK = False
         End If
 
         blnUpdateOK = blnUpdateOK
@@ -453,14 +455,14 @@ Public Class SystemSettingValue_Details
     ''' success.
     ''' </summary>
     Private Function DataAction_Update() As Integer
-        ' Returns: 1 if there was a validation problem and did not save data.
+        ' Returns: 1 if there was a validation problem or the update failed, and did not save data.
         ' Returns: 3 if data saved ok.
         ' Returns: 4 if no changes thus no save required.
 
         Dim intReturnCode As Integer = 4
         If ValidateData() = "" Then
             If HasDataChanged() Then
-                UpdateData(ID)
+                If Not UpdateData(ID) Then Return 1
 
                 SystemSettingValue.ExtendedDataGridView1.RefreshGrid()   ' Mustn't put this code in UpdateData() function
                 ' The record is reselected by ID after the refresh, so SelectedRecordID still
