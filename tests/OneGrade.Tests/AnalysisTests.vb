@@ -1,16 +1,6 @@
 ' Analysis and QOE points screens, opened with no database server (their lists then stay empty).
 Public Class AnalysisTests
-    Implements IDisposable
-    Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
-    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
-
-    Sub Dispose() Implements IDisposable.Dispose
-        If savedSettings IsNot Nothing Then
-            File.WriteAllBytes(XmlPath, savedSettings)
-        ElseIf File.Exists(XmlPath) Then
-            File.Delete(XmlPath)
-        End If
-    End Sub
+    Inherits SettingsFileKept
 
     ' Opening a grouping list that already has a choice, and closing it again, keeps that choice.
     <Theory>

@@ -1,17 +1,11 @@
 ' The Eng/Mat and Delta import screens and the Markbook transfer, run as a user does with no database: CSV files
 ' are read and checked here, and a step that needs SQL Server reaches it and reports its own failure.
 Public Class EngMatDeltaImportTests
-    Implements IDisposable
-    Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
-    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
+    Inherits SettingsFileKept
     ReadOnly csv As String = Path.GetTempFileName()
 
-    Sub Dispose() Implements IDisposable.Dispose
-        If savedSettings IsNot Nothing Then
-            File.WriteAllBytes(XmlPath, savedSettings)
-        ElseIf File.Exists(XmlPath) Then
-            File.Delete(XmlPath)
-        End If
+    Overrides Sub Dispose()
+        MyBase.Dispose()
         File.Delete(csv)
     End Sub
 

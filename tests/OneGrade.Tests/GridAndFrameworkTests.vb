@@ -3,17 +3,7 @@ Imports System.Data
 ' The grid's typed filters, its target-grade export, the CSV tidier and the connection settings, run without a
 ' database: the grid gets its rows as BindGrid would leave them (dt_mem), then goes the way a user's entry does.
 Public Class GridAndFrameworkTests
-    Implements IDisposable
-    Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
-    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
-
-    Sub Dispose() Implements IDisposable.Dispose
-        If savedSettings IsNot Nothing Then
-            File.WriteAllBytes(XmlPath, savedSettings)
-        ElseIf File.Exists(XmlPath) Then
-            File.Delete(XmlPath)
-        End If
-    End Sub
+    Inherits SettingsFileKept
 
     Shared Function Member(name As String) As FieldInfo
         Return GetType(ExtendedDataGridView).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)

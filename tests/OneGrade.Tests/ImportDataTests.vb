@@ -3,17 +3,7 @@ Imports System.Data.SqlClient
 ' The Import Data screen's checks of a read file run here without a database, on the screen as the program makes it
 ' (en-GB, as the import screens need).
 Public Class ImportDataTests
-    Implements IDisposable
-    Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
-    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
-
-    Sub Dispose() Implements IDisposable.Dispose
-        If savedSettings IsNot Nothing Then
-            File.WriteAllBytes(XmlPath, savedSettings)
-        ElseIf File.Exists(XmlPath) Then
-            File.Delete(XmlPath)
-        End If
-    End Sub
+    Inherits SettingsFileKept
 
     Shared Sub OnImportScreen(act As Action(Of ImportData))
         OneGradeTests.WriteSettings()

@@ -1,20 +1,24 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' OneGrade's screens run here as the program joins them, on an STA thread of their own; the message boxes and
-' error dialogs they show (Mono's MessageBoxForm, ErrMessagebox) are closed as they open and their texts kept.
-Public Class OneGradeTests
+' The machine's own connection file, as it was before each test; put back (or removed) after it.
+Public MustInherit Class SettingsFileKept
     Implements IDisposable
-    Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
-    ' The machine's own connection file, as it was before each test; put back (or removed) after it.
+    Protected Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
     ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
 
-    Sub Dispose() Implements IDisposable.Dispose
+    Overridable Sub Dispose() Implements IDisposable.Dispose
         If savedSettings IsNot Nothing Then
             File.WriteAllBytes(XmlPath, savedSettings)
         ElseIf File.Exists(XmlPath) Then
             File.Delete(XmlPath)
         End If
     End Sub
+End Class
+
+' OneGrade's screens run here as the program joins them, on an STA thread of their own; the message boxes and
+' error dialogs they show (Mono's MessageBoxForm, ErrMessagebox) are closed as they open and their texts kept.
+Public Class OneGradeTests
+    Inherits SettingsFileKept
 
     ''' <summary>Runs act on a new STA thread, closing each dialog it shows; returns the dialogs' texts.</summary>
     Shared Function RunUi(act As Action) As List(Of String)

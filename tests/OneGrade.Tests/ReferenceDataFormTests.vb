@@ -1,17 +1,7 @@
 ' Details forms of the reference-data screens, opened as the program opens them (FormHandler.OpenForm on the
 ' screen's default instance), with the settings file pointed at this machine, which has no SQL Server.
 Public Class ReferenceDataFormTests
-    Implements IDisposable
-    Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
-    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
-
-    Sub Dispose() Implements IDisposable.Dispose
-        If savedSettings IsNot Nothing Then
-            File.WriteAllBytes(XmlPath, savedSettings)
-        ElseIf File.Exists(XmlPath) Then
-            File.Delete(XmlPath)
-        End If
-    End Sub
+    Inherits SettingsFileKept
 
     ''' <summary>Opens the details form over its screen (both default instances of this thread); returns both.</summary>
     Shared Function OpenDetails(screen As String) As Form()

@@ -2,17 +2,7 @@ Imports System.Globalization
 
 ' Settings and account detail forms, run as the program opens them; with no SQL Server here their connection check fails.
 Public Class SettingsAndAccountFormTests
-    Implements IDisposable
-    Shared ReadOnly XmlPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ZalreRex", "OneGrade", "DataBaseConnection.xml")
-    ReadOnly savedSettings As Byte() = If(File.Exists(XmlPath), File.ReadAllBytes(XmlPath), Nothing)
-
-    Sub Dispose() Implements IDisposable.Dispose
-        If savedSettings IsNot Nothing Then
-            File.WriteAllBytes(XmlPath, savedSettings)
-        ElseIf File.Exists(XmlPath) Then
-            File.Delete(XmlPath)
-        End If
-    End Sub
+    Inherits SettingsFileKept
 
     ''' <summary>The program's own instance of a form, as its code names it (My.Forms), on the calling thread.</summary>
     Shared Function DefaultForm(name As String) As Form
