@@ -13,6 +13,16 @@ Public Class EngMatDeltaImportTests
         Return CType(f.Controls.Find(name, True)(0), T)
     End Function
 
+    ''' <summary>Gives the named year combo one academic year, as the screen's own load would from the database.</summary>
+    Shared Sub OfferOneYear(f As Form, comboName As String)
+        Dim years As New DataTable
+        years.Columns.Add("AcademicYearID")
+        years.Rows.Add("18/19")
+        Dim combo = Find(Of ComboBox)(f, comboName)
+        combo.ValueMember = "AcademicYearID"
+        combo.DataSource = years
+    End Sub
+
     Shared Sub Click(b As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(b, {EventArgs.Empty})
     End Sub
@@ -30,12 +40,7 @@ Public Class EngMatDeltaImportTests
         Dim shown = OneGradeTests.RunUi(Sub()
                                             Using f = CType(Activator.CreateInstance(screen), Form)
                                                 f.Show()
-                                                Dim years As New DataTable
-                                                years.Columns.Add("AcademicYearID")
-                                                years.Rows.Add("18/19")
-                                                Dim combo = Find(Of ComboBox)(f, "cboAcademicYearIDcsv")
-                                                combo.ValueMember = "AcademicYearID"
-                                                combo.DataSource = years
+                                                OfferOneYear(f, "cboAcademicYearIDcsv")
                                                 Find(Of RadioButton)(f, import).Checked = True
                                                 Find(Of RadioButton)(f, "rbCSV").Checked = True
                                                 Find(Of TextBox)(f, "txtFilePathplusFile").Text = csv
@@ -58,12 +63,7 @@ Public Class EngMatDeltaImportTests
                                                 f.Show()
                                                 Find(Of TextBox)(f, "txtServerDB").Text = "MKBK.Markbook"
                                                 Click(Find(Of Button)(f, "btnTransfer"))
-                                                Dim years As New DataTable
-                                                years.Columns.Add("AcademicYearID")
-                                                years.Rows.Add("18/19")
-                                                Dim combo = Find(Of ComboBox)(f, "cboAcademicYearID")
-                                                combo.ValueMember = "AcademicYearID"
-                                                combo.DataSource = years
+                                                OfferOneYear(f, "cboAcademicYearID")
                                                 Click(Find(Of Button)(f, "btnTransfer"))
                                             End Using
                                         End Sub)
