@@ -82,7 +82,8 @@ Partial Public Module JobExecution
                         res_ROW(2) = i(3).ToString
                         res_ROW(3) = i(4).ToString
                         res_ROW(4) = i(5).ToString
-                        res_ROW(5) = i(6).ToString
+                        Dim dateAwarded As DateTime
+                        res_ROW(5) = If(TypeOf i(6) Is DateTime, i(6), If(DateTime.TryParse(i(6).ToString, dateAwarded), CObj(dateAwarded), DBNull.Value))
                         res.Rows.Add(res_ROW)
                     Next
                 Next
