@@ -197,13 +197,13 @@ Partial Public Module JobExecution
                                         ' date are all left for the tie pass.
                                         For j = 0 To dtcount - 1
                                             If _importTable.Rows(j).Item(1).ToString() = derquincode And _importTable.Rows(j).Item(2).ToString() = derstudentincode And _importTable.Rows(j).Item(3).ToString().ToUpper() = derlearnrefcode Then
-                                                ' The match is on text. Column 6 must be written
-                                                ' exactly as earliestdt.ToString() renders it under
-                                                ' the current culture, with a midnight time removed.
-                                                ' Any other spelling counts as a different date and
-                                                ' the row is removed. With 15/07/2021 chosen, rows
+                                                ' The match is on the date value, read from column 6
+                                                ' under the current culture, so any spelling of the
+                                                ' chosen date is kept. A blank date counts as a
+                                                ' different date and the row is removed. With
+                                                ' 15/07/2021 chosen, rows
                                                 ' dated blank or 01/09/2020 are removed.
-                                                If _importTable.Rows(j).Item(6).ToString() <> Replace(earliestdt.ToString(), " 00:00:00", "").ToString() Then
+                                                If Len(LTrim(_importTable.Rows(j).Item(6).ToString())) = 0 OrElse CDate(_importTable.Rows(j).Item(6).ToString()) <> earliestdt Then
                                                     _importTable.Rows.RemoveAt(j)
                                                     j = j - 1
                                                 End If
