@@ -459,7 +459,8 @@ Partial Public Module JobExecution
 
     ''' <summary>
     ''' SelectStr is executed as given, so it must be built only from fixed text. Errors are
-    ''' swallowed and an empty table comes back, which the callers above turn into 0 or "".
+    ''' passed to the caller. A query with no rows gives an empty table, which the callers above
+    ''' turn into 0 or "".
     ''' </summary>
     Private Function FillDatatable(ByVal SelectStr As String) As DataTable
         Dim dt As New DataTable
@@ -479,7 +480,7 @@ Partial Public Module JobExecution
             End Using
 
         Catch ex As Exception
-
+            Throw
         End Try
 
         Return dt
