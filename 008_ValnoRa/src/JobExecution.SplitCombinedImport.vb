@@ -7,8 +7,8 @@ Partial Public Module JobExecution
     ''' Splits _importTable by ImportID into _emImportData, the English and maths rows found in
     ''' existing EngMat records, and the VA rows left in _importTable. It then clears either side
     ''' whose product has no licence key. An ImportID outside 21 to 26 runs only the licence checks.
-    ''' Every exception is caught at the end and not reported, so a failure leaves both tables as
-    ''' far as the steps got.
+    ''' Every exception is caught at the end and passed on to the caller, so a failure leaves both
+    ''' tables as far as the steps got.
     ''' </summary>
     Private Sub Split_Combined_Import_into_VA_EM(ByVal ImportID As Integer)
         Try
@@ -629,7 +629,7 @@ Partial Public Module JobExecution
             End If
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
