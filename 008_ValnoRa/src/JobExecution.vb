@@ -242,8 +242,11 @@ Partial Public Module JobExecution
             Dim JobTimeout As Integer = 30
             LoadConnectionSourceDetails("ALLVARIABLES", JobTimeout)
 
-            ' An ImportID not listed leaves the spec fields as they were. If they were never set,
+            ' The spec fields are cleared first. An ImportID not listed leaves them Nothing, so
             ' Count below throws and the function returns False.
+            m_ImportLib_ImportSpec = Nothing
+            m_ImportLib_ImportSpecVA = Nothing
+            m_ImportLib_ImportSpecEM = Nothing
             Select Case ImportID
                 Case 21 ' Combined Student Import
                     m_ImportLib_ImportSpec = ImpSpecClass.StudentCombinedImportColumnList
@@ -693,9 +696,9 @@ Partial Public Module JobExecution
                                 intErrorCount += 1
 
                                 ' The count is raised after each row is appended, so listing stops
-                                ' after the 21st row.
-                                If intErrorCount > 20 Then
-                                    strMulipleCourseGroupMessge += "(Only showing the first 20 - " + intErrorCount.ToString + " in total.)" + vbNewLine
+                                ' after the 20th row.
+                                If intErrorCount >= 20 And dtMulipleCourseGroupErrors.Rows.Count > 20 Then
+                                    strMulipleCourseGroupMessge += "(Only showing the first 20 - " + dtMulipleCourseGroupErrors.Rows.Count.ToString + " in total.)" + vbNewLine
                                     Exit For
                                 End If
                             Next
@@ -758,14 +761,23 @@ Partial Public Module JobExecution
 
                             ' On this path strResult already begins with "Import Source Column
                             ' Count Correct.". Error text returned by
-                            ' CopyVerifiedImportDatatoTempTable and the calls after it therefore
-                            ' lands inside the message, not at its start, so a
-                            ' StartsWith("ERROR:") check on the result will not see it.
-                            strResult = strResult + CopyVerifiedImportDatatoTempTable(m_strImportSource, m_strImportDetails, "administrator", intImportID_VA)
+                            ' CopyVerifiedImportDatatoTempTable is therefore put first and the
+                            ' remaining steps are skipped.
+                            Dim strCopyResult As String = CopyVerifiedImportDatatoTempTable(m_strImportSource, m_strImportDetails, "administrator", intImportID_VA)
+                            If strCopyResult.StartsWith("ERROR", StringComparison.OrdinalIgnoreCase) Then
+                                strResult = strCopyResult + vbNewLine + strResult
+                                Exit Try
+                            End If
+                            strResult = strResult + strCopyResult
                             strResult = strResult + "(VA) Data transferred into SQL table(s)." + vbNewLine
 
                             If Not intImportID_EM = intImportID_VA Then
-                                strResult = strResult + CopyVerifiedImportDatatoTempTable(m_strImportSource, m_strImportDetails, "administrator", intImportID_EM)
+                                strCopyResult = CopyVerifiedImportDatatoTempTable(m_strImportSource, m_strImportDetails, "administrator", intImportID_EM)
+                                If strCopyResult.StartsWith("ERROR", StringComparison.OrdinalIgnoreCase) Then
+                                    strResult = strCopyResult + vbNewLine + strResult
+                                    Exit Try
+                                End If
+                                strResult = strResult + strCopyResult
                                 strResult = strResult + "EM Data transferred into SQL table(s)." + vbNewLine
                             End If
 
@@ -798,7 +810,7 @@ Partial Public Module JobExecution
                             End If
 
                         Else
-                            strResult = strResult + "ERROR: Data could not be de-duplicated."
+                            strResult = "ERROR: Data could not be de-duplicated." + vbNewLine + strResult
                         End If
                         ' Connection Prog ID: 509978 - End of Inserted Revision
                     End If
@@ -924,8 +936,11 @@ Partial Public Module JobExecution
                     ' Otherwise record the error in the returned table
                     Dim dRow_Error As DataRow
                     ' dtReturnTable is only created inside the Try, after the query. An exception
-                    ' thrown before that point leaves it Nothing, so NewRow throws here, and that
-                    ' new exception is rethrown by the inner Catch.
+                    ' thrown before that point leaves it Nothing, so that exception is rethrown
+                    ' to the caller.
+                    If dtReturnTable Is Nothing Then
+                        Throw ex
+                    End If
                     dRow_Error = dtReturnTable.NewRow()
                     dRow_Error("RowNumber") = "1"
                     dRow_Error("ExpectedColumns") = "Malformed Row"
