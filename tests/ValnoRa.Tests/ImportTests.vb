@@ -76,6 +76,49 @@ Public Class ImportTests
         Assert.Contains("does not match", JobExecution.P_CheckDeltaStudentValuesImportAcYrValidity(27))
     End Sub
 
+    Private Shared Sub SetModuleField(name As String, value As Object)
+        GetType(ImportJob).Assembly.GetType("ValnoRa.JobExecution").GetField(name, BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, value)
+    End Sub
+
+    Private Shared Function ResultsTable(ParamArray awarded As Object()) As DataTable
+        Dim t As New DataTable
+        For Each name In {"ID", "AcademicYearID", "StudentRef", "LearningAimRef", "Description", "Grade", "DateAwarded"}
+            t.Columns.Add(name)
+        Next
+        For i = 0 To awarded.Length - 1
+            t.Rows.Add(CStr(i + 1), "2021", "S1", "A1", "Maths", "B", awarded(i))
+        Next
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub ResultsDeDuplicationKeepsTheLatestAwardHoweverItsDateIsWritten()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("en-GB")
+        SetModuleField("_importTable", ResultsTable("1/9/2020", "15/7/2021"))
+        SetModuleField("m_ImportLib_VAImportID", 3)
+        Assert.Equal("2", JobExecution.P_VA_DeDuplicate(JobExecution.P_GetVADuplicates()).Rows.Cast(Of DataRow).Single()("ID"))
+
+        SetModuleField("_emImportData", ResultsTable(DBNull.Value, DBNull.Value))
+        SetModuleField("m_ImportLib_EMImportID", 11)
+        Assert.Equal(1, JobExecution.P_GetEMDuplicates().Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CombinedImportStepsReportAQueryThatFails()
+        Dim years As New DataTable
+        years.Columns.Add("AcademicYearID")
+        SetModuleField("_importTable", years)
+        SetModuleField("m_strDBConnectionString", NoServer)
+        SetModuleField("m_ImportLib_VAImportID", 6)
+        SetModuleField("m_ImportLib_EMImportID", 6)
+        SetModuleField("m_ImportLib_ImportSpecVA", New ImportSpecification().InYearGradeImportColumnList)
+        Assert.NotEqual("", JobExecution.P_TransfertoStronglyTypedTable())
+
+        SetModuleField("m_ImportLib_VAImportID", 1)
+        SetModuleField("m_ImportLib_EMImportID", 9)
+        Assert.NotEqual("", JobExecution.P_SplitCombinedImportsintoEM_VA(21))
+    End Sub
+
     <Fact>
     Public Sub DecryptOfPlainTextThrows()
         Assert.ThrowsAny(Of Exception)(Function() EncryptDecrypt.Decrypt("secret", "<passphrase>"))
