@@ -12,11 +12,9 @@ Public Class ImportTests
     ' The import source is normally loaded from the Import row; without a database the test sets
     ' the same module fields that LoadConnectionSourceDetails fills, then runs the public steps.
     Private Shared Sub SetCsvSource(path As String, spec As List(Of List(Of String)))
-        Dim m = GetType(ImportJob).Assembly.GetType("ValnoRa.JobExecution")
-        Dim flags = BindingFlags.NonPublic Or BindingFlags.Static
-        m.GetField("m_strImportSource", flags).SetValue(Nothing, "CSV")
-        m.GetField("m_strCSVFilePathandName", flags).SetValue(Nothing, path)
-        m.GetField("m_ImportLib_ImportSpec", flags).SetValue(Nothing, spec)
+        SetModuleField("m_strImportSource", "CSV")
+        SetModuleField("m_strCSVFilePathandName", path)
+        SetModuleField("m_ImportLib_ImportSpec", spec)
     End Sub
 
     Private Shared Function ImportTable() As DataTable
@@ -69,10 +67,10 @@ Public Class ImportTests
 
     <Fact>
     Public Sub DeltaValuesCheckRefusesDataWithNoYears()
-        Dim m = GetType(ImportJob).Assembly.GetType("ValnoRa.JobExecution"), noRows As New DataTable
+        Dim noRows As New DataTable
         noRows.Columns.Add("AcademicYearID")
-        m.GetField("_importTable", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, noRows)
-        m.GetField("m_strDBConnectionString", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, NoServer)
+        SetModuleField("_importTable", noRows)
+        SetModuleField("m_strDBConnectionString", NoServer)
         Assert.Contains("does not match", JobExecution.P_CheckDeltaStudentValuesImportAcYrValidity(27))
     End Sub
 
