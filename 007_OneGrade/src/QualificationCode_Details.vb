@@ -370,12 +370,11 @@ Public Class QualificationCode_Details
         ' This both validates and writes, so SaveData must not call UpdateData again.
         Dim intActionType As Integer = DataAction_Update()
 
-        ' 3 is DataChangedRecordSaved_Exited and 4 is DataNotChangedNoRecordSaved. Both let Save &
-        ' Close proceed.
-        If intActionType = 3 Or intActionType = 4 Then
+        ' Both let Save & Close proceed.
+        If intActionType = UpdateReturnCode.DataChangedRecordSaved_Exited Or intActionType = UpdateReturnCode.DataNotChangedNoRecordSaved Then
             result = True
 
-            If intActionType = 3 Then
+            If intActionType = UpdateReturnCode.DataChangedRecordSaved_Exited Then
                 'Display information message indicating the record was saved successfully.
                 MainFormTimerDisplay.Interval = 4000
                 QualificationCode.lblSaveInfo.Text = "The record was saved successfully"
@@ -396,10 +395,6 @@ Public Class QualificationCode_Details
 
         SaveData = result
     End Function
-    ''' <summary>
-    ''' SaveData tests the literals 3 and 4 rather than these names, so changing these values breaks
-    ''' SaveData.
-    ''' </summary>
     Private Enum UpdateReturnCode
         OnEntryError = -1
         SaveError = 1

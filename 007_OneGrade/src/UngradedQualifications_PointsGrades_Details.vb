@@ -448,10 +448,9 @@ Public Class UngradedQualifications_PointsGrades_Details
 
     Private Function SaveData() As Boolean
         SaveData = False
-        ' These literals must equal the FormMode.AddNew and FormMode.Edit values that Load stores
-        ' in DataAction. Any other value saves nothing and returns False.
+        ' Any other value saves nothing and returns False.
         Select Case DataAction
-            Case 1
+            Case FormMode.AddNew
                 If ValidateData() = "" Then
                     ID = InsertData()
                     If ID > 0 Then
@@ -468,13 +467,13 @@ Public Class UngradedQualifications_PointsGrades_Details
                 Else
                     MsgBox(ValidateData())
                 End If
-            Case 2
+            Case FormMode.Edit
                 Dim returnValue As Integer = DataAction_Update
-                ' The DataSaveStatus result is compared as raw numbers. 3 and 4 both count as
-                ' success, and only 3 puts the saved message on the list.
-                If returnValue = 3 Or returnValue = 4 Then
+                ' UserNotifiedOfDataHasBeenSaved and NoChangeNotMoved both count as success, and
+                ' only UserNotifiedOfDataHasBeenSaved puts the saved message on the list.
+                If returnValue = DataSaveStatus.UserNotifiedOfDataHasBeenSaved Or returnValue = DataSaveStatus.NoChangeNotMoved Then
                     SaveData = True
-                    If returnValue = 3 Then
+                    If returnValue = DataSaveStatus.UserNotifiedOfDataHasBeenSaved Then
                         MainFormTimerDisplay.Interval = 4000
                         UngradedQualifications_PointsGrades.lblSaveInfo.Text = "The record was saved successfully"
                         UngradedQualifications_PointsGrades.lblSaveInfo.Visible = True
