@@ -37,7 +37,7 @@ Public Class PermissionGroup
     Private Sub btnNew_Click(sender As Object, e As EventArgs) Handles btnNew.Click
         Try
             ' The mode is set before the details form opens.
-            mFormMode = 1
+            mFormMode = Enums.FormMode.NewForm
             FormHandler.OpenForm(Me, "PermissionGroup_Details")
 
         Catch ex As Exception

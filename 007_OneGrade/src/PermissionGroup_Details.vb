@@ -25,8 +25,8 @@ Public Class PermissionGroup_Details
             cboPermissionGroupType.enabled = True
             chkIsActive.Enabled = True
 
-            If PermissionGroup.FormMode = 1 Then 'Insert
-                DataAction = 1
+            If PermissionGroup.FormMode = Enums.FormMode.NewForm Then 'Insert
+                DataAction = Enums.DataAction.INSERT
                 btnBack.Visible = False
                 btnNext.Visible = False
                 chkIsActive.Checked = True
@@ -35,7 +35,7 @@ Public Class PermissionGroup_Details
                 txtPermissionGroupName.Focus()
                 Loadcbo()
             Else 'Update
-                DataAction = 2
+                DataAction = Enums.DataAction.UPDATE
                 btnAddAnother.Visible = False
 
                 SelectedRowIndex = PermissionGroup.ExtendedDataGridView1.SelectedRowIndex
@@ -165,19 +165,19 @@ Public Class PermissionGroup_Details
                         PermissionGroup.Enabled = True
                         ' Every path that lets the form close re-enables the parent and puts it
                         ' back in mode 2. Only answering No keeps this form open.
-                        PermissionGroup.FormMode = 2
+                        PermissionGroup.FormMode = Enums.FormMode.EditForm
                     Else 'Don't continue to close this form
                         e.Cancel = True
                     End If
                 Else
                     'Enable all fields in main form
                     PermissionGroup.Enabled = True
-                    PermissionGroup.FormMode = 2
+                    PermissionGroup.FormMode = Enums.FormMode.EditForm
                 End If
             Else
                 'Enable all fields in main form
                 PermissionGroup.Enabled = True
-                PermissionGroup.FormMode = 2
+                PermissionGroup.FormMode = Enums.FormMode.EditForm
             End If
 
         Catch ex As Exception
@@ -454,9 +454,9 @@ Public Class PermissionGroup_Details
             If SaveData() Then
                 'Enable all fields in main form
                 PermissionGroup.Enabled = True
-                PermissionGroup.FormMode = 2
+                PermissionGroup.FormMode = Enums.FormMode.EditForm
                 'Clear Fields if the form is in Add Mode 
-                If DataAction = 1 Then
+                If DataAction = Enums.DataAction.INSERT Then
                     ' The insert fields are reset before closing, so the Closing check finds
                     ' nothing new.
                     txtPermissionGroupName.Text = ""
@@ -513,7 +513,7 @@ Public Class PermissionGroup_Details
     Private Function SaveData() As Boolean
         Dim blnSaveOK As Boolean = False
         Select Case DataAction
-            Case 1 'Insert
+            Case Enums.DataAction.INSERT 'Insert
                 If ValidateData() = "" Then
                     'Save the record
                     PermissionGroupID = InsertData()
@@ -534,7 +534,7 @@ Public Class PermissionGroup_Details
                 Else
                     MsgBox(ValidateData())
                 End If
-            Case 2 'Update
+            Case Enums.DataAction.UPDATE 'Update
                 'Update record
                 Dim intsave As Integer
                 intsave = DataAction_Update()

@@ -35,14 +35,14 @@ Public Class StaffAccount_Details
 
             ' FormMode 1 is insert mode. Back and Next are hidden because there is no current
             ' record to move from.
-            If StaffAccount.FormMode = 1 Then
-                DataAction = 1 'Insert
+            If StaffAccount.FormMode = Enums.FormMode.NewForm Then
+                DataAction = Enums.DataAction.INSERT 'Insert
                 btnBack.Visible = False
                 btnNext.Visible = False
                 txtStaffCode.Focus()
 
             Else
-                DataAction = 2 'Update
+                DataAction = Enums.DataAction.UPDATE 'Update
                 btnAddAnother.Visible = False
                 SelectedRowIndex = StaffAccount.ExtendedDataGridView1.SelectedRowIndex
                 ID = StaffAccount.ExtendedDataGridView1.SelectedRecordID
@@ -186,17 +186,17 @@ Public Class StaffAccount_Details
                 If HasDataChanged() Then
                     If MsgBox("Are you sure you wish to close?", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         StaffAccount.Enabled = True
-                        StaffAccount.FormMode = 2
+                        StaffAccount.FormMode = Enums.FormMode.EditForm
                     Else
                         e.Cancel = True
                     End If
                 Else
                     StaffAccount.Enabled = True
-                    StaffAccount.FormMode = 2
+                    StaffAccount.FormMode = Enums.FormMode.EditForm
                 End If
             Else
                 StaffAccount.Enabled = True
-                StaffAccount.FormMode = 2
+                StaffAccount.FormMode = Enums.FormMode.EditForm
             End If
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
@@ -471,11 +471,11 @@ Public Class StaffAccount_Details
         Try
             If SaveData() Then
                 StaffAccount.Enabled = True
-                StaffAccount.FormMode = 2
+                StaffAccount.FormMode = Enums.FormMode.EditForm
 
                 ' In insert mode the fields are cleared before closing. m_DataSaved is set before
                 ' Close so the Closing handler does not prompt.
-                If DataAction = 1 Then
+                If DataAction = Enums.DataAction.INSERT Then
                     'Clear the Form ready for more data, when inserting.
                     txtStaffCode.Text = ""
                     txtSurname.Text = ""
@@ -533,7 +533,7 @@ Public Class StaffAccount_Details
         Dim blnSuccess As Boolean = False
 
         Select Case DataAction
-            Case 1
+            Case Enums.DataAction.INSERT
                 If ValidateData() = "" Then
                     ID = InsertData()
                     If ID > 0 Then
@@ -551,7 +551,7 @@ Public Class StaffAccount_Details
                 Else
                     MsgBox(ValidateData())
                 End If
-            Case 2
+            Case Enums.DataAction.UPDATE
                 Dim DataAction_Update_Result As Integer = DataAction_Update()
                 ' An unchanged record (4) counts as success but shows no message.
                 If DataAction_Update_Result = 3 Or DataAction_Update_Result = 4 Then

@@ -23,7 +23,7 @@ Public Class StudentAccount_Details
         Try
 
             Show()
-            DataAction = 2
+            DataAction = Enums.DataAction.UPDATE
             ' SelectedRowIndex is the grid row that UpdateValue writes the new user and group
             ' names into.
             SelectedRowIndex = StudentAccount.ExtendedDataGridView1.SelectedRowIndex
@@ -161,17 +161,17 @@ Public Class StudentAccount_Details
                 If HasDataChanged() Then
                     If MsgBox("Are you sure you wish to close?", MsgBoxStyle.Question + vbYesNo) = MsgBoxResult.Yes Then
                         StudentAccount.Enabled = True
-                        StudentAccount.FormMode = 2
+                        StudentAccount.FormMode = Enums.FormMode.EditForm
                     Else
                         e.Cancel = True
                     End If
                 Else
                     StudentAccount.Enabled = True
-                    StudentAccount.FormMode = 2
+                    StudentAccount.FormMode = Enums.FormMode.EditForm
                 End If
             Else
                 StudentAccount.Enabled = True
-                StudentAccount.FormMode = 2
+                StudentAccount.FormMode = Enums.FormMode.EditForm
             End If
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
@@ -464,7 +464,7 @@ Public Class StudentAccount_Details
         Try
             If (SaveData()) Then
                 StudentAccount.Enabled = True
-                StudentAccount.FormMode = 2
+                StudentAccount.FormMode = Enums.FormMode.EditForm
                 m_DataSaved = True
                 Me.Close()
             Else
@@ -485,7 +485,7 @@ Public Class StudentAccount_Details
         End If
         Dim RetVal As Integer
         Select Case DataAction
-            Case 2
+            Case Enums.DataAction.UPDATE
                 RetVal = DataAction_Update()
                 ' A return of 4 (nothing changed) also counts as success, so Save & Close still
                 ' closes. Only 3 shows the message on the parent form.

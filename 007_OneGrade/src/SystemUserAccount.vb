@@ -48,7 +48,7 @@ Public Class SystemUserAccount
 
     Private Sub btnNew_Click(sender As Object, e As EventArgs) Handles btnNew.Click
         Try
-            mFormMode = 1
+            mFormMode = Enums.FormMode.NewForm
 
             FormHandler.OpenForm(Me, "SystemUserAccount_Details")
         Catch ex As Exception

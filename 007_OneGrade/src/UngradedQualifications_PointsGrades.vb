@@ -46,7 +46,7 @@ Public Class UngradedQualifications_PointsGrades
         Try
             ' FormMode is set before OpenForm, so the value 1 is already in place when the details
             ' form opens.
-            mFormMode = 1
+            mFormMode = Enums.FormMode.NewForm
             FormHandler.OpenForm(Me, "UngradedQualifications_PointsGrades_Details")
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)

@@ -37,7 +37,7 @@ Public Class UserAccount
     Private Sub btnNew_Click(sender As Object, e As EventArgs) Handles btnNew.Click
         Try
             ' Set before OpenForm so the value is already in place when the details screen opens.
-            mFormMode = 1
+            mFormMode = Enums.FormMode.NewForm
             FormHandler.OpenForm(Me, "UserAccount_Details")
 
         Catch ex As Exception

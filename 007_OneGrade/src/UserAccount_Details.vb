@@ -31,9 +31,9 @@ Public Class UserAccount_Details
 
             Loadcbo()
 
-            If UserAccount.FormMode = 1 Then
+            If UserAccount.FormMode = Enums.FormMode.NewForm Then
                 'We are adding a record - Disable Left and Right Navigation buttons.
-                DataAction = 1
+                DataAction = Enums.DataAction.INSERT
                 btnBack.Visible = False
                 btnNext.Visible = False
                 txtUserName.Focus()
@@ -52,7 +52,7 @@ Public Class UserAccount_Details
                 dtAllocated.Columns.Add(dtAllocatedColumnName)
             Else
                 'We are editing a record - Hide the Add Another button.
-                DataAction = 2
+                DataAction = Enums.DataAction.UPDATE
                 btnAddAnother.Visible = False
 
                 'Let's find out which row is selected.....
@@ -240,7 +240,7 @@ Public Class UserAccount_Details
                     If MsgBox("Are you sure you wish to close?", MsgBoxStyle.YesNo + MsgBoxStyle.Question) = MsgBoxResult.Yes Then
                         'Continue closing.  - no need to do anything as this is already on its way to being closed.
                         UserAccount.Enabled = True
-                        UserAccount.FormMode = 2
+                        UserAccount.FormMode = Enums.FormMode.EditForm
                     Else
                         e.Cancel = True
 
@@ -248,13 +248,13 @@ Public Class UserAccount_Details
                 Else
                     'Even if nothing has changed, we must enable  the main form, set it to the correct mode and then close the details form.
                     UserAccount.Enabled = True
-                    UserAccount.FormMode = 2
+                    UserAccount.FormMode = Enums.FormMode.EditForm
                 End If
             Else
                 'We have saved data at some point during this session.  No need to ask if the user if they are sure (as the changes have been saved) 
                 'simply enable this screen, set it to the correct mode and close the details form!
                 UserAccount.Enabled = True
-                UserAccount.FormMode = 2
+                UserAccount.FormMode = Enums.FormMode.EditForm
 
             End If
 
@@ -828,9 +828,9 @@ Public Class UserAccount_Details
 
                 UserAccount.Enabled = True
                 'Set the main screen back to View Only.
-                UserAccount.FormMode = 2
+                UserAccount.FormMode = Enums.FormMode.EditForm
 
-                If DataAction = 1 Then
+                If DataAction = Enums.DataAction.INSERT Then
                     txtUserName.Text = ""
                     txtSurname.Text = ""
                     txtForeNames.Text = ""
