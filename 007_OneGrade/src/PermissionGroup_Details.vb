@@ -585,7 +585,6 @@ Public Class PermissionGroup_Details
                 'Select the record that was saved
                 PermissionGroup.ExtendedDataGridView1.SelectRecord(PermissionGroupID)
 
-                intOutcome = -1
                 intOutcome = 3
                 If m_UpdateFailed Then intOutcome = 1
 

@@ -313,7 +313,6 @@ Public Class QualificationCodeGrade_Details
                 ' selected again so the following navigation starts from it.
                 QualificationCodeGrade.ExtendedDataGridView1.RefreshGrid()
                 QualificationCodeGrade.ExtendedDataGridView1.SelectRecord(ID)
-                intReturnCode = -1
                 intReturnCode = 3
                 ' With an empty grid there is no record to move to or save, so those buttons are
                 ' disabled.

@@ -426,8 +426,6 @@ Public Class QualificationCode_Details
                 'Reset the currency manager and update the grid
                 QualificationCode.ExtendedDataGridView1.SelectRecord(ID)
 
-                DataAction_Update = UpdateReturnCode.OnEntryError
-                ' This is the value the function returns.
                 DataAction_Update = UpdateReturnCode.DataChangedRecordSaved_Exited
 
                 'if 0 records present, then prevent Back, Next, Update buttons

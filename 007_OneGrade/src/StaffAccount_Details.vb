@@ -605,7 +605,6 @@ Public Class StaffAccount_Details
                         strUserName = cboUserID.SelectedItem(1)
                     End If
                     StaffAccount.ExtendedDataGridView1.UpdateValue(SelectedRowIndex, "UserName", strUserName)
-                    intResult = -1
                     intResult = 3
                     ' An empty grid leaves nothing to navigate, so the buttons are switched off.
                     If StaffAccount.ExtendedDataGridView1.RowCount = 0 Then
@@ -615,7 +614,6 @@ Public Class StaffAccount_Details
                         btnAddAnother.Enabled = False
                     End If
                 Else
-                    intResult = 0
                     intResult = 2
                 End If
             End If

@@ -568,7 +568,6 @@ Public Class StudentAccount_Details
                     End If
 
                 End If
-                DataAction_Update = -1
                 DataAction_Update = 3
                 If StudentAccount.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False

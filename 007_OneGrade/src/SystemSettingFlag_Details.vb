@@ -366,7 +366,6 @@ ExitMod:
                 ' selected even if the refresh re-sorts it.
                 SystemSettingFlag.ExtendedDataGridView1.RefreshGrid()
                 SystemSettingFlag.ExtendedDataGridView1.SelectRecord(ID)
-                DataAction_Update = -1
                 DataAction_Update = 3
                 ' With an empty list there is nothing to move to or save, so navigation and save
                 ' are disabled.

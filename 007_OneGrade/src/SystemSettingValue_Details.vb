@@ -141,7 +141,6 @@ Public Class SystemSettingValue_Details
                         "Enrolment|UserDefinedString"
         End If
 
-        strErrMsg = strErrMsg
         Return strErrMsg
 
     End Function
@@ -156,7 +155,6 @@ Public Class SystemSettingValue_Details
             blnDataChanged = True
         End If
 
-        blnDataChanged = blnDataChanged
         Return blnDataChanged
     End Function
 
@@ -350,7 +348,6 @@ Public Class SystemSettingValue_Details
             blnUpdateOK = False
         End If
 
-        blnUpdateOK = blnUpdateOK
         Return blnUpdateOK
 
     End Function
@@ -469,7 +466,6 @@ Public Class SystemSettingValue_Details
                 ' points at the edited setting.
                 SystemSettingValue.ExtendedDataGridView1.SelectRecord(ID)
 
-                intReturnCode = -1
                 intReturnCode = 3
 
                 ' If the last row has been deleted then the row count = 0.  

@@ -428,7 +428,6 @@ Public Class SystemUserAccount_Details
                 If UpdateData(ID) Then
                     SystemUserAccount.ExtendedDataGridView1.RefreshGrid()
                     SystemUserAccount.ExtendedDataGridView1.SelectRecord(ID)
-                    intReturn = ClsErrCodes.NoError
                     intReturn = ClsErrCodes.DataChangedAndSaved
                     If SystemUserAccount.ExtendedDataGridView1.RowCount = 0 Then
                         btnBack.Enabled = False

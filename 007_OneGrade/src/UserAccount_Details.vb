@@ -1001,8 +1001,6 @@ Public Class UserAccount_Details
                     'Write this to the unbound column "PermissionGroupNames"
                     UserAccount.ExtendedDataGridView1.UpdateValue(SelectedRowIndex, "PermissionGroupNames", strPermissionGroupNames)
 
-                    intReturn = -1
-
                     'The update was successful.
                     intReturn = 3
 
@@ -1014,8 +1012,6 @@ Public Class UserAccount_Details
                     End If
                 Else
                     'Update has failed due to SQL error.
-                    intReturn = 0
-
                     intReturn = 1
                 End If
             Else

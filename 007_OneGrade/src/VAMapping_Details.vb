@@ -698,7 +698,6 @@ Public Class VAMapping_Details
                                 End Using
                             End Using
                             m_strMapQualificationL3VA = strSelectedQualification_QualCode
-                            m_strMapCourseL3VA = m_strMapCourseL3VA
                             If intMapCourseL3VA > 0 Then
                                 Me.txtMapQualification.Text = strSelectedQualification_QualCode & " - " & strSelectedQualification_QualificationDescription & " (" & m_strMapCourseL3VA & ")"
                             Else
