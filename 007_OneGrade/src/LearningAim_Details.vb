@@ -400,7 +400,7 @@ Public Class LearningAim_Details
 
                 'Get CA_QualTypeID from backed table, vLearningAimCA 
                 Dim LearningAimRef As String = LearningAim.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "LearningAimRef")
-                Dim CA_QualTypeID As Integer = CStr(SQLData.GetSingleSQLIntegerValue("SELECT CA_QualTypeID FROM vLearningAimCA WHERE LearningAimRef = '" & Replace(LearningAimRef, "'", "''") & "'"))
+                Dim CA_QualTypeID As Integer = SQLData.GetSingleSQLIntegerValue("SELECT CA_QualTypeID FROM vLearningAimCA WHERE LearningAimRef = '" & Replace(LearningAimRef, "'", "''") & "'")
 
                 'Set DataGrid4 source 
                 DetailsDataGrid4.DataSource = "vCA_QualType_Grade_Reference"

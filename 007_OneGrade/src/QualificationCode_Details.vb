@@ -84,8 +84,7 @@ Public Class QualificationCode_Details
             ' The description comes from the grid's selected row, not from the database row, so
             ' the grid selection must already point at ID when this runs.
             SelectedRowIndex = QualificationCode.ExtendedDataGridView1.SelectedRowIndex
-            Dim temp As String = CType(QualificationCode.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "QualificationCode") & " - " & QualificationCode.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "QualificationCodeDescription"), String)
-            txtQualificationCode.Text = temp
+            txtQualificationCode.Text = QualificationCode.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "QualificationCode") & " - " & QualificationCode.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "QualificationCodeDescription")
         Else
             txtGradeBoundaryInflation.Text = CType(intGradeBoundaryInflation, String)
             txtQualificationCode.Text = ""

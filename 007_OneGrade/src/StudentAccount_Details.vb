@@ -140,8 +140,7 @@ Public Class StudentAccount_Details
     ''' DataAction_Update returns 1 without saving.
     ''' </summary>
     Private Function ValidateData() As String
-        Dim stRet As String = ""
-        Return stRet
+        Return ""
     End Function
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Try

@@ -623,7 +623,7 @@ Public Class VAMapping_Details
             ' zero means the aim already has one there. In that case a college-wide L3VA mapping
             ' is refused below and is also blocked by that insert's NOT EXISTS, so only a
             ' course-specific mapping can be added. GetIntegerValue gives 0 when no row exists.
-            Dim intEnrolmentQualID As Integer = CStr(GetIntegerValue("SELECT ID FROM QualificationLearningAim WHERE LearningAimRef = @LearningAimRef", TextParameter("@LearningAimRef", m_strLearningAimRef)))
+            Dim intEnrolmentQualID As Integer = GetIntegerValue("SELECT ID FROM QualificationLearningAim WHERE LearningAimRef = @LearningAimRef", TextParameter("@LearningAimRef", m_strLearningAimRef))
 
             Dim strCourseAdd As String = ""
             If strSelectedQualification_VAType = "L3VA" Then
