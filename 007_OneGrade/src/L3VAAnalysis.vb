@@ -160,27 +160,27 @@ Public Class L3VAAnalysis
 
         ' This always holds four entries, indexes 0 to 3 for levels 1 to 4, with "" for an
         ' unselected level.
-        Dim SelectedCombover As String() = New String() {}
+        Dim SelectedGroupings As String() = New String() {}
 
-        ' SelectedCombover holds the selection from each combo box, in order.
+        ' SelectedGroupings holds the selection from each combo box, in order.
 
-        SelectedCombover = SelectedCombover.Concat(
+        SelectedGroupings = SelectedGroupings.Concat(
                         New String() {LocalGrouping1}).ToArray()
 
-        SelectedCombover = SelectedCombover.Concat(
+        SelectedGroupings = SelectedGroupings.Concat(
                                New String() {LocalGrouping2}).ToArray()
 
-        SelectedCombover = SelectedCombover.Concat(
+        SelectedGroupings = SelectedGroupings.Concat(
                                New String() {LocalGrouping3}).ToArray()
 
-        SelectedCombover = SelectedCombover.Concat(
+        SelectedGroupings = SelectedGroupings.Concat(
                                New String() {LocalGrouping4}).ToArray()
 
         Dim GroupingNameCount As Integer = 0
 
         ' Replace any user defined field name returned from UserDefinedFields with the true name for stored procedure usage.
 
-        For Each x As String In SelectedCombover
+        For Each x As String In SelectedGroupings
 
             ' Each test compares the value left by the tests before it. When two user-defined
             ' fields share a display name, the last matching line decides which system name is
@@ -218,35 +218,35 @@ Public Class L3VAAnalysis
 
             ' Assigning to the loop variable x does not change the array, so the mapped name is
             ' written back by position. GroupingNameCount keeps the index in step with the loop.
-            SelectedCombover(GroupingNameCount) = x
+            SelectedGroupings(GroupingNameCount) = x
 
             GroupingNameCount = GroupingNameCount + 1
 
         Next
 
-        ' Only slots whose combo has a selected item are read from SelectedCombover. Any other
+        ' Only slots whose combo has a selected item are read from SelectedGroupings. Any other
         ' slot is sent as '' whatever the mapping loop made of it.
         If Not IsNothing(cboGrouping1.SelectedItem) Then
-            sWhere = "'" & SelectedCombover(0) & "'"
+            sWhere = "'" & SelectedGroupings(0) & "'"
         End If
 
         ' sWhere always carries four positional arguments. For example, Gender at level 1 and
         ' Cohort at level 2 gives 'Gender','Cohort','',''. Each argument's position follows the
         ' combo order, not the order in which the user picked them.
         If Not IsNothing(cboGrouping2.SelectedItem) Then
-            sWhere = sWhere & ",'" & SelectedCombover(1) & "'"
+            sWhere = sWhere & ",'" & SelectedGroupings(1) & "'"
         Else
             sWhere = sWhere & ",''"
         End If
 
         If Not IsNothing(cboGrouping3.SelectedItem) Then
-            sWhere = sWhere & ",'" & SelectedCombover(2) & "'"
+            sWhere = sWhere & ",'" & SelectedGroupings(2) & "'"
         Else
             sWhere = sWhere & ",''"
         End If
 
         If Not IsNothing(cboGrouping4.SelectedItem) Then
-            sWhere = sWhere & ",'" & SelectedCombover(3) & "'"
+            sWhere = sWhere & ",'" & SelectedGroupings(3) & "'"
         Else
             sWhere = sWhere & ",''"
         End If

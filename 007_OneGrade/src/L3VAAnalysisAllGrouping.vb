@@ -182,38 +182,38 @@ Public Class L3VAAnalysisAllGrouping
         ' Values are spliced into SQL text rather than bound as parameters, so each one is wrapped
         ' in single quotes with embedded quotes doubled. Example: 17/18 becomes '17/18'.
         ParamList = "'" & cboAcademicYearID.SelectedValue.ToString.Replace("'", "''") & "'"
-        Dim L1 As String = ""
-        Dim L2 As String = ""
-        Dim L3 As String = ""
-        Dim L4 As String = ""
+        Dim LocalGrouping1 As String = ""
+        Dim LocalGrouping2 As String = ""
+        Dim LocalGrouping3 As String = ""
+        Dim LocalGrouping4 As String = ""
 
         If Not IsNothing(cboGrouping1.SelectedItem) Then
-            L1 = cboGrouping1.SelectedItem.ToString
+            LocalGrouping1 = cboGrouping1.SelectedItem.ToString
         End If
 
         If Not IsNothing(cboGrouping2.SelectedItem) Then
-            L2 = cboGrouping2.SelectedItem.ToString
+            LocalGrouping2 = cboGrouping2.SelectedItem.ToString
         Else
-            L2 = ""
+            LocalGrouping2 = ""
         End If
 
         If Not IsNothing(cboGrouping3.SelectedItem) Then
-            L3 = cboGrouping3.SelectedItem.ToString
+            LocalGrouping3 = cboGrouping3.SelectedItem.ToString
         Else
-            L3 = ""
+            LocalGrouping3 = ""
         End If
 
         If Not IsNothing(cboGrouping4.SelectedItem) Then
-            L4 = cboGrouping4.SelectedItem.ToString
+            LocalGrouping4 = cboGrouping4.SelectedItem.ToString
         Else
-            L4 = ""
+            LocalGrouping4 = ""
         End If
 
         Dim selectedValues() As String = {}
-        selectedValues = selectedValues.Concat(New String() {L1}).ToArray
-        selectedValues = selectedValues.Concat(New String() {L2}).ToArray
-        selectedValues = selectedValues.Concat(New String() {L3}).ToArray
-        selectedValues = selectedValues.Concat(New String() {L4}).ToArray
+        selectedValues = selectedValues.Concat(New String() {LocalGrouping1}).ToArray
+        selectedValues = selectedValues.Concat(New String() {LocalGrouping2}).ToArray
+        selectedValues = selectedValues.Concat(New String() {LocalGrouping3}).ToArray
+        selectedValues = selectedValues.Concat(New String() {LocalGrouping4}).ToArray
 
         Dim intCnt As Integer = 0
 
@@ -395,41 +395,41 @@ Public Class L3VAAnalysisAllGrouping
     Private Function ColumnHeaderReplacementTextArrayList() As List(Of List(Of String))
         ' first set up a two dimentional array. Text to look for is the 2nd dimention.
 
-        Dim ListA As New List(Of List(Of String))
+        Dim TextArrayList As New List(Of List(Of String))
         ' Eighteen slots, 0 to 17, each filled below with a column name followed by its header
         ' text. Adding a header needs a larger bound here, or Item(18) throws.
         For i As Integer = 0 To 17     'number is preset. that's the number of time lists we should expect to add.
-            ListA.Add(New List(Of String)())
+            TextArrayList.Add(New List(Of String)())
         Next
 
 
         ' Nov 2017 changed from 'Prior 1 to 1 Year Prior' to support subsuquent acyrs
-        ListA.Item(0).Add("Grouping1")
+        TextArrayList.Item(0).Add("Grouping1")
         If Not IsNothing(cboGrouping1.SelectedItem) Then
-            ListA.Item(0).Add(cboGrouping1.SelectedItem.ToString)
+            TextArrayList.Item(0).Add(cboGrouping1.SelectedItem.ToString)
         Else
-            ListA.Item(0).Add("")
+            TextArrayList.Item(0).Add("")
         End If
 
-        ListA.Item(1).Add("Grouping2")
+        TextArrayList.Item(1).Add("Grouping2")
         If Not IsNothing(cboGrouping2.SelectedItem) Then
-            ListA.Item(1).Add(cboGrouping2.SelectedItem.ToString)
+            TextArrayList.Item(1).Add(cboGrouping2.SelectedItem.ToString)
         Else
-            ListA.Item(1).Add("")
+            TextArrayList.Item(1).Add("")
         End If
 
-        ListA.Item(2).Add("Grouping3")
+        TextArrayList.Item(2).Add("Grouping3")
         If Not IsNothing(cboGrouping3.SelectedItem) Then
-            ListA.Item(2).Add(cboGrouping3.SelectedItem.ToString)
+            TextArrayList.Item(2).Add(cboGrouping3.SelectedItem.ToString)
         Else
-            ListA.Item(2).Add("")
+            TextArrayList.Item(2).Add("")
         End If
 
-        ListA.Item(3).Add("Grouping4")
+        TextArrayList.Item(3).Add("Grouping4")
         If Not IsNothing(cboGrouping4.SelectedItem) Then
-            ListA.Item(3).Add(cboGrouping4.SelectedItem.ToString)
+            TextArrayList.Item(3).Add(cboGrouping4.SelectedItem.ToString)
         Else
-            ListA.Item(3).Add("")
+            TextArrayList.Item(3).Add("")
         End If
 
         Dim selectedAcYr As String
@@ -443,50 +443,50 @@ Public Class L3VAAnalysisAllGrouping
                                                     WHERE AcademicYear.AcademicYearNo = (SELECT AcademicYearNo - 2 FROM AcademicYear WHERE AcademicYearID = '" & selectedAcYr.Replace("'", "''") & "')")
         Year3 = SQLData.GetSingleSQLStringValue("SELECT AcademicYear.AcademicYearID FROM AcademicYear
                                                     WHERE AcademicYear.AcademicYearNo = (SELECT AcademicYearNo - 3 FROM AcademicYear WHERE AcademicYearID = '" & selectedAcYr.Replace("'", "''") & "')")
-        ListA.Item(4).Add("GroupingEstPoints_L3VAStu")
+        TextArrayList.Item(4).Add("GroupingEstPoints_L3VAStu")
         ' Headers carry the actual year IDs, so they change with the selected year.
-        ListA.Item(4).Add("Est (" & selectedAcYr & ") (Final)") 'current Acyr - Final
+        TextArrayList.Item(4).Add("Est (" & selectedAcYr & ") (Final)") 'current Acyr - Final
 
-        ListA.Item(5).Add("GroupingEstPoints_AcYrMin1")
-        ListA.Item(5).Add("Est (" & Year1 & ")") 'current Acyr - 1
+        TextArrayList.Item(5).Add("GroupingEstPoints_AcYrMin1")
+        TextArrayList.Item(5).Add("Est (" & Year1 & ")") 'current Acyr - 1
 
-        ListA.Item(6).Add("GroupingEstPoints_AcYrMin2")
-        ListA.Item(6).Add("Est (" & Year2 & ")") 'current Acyr - 2
+        TextArrayList.Item(6).Add("GroupingEstPoints_AcYrMin2")
+        TextArrayList.Item(6).Add("Est (" & Year2 & ")") 'current Acyr - 2
 
-        ListA.Item(7).Add("GroupingEstPoints_AcYrMin3")
-        ListA.Item(7).Add("Est (<=" & Year3 & ")") 'current Acyr - 3
+        TextArrayList.Item(7).Add("GroupingEstPoints_AcYrMin3")
+        TextArrayList.Item(7).Add("Est (<=" & Year3 & ")") 'current Acyr - 3
 
-        ListA.Item(8).Add("GroupingActPoints_L3VAStu")
-        ListA.Item(8).Add("Act (" & selectedAcYr & ") (Final)") 'Act of the current Acyr
+        TextArrayList.Item(8).Add("GroupingActPoints_L3VAStu")
+        TextArrayList.Item(8).Add("Act (" & selectedAcYr & ") (Final)") 'Act of the current Acyr
 
-        ListA.Item(9).Add("GroupingVAScore_L3VAStu")
-        ListA.Item(9).Add("VA (" & selectedAcYr & ") (Final)") 'VA of the current Acyr Final
+        TextArrayList.Item(9).Add("GroupingVAScore_L3VAStu")
+        TextArrayList.Item(9).Add("VA (" & selectedAcYr & ") (Final)") 'VA of the current Acyr Final
 
-        ListA.Item(10).Add("GroupingEstGrade_AcYrMin1")
-        ListA.Item(10).Add("Est G (" & Year1 & ")") 'Current Acyr - 1
+        TextArrayList.Item(10).Add("GroupingEstGrade_AcYrMin1")
+        TextArrayList.Item(10).Add("Est G (" & Year1 & ")") 'Current Acyr - 1
 
-        ListA.Item(11).Add("GroupingEstGrade_AcYrMin2")
-        ListA.Item(11).Add("Est G (" & Year2 & ")") 'Current Acyr - 2
+        TextArrayList.Item(11).Add("GroupingEstGrade_AcYrMin2")
+        TextArrayList.Item(11).Add("Est G (" & Year2 & ")") 'Current Acyr - 2
 
-        ListA.Item(12).Add("GroupingEstGrade_AcYrMin3")
-        ListA.Item(12).Add("Est G (<=" & Year3 & ")") 'Current Acyr - 3
+        TextArrayList.Item(12).Add("GroupingEstGrade_AcYrMin3")
+        TextArrayList.Item(12).Add("Est G (<=" & Year3 & ")") 'Current Acyr - 3
 
-        ListA.Item(13).Add("GroupingEstGrade_L3VAStu")
-        ListA.Item(13).Add("Est G (" & selectedAcYr & ") (Final)") 'Est of the current Acyr - Final
+        TextArrayList.Item(13).Add("GroupingEstGrade_L3VAStu")
+        TextArrayList.Item(13).Add("Est G (" & selectedAcYr & ") (Final)") 'Est of the current Acyr - Final
 
-        ListA.Item(14).Add("GroupingActGrade_L3VAStu")
-        ListA.Item(14).Add("Act G (" & selectedAcYr & ") (Final)") 'Act of the current Acyr
+        TextArrayList.Item(14).Add("GroupingActGrade_L3VAStu")
+        TextArrayList.Item(14).Add("Act G (" & selectedAcYr & ") (Final)") 'Act of the current Acyr
 
-        ListA.Item(15).Add("GroupingEnrolmentGradeVAScore_vs_AcYr")
-        ListA.Item(15).Add("Enrol VA (" & selectedAcYr & ")") 'Enrol VA of the current Acyr
+        TextArrayList.Item(15).Add("GroupingEnrolmentGradeVAScore_vs_AcYr")
+        TextArrayList.Item(15).Add("Enrol VA (" & selectedAcYr & ")") 'Enrol VA of the current Acyr
 
-        ListA.Item(16).Add("GroupingEstPoints_AcYr")
-        ListA.Item(16).Add("Est (" & selectedAcYr & ")") 'Est of the current Acyr
+        TextArrayList.Item(16).Add("GroupingEstPoints_AcYr")
+        TextArrayList.Item(16).Add("Est (" & selectedAcYr & ")") 'Est of the current Acyr
 
-        ListA.Item(17).Add("GroupingEstGrade_AcYr")
-        ListA.Item(17).Add("Est G (" & selectedAcYr & ")") 'Est Grade of the current Acyr
+        TextArrayList.Item(17).Add("GroupingEstGrade_AcYr")
+        TextArrayList.Item(17).Add("Est G (" & selectedAcYr & ")") 'Est Grade of the current Acyr
 
-        Return ListA
+        Return TextArrayList
 
     End Function
     ''' <summary>
