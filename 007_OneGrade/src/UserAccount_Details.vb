@@ -902,7 +902,7 @@ Public Class UserAccount_Details
         intDataAction = DataAction
 
         Select Case intDataAction
-            Case 1
+            Case Enums.DataAction.INSERT
                 'We have a .add
                 'First check if validation is OK:
                 If ValidateData() = "" Then
@@ -925,7 +925,7 @@ Public Class UserAccount_Details
                     MsgBox(ValidateData())
                 End If
 
-            Case 2
+            Case Enums.DataAction.UPDATE
                 Dim intReturn As Integer
                 intReturn = DataAction_Update()
                 'DataAction_Update will Return with 1 (not OK), 4 (No data change) or 3 (Data update successful)
