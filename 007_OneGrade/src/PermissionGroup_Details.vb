@@ -219,10 +219,10 @@ Public Class PermissionGroup_Details
 
             Dim intsave As Integer
             intsave = DataAction_Update()
-            If intsave = 1 Then
+            If intsave = Enums.DataAction_Update.NoUpdate_NoContinue Then
                 'Don't close the screen and exit
             Else 'Save OK
-                If intsave = 3 Then
+                If intsave = Enums.DataAction_Update.Update_Continue Then
                     'Display Save Info
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -239,7 +239,7 @@ Public Class PermissionGroup_Details
                     End If
 
                     SelectedRowIndex = PermissionGroup.ExtendedDataGridView1.SelectedRowIndex
-                ElseIf intsave = 4 Then
+                ElseIf intsave = Enums.DataAction_Update.NoUpdate_Continue Then
                     PermissionGroup.ExtendedDataGridView1.MoveBackRecord(True)
                 End If
 
@@ -264,10 +264,10 @@ Public Class PermissionGroup_Details
 
             Dim intsave As Integer
             intsave = DataAction_Update()
-            If intsave = 1 Then
+            If intsave = Enums.DataAction_Update.NoUpdate_NoContinue Then
                 'Don't close the screen and exit
             Else 'Save OK
-                If intsave = 3 Then
+                If intsave = Enums.DataAction_Update.Update_Continue Then
                     'Display Save Info
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -284,7 +284,7 @@ Public Class PermissionGroup_Details
                     End If
 
                     SelectedRowIndex = PermissionGroup.ExtendedDataGridView1.SelectedRowIndex
-                ElseIf intsave = 4 Then
+                ElseIf intsave = Enums.DataAction_Update.NoUpdate_Continue Then
                     PermissionGroup.ExtendedDataGridView1.MoveNextRecord(True)
                 End If
 
@@ -538,9 +538,9 @@ Public Class PermissionGroup_Details
                 'Update record
                 Dim intsave As Integer
                 intsave = DataAction_Update()
-                If intsave = 3 Or intsave = 4 Then
+                If intsave = Enums.DataAction_Update.Update_Continue Or intsave = Enums.DataAction_Update.NoUpdate_Continue Then
                     blnSaveOK = True
-                    If intsave = 3 Then
+                    If intsave = Enums.DataAction_Update.Update_Continue Then
 
                         MainFormTimerDisplay.Interval = 4000
                         PermissionGroup.lblSaveInfo.Text = "The record was saved successfully"
@@ -573,7 +573,7 @@ Public Class PermissionGroup_Details
     ''' </summary>
     Private Function DataAction_Update() As Integer
 
-        Dim intOutcome As Integer = 4
+        Dim intOutcome As Integer = Enums.DataAction_Update.NoUpdate_Continue
         'Save the record
         If ValidateData() = "" Then
             If HasDataChanged() Then
@@ -585,8 +585,8 @@ Public Class PermissionGroup_Details
                 'Select the record that was saved
                 PermissionGroup.ExtendedDataGridView1.SelectRecord(PermissionGroupID)
 
-                intOutcome = 3
-                If m_UpdateFailed Then intOutcome = 1
+                intOutcome = Enums.DataAction_Update.Update_Continue
+                If m_UpdateFailed Then intOutcome = Enums.DataAction_Update.NoUpdate_NoContinue
 
                 If PermissionGroup.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.enabled = False
@@ -598,7 +598,7 @@ Public Class PermissionGroup_Details
             End If
         Else
             MsgBox(ValidateData())
-            intOutcome = 1
+            intOutcome = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
         DataAction_Update = intOutcome

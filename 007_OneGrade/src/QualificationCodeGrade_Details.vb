@@ -154,8 +154,8 @@ Public Class QualificationCodeGrade_Details
 
             ' On a validation failure the form stays on the current record and does not reload it,
             ' so the user's text is kept.
-            If intSaveResult <> 1 Then
-                If intSaveResult = 3 Then
+            If intSaveResult <> Enums.DataAction_Update.NoUpdate_NoContinue Then
+                If intSaveResult = Enums.DataAction_Update.Update_Continue Then
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
                     lblSaveInfo.Visible = True
@@ -167,7 +167,7 @@ Public Class QualificationCodeGrade_Details
                         QualificationCodeGrade.ExtendedDataGridView1.MoveBackRecord(True)
                     End If
                     SelectedRowIndex = QualificationCodeGrade.ExtendedDataGridView1.SelectedRowIndex
-                ElseIf intSaveResult = 4 Then
+                ElseIf intSaveResult = Enums.DataAction_Update.NoUpdate_Continue Then
                     ' Nothing was saved, so the grid is left alone and the form simply moves on.
                     QualificationCodeGrade.ExtendedDataGridView1.MoveBackRecord(True)
                 End If
@@ -190,8 +190,8 @@ Public Class QualificationCodeGrade_Details
 
             Dim intSaveResult = DataAction_Update()
 
-            If intSaveResult <> 1 Then
-                If intSaveResult = 3 Then
+            If intSaveResult <> Enums.DataAction_Update.NoUpdate_NoContinue Then
+                If intSaveResult = Enums.DataAction_Update.Update_Continue Then
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
                     lblSaveInfo.Visible = True
@@ -203,7 +203,7 @@ Public Class QualificationCodeGrade_Details
                         QualificationCodeGrade.ExtendedDataGridView1.MoveNextRecord(True)
                     End If
                     SelectedRowIndex = QualificationCodeGrade.ExtendedDataGridView1.SelectedRowIndex
-                ElseIf intSaveResult = 4 Then
+                ElseIf intSaveResult = Enums.DataAction_Update.NoUpdate_Continue Then
                     QualificationCodeGrade.ExtendedDataGridView1.MoveNextRecord(True)
                 End If
 
@@ -273,9 +273,9 @@ Public Class QualificationCodeGrade_Details
         Dim intSaveResult As Integer = DataAction_Update()
 
         ' A result of 4 counts as success, so Save & Close with no edits still closes the form.
-        If intSaveResult = 3 Or intSaveResult = 4 Then
+        If intSaveResult = Enums.DataAction_Update.Update_Continue Or intSaveResult = Enums.DataAction_Update.NoUpdate_Continue Then
             blnSuccess = True
-            If intSaveResult = 3 Then
+            If intSaveResult = Enums.DataAction_Update.Update_Continue Then
                 ' The message goes on the parent form's label because this form is about to close.
                 ' MainFormTimerDisplay hides it again after 4000 ms.
                 MainFormTimerDisplay.Interval = 4000
@@ -302,18 +302,18 @@ Public Class QualificationCodeGrade_Details
     ''' all branch on these values.
     ''' </summary>
     Private Function DataAction_Update() As Integer
-        Dim intReturnCode As Integer = 4
+        Dim intReturnCode As Integer = Enums.DataAction_Update.NoUpdate_Continue
 
         If ValidateData() = "" Then
             If HasDataChanged() = True Then
                 If UpdateData(ID) = False Then
-                    Return 1
+                    Return Enums.DataAction_Update.NoUpdate_NoContinue
                 End If
                 ' The grid is refreshed so it shows the new value, then the edited record is
                 ' selected again so the following navigation starts from it.
                 QualificationCodeGrade.ExtendedDataGridView1.RefreshGrid()
                 QualificationCodeGrade.ExtendedDataGridView1.SelectRecord(ID)
-                intReturnCode = 3
+                intReturnCode = Enums.DataAction_Update.Update_Continue
                 ' With an empty grid there is no record to move to or save, so those buttons are
                 ' disabled.
                 If QualificationCodeGrade.ExtendedDataGridView1.RowCount = 0 Then
@@ -324,7 +324,7 @@ Public Class QualificationCodeGrade_Details
             End If
         Else
             MsgBox(ValidateData())
-            intReturnCode = 1
+            intReturnCode = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
         Return intReturnCode

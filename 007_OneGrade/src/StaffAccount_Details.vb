@@ -231,8 +231,8 @@ Public Class StaffAccount_Details
             Dim DataAction_Update_Result As Integer = DataAction_Update()
             ' A validation failure (1) or a failed update (2) keeps the form on the current record
             ' with its edits. Every other result reaches the reload below.
-            If DataAction_Update_Result <> 1 And DataAction_Update_Result <> 2 Then
-                If DataAction_Update_Result = 3 Then
+            If DataAction_Update_Result <> Enums.DataAction_Update.NoUpdate_NoContinue And DataAction_Update_Result <> Enums.DataAction_Update.Update_NoContinue Then
+                If DataAction_Update_Result = Enums.DataAction_Update.Update_Continue Then
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
                     lblSaveInfo.Visible = True
@@ -246,7 +246,7 @@ Public Class StaffAccount_Details
                         StaffAccount.ExtendedDataGridView1.MoveBackRecord(True)
                     End If
                     SelectedRowIndex = StaffAccount.ExtendedDataGridView1.SelectedRowIndex
-                ElseIf DataAction_Update_Result = 4 Then
+                ElseIf DataAction_Update_Result = Enums.DataAction_Update.NoUpdate_Continue Then
                     StaffAccount.ExtendedDataGridView1.MoveBackRecord(True)
                 End If
                 ' A SelectedRecordID of 0 or less is treated as having no record to show, so
@@ -278,8 +278,8 @@ Public Class StaffAccount_Details
             ' after RefreshRow.
             Dim CurrentPosition As Integer = StaffAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim DataAction_Update_Result As Integer = DataAction_Update()
-            If DataAction_Update_Result <> 1 And DataAction_Update_Result <> 2 Then
-                If DataAction_Update_Result = 3 Then
+            If DataAction_Update_Result <> Enums.DataAction_Update.NoUpdate_NoContinue And DataAction_Update_Result <> Enums.DataAction_Update.Update_NoContinue Then
+                If DataAction_Update_Result = Enums.DataAction_Update.Update_Continue Then
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
                     lblSaveInfo.Visible = True
@@ -293,7 +293,7 @@ Public Class StaffAccount_Details
                         StaffAccount.ExtendedDataGridView1.MoveNextRecord(True)
                     End If
                     SelectedRowIndex = StaffAccount.ExtendedDataGridView1.SelectedRowIndex
-                ElseIf DataAction_Update_Result = 4 Then
+                ElseIf DataAction_Update_Result = Enums.DataAction_Update.NoUpdate_Continue Then
                     StaffAccount.ExtendedDataGridView1.MoveNextRecord(True)
                 End If
                 ID = StaffAccount.ExtendedDataGridView1.SelectedRecordID
@@ -554,9 +554,9 @@ Public Class StaffAccount_Details
             Case Enums.DataAction.UPDATE
                 Dim DataAction_Update_Result As Integer = DataAction_Update()
                 ' An unchanged record (4) counts as success but shows no message.
-                If DataAction_Update_Result = 3 Or DataAction_Update_Result = 4 Then
+                If DataAction_Update_Result = Enums.DataAction_Update.Update_Continue Or DataAction_Update_Result = Enums.DataAction_Update.NoUpdate_Continue Then
                     blnSuccess = True
-                    If DataAction_Update_Result = 3 Then
+                    If DataAction_Update_Result = Enums.DataAction_Update.Update_Continue Then
                         MainFormTimerDisplay.Interval = 4000
                         StaffAccount.lblSaveInfo.Text = "The record was saved successfully"
                         StaffAccount.lblSaveInfo.Visible = True
@@ -586,7 +586,7 @@ Public Class StaffAccount_Details
     ''' SaveData all branch on these codes.
     ''' </summary>
     Private Function DataAction_Update() As Integer
-        Dim intResult As Integer = 4
+        Dim intResult As Integer = Enums.DataAction_Update.NoUpdate_Continue
 
         If ValidateData() = "" Then
             If HasDataChanged() Then
@@ -605,7 +605,7 @@ Public Class StaffAccount_Details
                         strUserName = cboUserID.SelectedItem(1)
                     End If
                     StaffAccount.ExtendedDataGridView1.UpdateValue(SelectedRowIndex, "UserName", strUserName)
-                    intResult = 3
+                    intResult = Enums.DataAction_Update.Update_Continue
                     ' An empty grid leaves nothing to navigate, so the buttons are switched off.
                     If StaffAccount.ExtendedDataGridView1.RowCount = 0 Then
                         btnBack.Enabled = False
@@ -614,12 +614,12 @@ Public Class StaffAccount_Details
                         btnAddAnother.Enabled = False
                     End If
                 Else
-                    intResult = 2
+                    intResult = Enums.DataAction_Update.Update_NoContinue
                 End If
             End If
         Else
             MsgBox(ValidateData())
-            intResult = 1
+            intResult = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
         Return intResult

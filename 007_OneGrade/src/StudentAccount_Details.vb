@@ -209,8 +209,8 @@ Public Class StudentAccount_Details
             RowID = StudentAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim retVal As Integer = DataAction_Update()
             ' A return of 1 leaves the current record in place.
-            If retVal <> 1 Then
-                If retVal = 3 Then
+            If retVal <> Enums.DataAction_Update.NoUpdate_NoContinue Then
+                If retVal = Enums.DataAction_Update.Update_Continue Then
                     ' At 4000 ms the label stays visible for four seconds. The Tick handler turns
                     ' the timer off so it fires once.
                     TimerDisplay.Interval = 4000
@@ -224,7 +224,7 @@ Public Class StudentAccount_Details
                         StudentAccount.ExtendedDataGridView1.MoveBackRecord(True)
                     End If
                     SelectedRowIndex = StudentAccount.ExtendedDataGridView1.SelectedRowIndex
-                ElseIf retVal = 4 Then
+                ElseIf retVal = Enums.DataAction_Update.NoUpdate_Continue Then
                     StudentAccount.ExtendedDataGridView1.MoveBackRecord(True)
                     SelectedRowIndex = StudentAccount.ExtendedDataGridView1.SelectedRowIndex
                 End If
@@ -262,8 +262,8 @@ Public Class StudentAccount_Details
             ' Works the same as Back, with the comparison reversed for MoveNextRecord.
             RowID = StudentAccount.ExtendedDataGridView1.GetRowIndex(ID)
             Dim retVal As Integer = DataAction_Update()
-            If retVal <> 1 Then
-                If retVal = 3 Then
+            If retVal <> Enums.DataAction_Update.NoUpdate_NoContinue Then
+                If retVal = Enums.DataAction_Update.Update_Continue Then
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
                     lblSaveInfo.Visible = True
@@ -277,7 +277,7 @@ Public Class StudentAccount_Details
                     ' The grid selection may have changed after the move, so the row used by
                     ' UpdateValue is read again.
                     SelectedRowIndex = StudentAccount.ExtendedDataGridView1.SelectedRowIndex
-                ElseIf retVal = 4 Then
+                ElseIf retVal = Enums.DataAction_Update.NoUpdate_Continue Then
                     StudentAccount.ExtendedDataGridView1.MoveNextRecord(True)
                     SelectedRowIndex = StudentAccount.ExtendedDataGridView1.SelectedRowIndex
                 End If
@@ -488,9 +488,9 @@ Public Class StudentAccount_Details
                 RetVal = DataAction_Update()
                 ' A return of 4 (nothing changed) also counts as success, so Save & Close still
                 ' closes. Only 3 shows the message on the parent form.
-                If RetVal = 3 Or RetVal = 4 Then
+                If RetVal = Enums.DataAction_Update.Update_Continue Or RetVal = Enums.DataAction_Update.NoUpdate_Continue Then
                     SaveData = True
-                    If RetVal = 3 Then
+                    If RetVal = Enums.DataAction_Update.Update_Continue Then
                         ' At 4000 ms the parent form's label stays visible for four seconds, and
                         ' the Tick handler turns the timer off after one tick.
                         MainFormTimerDisplay.Interval = 4000
@@ -515,7 +515,7 @@ Public Class StudentAccount_Details
     ''' to move on.
     ''' </summary>
     Private Function DataAction_Update() As Integer
-        DataAction_Update = 4
+        DataAction_Update = Enums.DataAction_Update.NoUpdate_Continue
         Dim fixmessage = ValidateData()
         If fixmessage = ("") Then
             If (HasDataChanged()) Then ' If No changes have been made to the Data, Then it is No longer necessary to update the Database.             
@@ -530,14 +530,14 @@ Public Class StudentAccount_Details
                         InsertDeleteStudentUser()
                     Else
                         SaveToGrid = False
-                        Return 1
+                        Return Enums.DataAction_Update.NoUpdate_NoContinue
                     End If
                 Else
                     'Save to database and update grid
                     InsertDeleteStudentUser()
                 End If
                 If m_StudentUserSaveFailed Then
-                    Return 1
+                    Return Enums.DataAction_Update.NoUpdate_NoContinue
                 End If
 
                 If SaveToGrid Then
@@ -567,7 +567,7 @@ Public Class StudentAccount_Details
                     End If
 
                 End If
-                DataAction_Update = 3
+                DataAction_Update = Enums.DataAction_Update.Update_Continue
                 If StudentAccount.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False
                     btnNext.Enabled = False
@@ -576,7 +576,7 @@ Public Class StudentAccount_Details
             End If
         Else
             MsgBox(ValidateData())
-            DataAction_Update = 1
+            DataAction_Update = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
     End Function

@@ -190,8 +190,8 @@ Public Class SystemSettingFlag_Details
 
             ' On 1 the form stays on the current record, without moving or reloading, so the user
             ' can correct it.
-            If intDataAction = 1 Then GoTo ExitMod
-            If intDataAction = 3 Then
+            If intDataAction = Enums.DataAction_Update.NoUpdate_NoContinue Then GoTo ExitMod
+            If intDataAction = Enums.DataAction_Update.Update_Continue Then
                 TimerDisplay.Interval = 4000
                 lblSaveInfo.Text = "The record was saved successfully"
                 lblSaveInfo.Visible = True
@@ -206,7 +206,7 @@ Public Class SystemSettingFlag_Details
                     SystemSettingFlag.ExtendedDataGridView1.MoveBackRecord(True) 'Update case passing True ensures that the record will be selected even if it has moved position
                 End If
                 SelectedRowIndex = SystemSettingFlag.ExtendedDataGridView1.SelectedRowIndex
-            ElseIf intDataAction = 4 Then
+            ElseIf intDataAction = Enums.DataAction_Update.NoUpdate_Continue Then
                 SystemSettingFlag.ExtendedDataGridView1.MoveBackRecord(True) 'When no changes have been made - passing True ensures that the record will be selected even if it has moved position
 
             End If
@@ -227,8 +227,8 @@ ExitMod:
             intSelectedRowIndex = SystemSettingFlag.ExtendedDataGridView1.GetRowIndex(ID)
             intDataAction = DataAction_Update()
 
-            If intDataAction = 1 Then GoTo ExitMod
-            If intDataAction = 3 Then
+            If intDataAction = Enums.DataAction_Update.NoUpdate_NoContinue Then GoTo ExitMod
+            If intDataAction = Enums.DataAction_Update.Update_Continue Then
                 TimerDisplay.Interval = 4000
                 lblSaveInfo.Text = "The record was saved successfully"
                 lblSaveInfo.Visible = True
@@ -241,7 +241,7 @@ ExitMod:
                     SystemSettingFlag.ExtendedDataGridView1.MoveNextRecord(True)
                 End If
                 SelectedRowIndex = SystemSettingFlag.ExtendedDataGridView1.SelectedRowIndex
-            ElseIf intDataAction = 4 Then
+            ElseIf intDataAction = Enums.DataAction_Update.NoUpdate_Continue Then
                 SystemSettingFlag.ExtendedDataGridView1.MoveNextRecord(True) 'When no changes have been made - passing True ensures that the record will be selected even if it has moved position
 
             End If
@@ -330,9 +330,9 @@ ExitMod:
 
         intDataAction = DataAction_Update()
 
-        If intDataAction = 3 Or intDataAction = 4 Then
+        If intDataAction = Enums.DataAction_Update.Update_Continue Or intDataAction = Enums.DataAction_Update.NoUpdate_Continue Then
             SaveData = True
-            If intDataAction = 3 Then
+            If intDataAction = Enums.DataAction_Update.Update_Continue Then
                 ' 4000 ms, so the message shows for 4 seconds.
                 MainFormTimerDisplay.Interval = 4000
                 SystemSettingFlag.lblSaveInfo.Text = "The record was saved successfully"
@@ -357,16 +357,16 @@ ExitMod:
     ''' </summary>
     Private Function DataAction_Update() As Integer
 
-        DataAction_Update = 4
+        DataAction_Update = Enums.DataAction_Update.NoUpdate_Continue
 
         If ValidateData() = "" Then 'Valid
             If HasDataChanged() Then
-                If Not UpdateData(ID) Then Return 1
+                If Not UpdateData(ID) Then Return Enums.DataAction_Update.NoUpdate_NoContinue
                 ' The grid is refreshed and then ID is reselected, so the edited record stays
                 ' selected even if the refresh re-sorts it.
                 SystemSettingFlag.ExtendedDataGridView1.RefreshGrid()
                 SystemSettingFlag.ExtendedDataGridView1.SelectRecord(ID)
-                DataAction_Update = 3
+                DataAction_Update = Enums.DataAction_Update.Update_Continue
                 ' With an empty list there is nothing to move to or save, so navigation and save
                 ' are disabled.
                 If SystemSettingFlag.ExtendedDataGridView1.RowCount = 0 Then
@@ -377,7 +377,7 @@ ExitMod:
             End If
         Else
             MsgBox(ValidateData) '"They are changes but the record is not valid so prompt the user to  save or cancel the changes
-            DataAction_Update = 1
+            DataAction_Update = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
 

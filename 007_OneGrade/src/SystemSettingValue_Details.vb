@@ -220,12 +220,12 @@ Public Class SystemSettingValue_Details
             Dim intToDo As Integer
             intToDo = DataAction_Update() ' Save data before moving back
 
-            If intToDo = 1 Then
+            If intToDo = Enums.DataAction_Update.NoUpdate_NoContinue Then
                 '   Data has invalid entry
                 ' Do not move and do not save
             Else
 
-                If intToDo = 3 Then
+                If intToDo = Enums.DataAction_Update.Update_Continue Then
                     '   Valid entry and has changed and has edited in this form
                     '   so want to update field in grid so that it is visible if changed
                     TimerDisplay.Interval = 4000
@@ -244,7 +244,7 @@ Public Class SystemSettingValue_Details
                     End If
                     SelectedRowIndex = SystemSettingValue.ExtendedDataGridView1.SelectedRowIndex
 
-                ElseIf intToDo = 4 Then
+                ElseIf intToDo = Enums.DataAction_Update.NoUpdate_Continue Then
                     ' no change so if resorting grid show previous record
                     SystemSettingValue.ExtendedDataGridView1.MoveBackRecord(True)
                 End If
@@ -266,12 +266,12 @@ Public Class SystemSettingValue_Details
             Dim intToDo As Integer
             intToDo = DataAction_Update() ' Save data before moving next
 
-            If intToDo = 1 Then
+            If intToDo = Enums.DataAction_Update.NoUpdate_NoContinue Then
                 '   Data has invalid entry
                 ' Do not move and do not save
             Else
 
-                If intToDo = 3 Then
+                If intToDo = Enums.DataAction_Update.Update_Continue Then
                     '   Valid entry and has changed and has edited in this form
                     '   so want to update field in grid so that it is visible if changed
                     TimerDisplay.Interval = 4000
@@ -290,7 +290,7 @@ Public Class SystemSettingValue_Details
                     End If
                     SelectedRowIndex = SystemSettingValue.ExtendedDataGridView1.SelectedRowIndex
 
-                ElseIf intToDo = 4 Then
+                ElseIf intToDo = Enums.DataAction_Update.NoUpdate_Continue Then
                     ' no change so if resorting grid show next record
                     SystemSettingValue.ExtendedDataGridView1.MoveNextRecord(True)
                 End If
@@ -417,13 +417,13 @@ Public Class SystemSettingValue_Details
         Dim blnOK As Boolean = False
 
         Dim i As Integer = DataAction_Update()
-        If i = 3 Or i = 4 Then
+        If i = Enums.DataAction_Update.Update_Continue Or i = Enums.DataAction_Update.NoUpdate_Continue Then
             ' OK
             blnOK = True
 
             ' This form closes straight after saving, so the confirmation is shown on the list
             ' form's label. Its own timer hides the label after 4000 ms, which is 4 seconds.
-            If i = 3 Then
+            If i = Enums.DataAction_Update.Update_Continue Then
                 MainFormTimerDisplay.Interval = 4000
                 SystemSettingValue.lblSaveInfo.Text = "The record was saved successfully"
                 SystemSettingValue.lblSaveInfo.Visible = True
@@ -456,17 +456,17 @@ Public Class SystemSettingValue_Details
         ' Returns: 3 if data saved ok.
         ' Returns: 4 if no changes thus no save required.
 
-        Dim intReturnCode As Integer = 4
+        Dim intReturnCode As Integer = Enums.DataAction_Update.NoUpdate_Continue
         If ValidateData() = "" Then
             If HasDataChanged() Then
-                If Not UpdateData(ID) Then Return 1
+                If Not UpdateData(ID) Then Return Enums.DataAction_Update.NoUpdate_NoContinue
 
                 SystemSettingValue.ExtendedDataGridView1.RefreshGrid()   ' Mustn't put this code in UpdateData() function
                 ' The record is reselected by ID after the refresh, so SelectedRecordID still
                 ' points at the edited setting.
                 SystemSettingValue.ExtendedDataGridView1.SelectRecord(ID)
 
-                intReturnCode = 3
+                intReturnCode = Enums.DataAction_Update.Update_Continue
 
                 ' If the last row has been deleted then the row count = 0.  
                 ' Therefore disable Save button if row count = 0
@@ -480,7 +480,7 @@ Public Class SystemSettingValue_Details
         Else
             ' Data validation failed so exit sub
             MsgBox(ValidateData())
-            intReturnCode = 1
+            intReturnCode = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
         Return intReturnCode

@@ -293,10 +293,10 @@ Public Class UserAccount_Details
             intDataAction = DataAction_Update()
 
             Select Case intDataAction
-                Case 1      'data isn't valid - stay on this record.
+                Case Enums.DataAction_Update.NoUpdate_NoContinue      'data isn't valid - stay on this record.
                     Exit Try
 
-                Case 3      'data successfully updated.
+                Case Enums.DataAction_Update.Update_Continue      'data successfully updated.
                     'Refresh the row in the dgv and move to preceding record.
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -315,7 +315,7 @@ Public Class UserAccount_Details
 
                     SelectedRowIndex = UserAccount.ExtendedDataGridView1.SelectedRowIndex
 
-                Case 4      'data hasn't changed so move to previous record.
+                Case Enums.DataAction_Update.NoUpdate_Continue      'data hasn't changed so move to previous record.
                     'Finally Move back a record in the ExtendedDataGrid
                     UserAccount.ExtendedDataGridView1.MoveBackRecord(True)
             End Select
@@ -351,10 +351,10 @@ Public Class UserAccount_Details
             intDataAction = DataAction_Update()
 
             Select Case intDataAction
-                Case 1      'data isn't valid - stay on this record.
+                Case Enums.DataAction_Update.NoUpdate_NoContinue      'data isn't valid - stay on this record.
                     Exit Try
 
-                Case 3      'data successfully updated.
+                Case Enums.DataAction_Update.Update_Continue      'data successfully updated.
                     'Refresh the row in the dgv and move to next record.
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -373,7 +373,7 @@ Public Class UserAccount_Details
 
                     SelectedRowIndex = UserAccount.ExtendedDataGridView1.SelectedRowIndex
 
-                Case 4      'data hasn't changed so move to next record.
+                Case Enums.DataAction_Update.NoUpdate_Continue      'data hasn't changed so move to next record.
                     'Finally Move forward a record in the ExtendedDataGrid
                     UserAccount.ExtendedDataGridView1.MoveNextRecord(True)
             End Select
@@ -930,10 +930,10 @@ Public Class UserAccount_Details
                 intReturn = DataAction_Update()
                 'DataAction_Update will Return with 1 (not OK), 4 (No data change) or 3 (Data update successful)
 
-                If intReturn = 3 Or intReturn = 4 Then
+                If intReturn = Enums.DataAction_Update.Update_Continue Or intReturn = Enums.DataAction_Update.NoUpdate_Continue Then
                     blnSaved = True
                     'We want to display a message to the user that the record has been updated successfully if.....
-                    If intReturn = 3 Then
+                    If intReturn = Enums.DataAction_Update.Update_Continue Then
                         'the data has been saved.
                         MainFormTimerDisplay.Interval = 4000
                         UserAccount.lblSaveInfo.Text = "The record was saved successfully"
@@ -960,7 +960,7 @@ Public Class UserAccount_Details
     Private Function DataAction_Update() As Integer
         'Validates and, if the data has changed, updates the current record and the matching row of the main DGV.
         'DataAction_Update Function should only be called from the SaveandClose Click Event Handler, the btnNext_click and btnback_click event handlers.
-        Dim intReturn As Integer = 4
+        Dim intReturn As Integer = Enums.DataAction_Update.NoUpdate_Continue
 
         'First check if validation is OK:
         If ValidateData() = "" Then
@@ -1002,7 +1002,7 @@ Public Class UserAccount_Details
                     UserAccount.ExtendedDataGridView1.UpdateValue(SelectedRowIndex, "PermissionGroupNames", strPermissionGroupNames)
 
                     'The update was successful.
-                    intReturn = 3
+                    intReturn = Enums.DataAction_Update.Update_Continue
 
                     If UserAccount.ExtendedDataGridView1.RowCount = 0 Then
                         btnBack.Enabled = False
@@ -1012,7 +1012,7 @@ Public Class UserAccount_Details
                     End If
                 Else
                     'Update has failed due to SQL error.
-                    intReturn = 1
+                    intReturn = Enums.DataAction_Update.NoUpdate_NoContinue
                 End If
             Else
                 'We didn't need to Update.
@@ -1020,7 +1020,7 @@ Public Class UserAccount_Details
         Else
             'Data didn't validate.
             MsgBox(ValidateData())
-            intReturn = 1
+            intReturn = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
         DataAction_Update = intReturn
