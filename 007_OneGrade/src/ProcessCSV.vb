@@ -72,7 +72,7 @@ Public Class ProcessCSV
             Catch ex As Exception ' because it doesn't matter if it fails.
             End Try
 
-            writer.Write(LTrim(processedFile.ToString))
+            writer.Write(LTrim(processedFile))
             writer.Dispose()
 
             txtProcessedFileLocation.Visible = True
@@ -87,7 +87,7 @@ Public Class ProcessCSV
                     malFormedFile = Regex.Replace(malFormedFile, "(" & System.Environment.NewLine & ")*$", "")
                 Catch ex As Exception ' because it doesn't matter if it fails.
                 End Try
-                writer2.Write(LTrim(malFormedFile.ToString))
+                writer2.Write(LTrim(malFormedFile))
                 writer2.Dispose()
                 lblMalformed.Visible = True
                 lblMalformed.Text = "There were rows in the source file that could not be processed." & Chr(13) & Chr(10) +

@@ -53,7 +53,7 @@ Public Class QualificationLearningAimMapping
             Dim strCourseCode As String = ExtendedDataGridView1.SelectedCellValue(lngRowIndex, "CourseCode")
             ' Single quotes are doubled so a WholeQualID containing ' stays inside the SQL string
             ' literal.
-            Dim lngQualificationID As Integer = SQLData.GetSingleSQLIntegerValue("SELECT ID FROM QualificationLookup WHERE WholeQualID = '" & strWholeQualID.ToString.Replace("'", "''") & "'")
+            Dim lngQualificationID As Integer = SQLData.GetSingleSQLIntegerValue("SELECT ID FROM QualificationLookup WHERE WholeQualID = '" & strWholeQualID.Replace("'", "''") & "'")
 
             ' Nothing happens unless the selected record ID is positive.
             If lngTableID > 0 Then
