@@ -633,7 +633,6 @@ Partial Public Class ImportData
                         If ImportID = 1 Or _
                            ImportID = 2 Or _
                            ImportID = 17 Then
-                            'Issue 27421: 
                             ' It should not even be an issue as with a file in the new reporting period, then we should only need to recreate/populate tables 
                             ' for that Academic Year, as none of the other AYids should have been affected.  
                             ' The only reason we might need to worry about other AY ids is if we had imported a past file, 
