@@ -38,7 +38,7 @@ Public Class EntryLearningAimType
         Try
             ' FormMode is set to 1 before the details form opens; FormMode is public so other
             ' forms can read it.
-            mFormMode = 1
+            mFormMode = Enums.FormMode.NewForm
             FormHandler.OpenForm(Me, "EntryLearningAimType_Details")
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)

@@ -39,7 +39,7 @@ Public Class EntryLearningAimTypeGrade
         Try
             ' FormMode is set to 1 before the details form opens; FormMode is public so other
             ' forms can read it.
-            mFormMode = 1
+            mFormMode = Enums.FormMode.NewForm
             FormHandler.OpenForm(Me, "EntryLearningAimTypeGrade_Details")
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)

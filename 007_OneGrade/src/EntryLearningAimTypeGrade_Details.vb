@@ -42,7 +42,7 @@ Public Class EntryLearningAimTypeGrade_Details
             Show()
             ' The parent grid form's FormMode chooses Insert (1) or Edit. Every close path that is
             ' allowed resets it to Edit.
-            If EntryLearningAimTypeGrade.FormMode = 1 Then
+            If EntryLearningAimTypeGrade.FormMode = FormMode.Insert Then
                 DataAction = FormMode.Insert
                 btnBack.Visible = False
                 btnNext.Visible = False

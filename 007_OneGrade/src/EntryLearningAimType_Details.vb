@@ -17,13 +17,13 @@ Public Class EntryLearningAimType_Details
             Me.Show()
             ' FormMode 1 is add mode (DataAction 1, insert) and hides navigation; any other value
             ' is edit mode (DataAction 2, update) and hides Add Another.
-            If EntryLearningAimType.FormMode = 1 Then
-                DataAction = 1
+            If EntryLearningAimType.FormMode = Enums.FormMode.NewForm Then
+                DataAction = Enums.DataAction.INSERT
                 btnBack.Visible = False
                 btnNext.Visible = False
                 txtTitle.Focus()
             Else
-                DataAction = 2
+                DataAction = Enums.DataAction.UPDATE
                 btnAddAnother.Visible = False
                 SelectedRowIndex = EntryLearningAimType.ExtendedDataGridView1.SelectedRowIndex
                 ID = EntryLearningAimType.ExtendedDataGridView1.SelectedRecordID
@@ -110,19 +110,19 @@ Public Class EntryLearningAimType_Details
                     'The record has changed!  Close Anyway?
                     If MsgBox("Are you sure you wish to close?", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         EntryLearningAimType.Enabled = True
-                        EntryLearningAimType.FormMode = 2
+                        EntryLearningAimType.FormMode = Enums.FormMode.EditForm
                     Else
                         e.Cancel = True
                     End If
                 Else
                     'No change so close the form
                     EntryLearningAimType.Enabled = True
-                    EntryLearningAimType.FormMode = 2
+                    EntryLearningAimType.FormMode = Enums.FormMode.EditForm
                 End If
             Else
                 'Data has been saved, so close
                 EntryLearningAimType.Enabled = True
-                EntryLearningAimType.FormMode = 2
+                EntryLearningAimType.FormMode = Enums.FormMode.EditForm
             End If
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
@@ -341,8 +341,8 @@ Public Class EntryLearningAimType_Details
         Try
             If SaveData() = True Then
                 EntryLearningAimType.Enabled = True
-                EntryLearningAimType.FormMode = 2
-                If DataAction = 1 Then
+                EntryLearningAimType.FormMode = Enums.FormMode.EditForm
+                If DataAction = Enums.DataAction.INSERT Then
                     'Clear controls ready for next entry
                     txtTitle.Text = ""
                     chkGCSE.Checked = False
@@ -389,7 +389,7 @@ Public Class EntryLearningAimType_Details
     Private Function SaveData() As Boolean
         Dim blnDataSaved As Boolean = False
         Select Case DataAction
-            Case 1
+            Case Enums.DataAction.INSERT
                 If ValidateData() = "" Then
                     ID = InsertData()
                     If ID > 0 Then
@@ -406,7 +406,7 @@ Public Class EntryLearningAimType_Details
                 Else
                     MsgBox(ValidateData)
                 End If
-            Case 2
+            Case Enums.DataAction.UPDATE
                 Dim result As Integer = DataAction_Update()
                 ' Result 4 (nothing changed) still counts as saved, so the form closes, but
                 ' without the save message.

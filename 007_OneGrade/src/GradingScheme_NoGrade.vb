@@ -45,7 +45,7 @@ Public Class GradingScheme_NoGrade
         Try
             ' FormMode exposes this value, and nothing in this class resets it, so it stays 1
             ' after the details form closes.
-            mFormMode = 1  'add
+            mFormMode = Enums.FormMode.NewForm  'add
             FormHandler.OpenForm(Me, "GradingScheme_NoGrade_Details")
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)

@@ -60,7 +60,7 @@ Public Class InYearGradeEffort
     End Sub
     Private Sub btnNew_Click(sender As Object, e As EventArgs) Handles btnNew.Click
         Try
-            mFormMode = 1
+            mFormMode = Enums.FormMode.NewForm
             FormHandler.OpenForm(Me, "InYearGradeEffort_Details")
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)

@@ -33,12 +33,12 @@ Public Class InYearGradeEffort_Details
             ' The form is shown first because Focus has no effect on a control that is not yet
             ' visible.
             Me.Show()
-            If InYearGradeEffort.FormMode = 1 Then
-                DataAction = 1
+            If InYearGradeEffort.FormMode = Enums.FormMode.NewForm Then
+                DataAction = Enums.DataAction.INSERT
                 btnBack.Visible = False : btnNext.Visible = False
                 txtDescription.Focus()
             Else
-                DataAction = 2
+                DataAction = Enums.DataAction.UPDATE
                 btnAddAnother.Visible = False : SelectedRowIndex = InYearGradeEffort.ExtendedDataGridView1.SelectedRowIndex
                 ID = InYearGradeEffort.ExtendedDataGridView1.SelectedRecordID : LoadData(ID) : btnCancel.Focus()
             End If
@@ -93,13 +93,13 @@ Public Class InYearGradeEffort_Details
             If Not m_DataSaved Then
                 If HasDataChanged() Then
                     If MsgBox("Are you sure you wish to close?", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                        InYearGradeEffort.Enabled = True : InYearGradeEffort.FormMode = 2 'Not in edit mode, so reset form to readonly.
+                        InYearGradeEffort.Enabled = True : InYearGradeEffort.FormMode = Enums.FormMode.EditForm 'Not in edit mode, so reset form to readonly.
                     Else
                         e.Cancel = True
                     End If
-                Else : InYearGradeEffort.Enabled = True : InYearGradeEffort.FormMode = 2 'Not in edit mode, so reset form to readonly.
+                Else : InYearGradeEffort.Enabled = True : InYearGradeEffort.FormMode = Enums.FormMode.EditForm 'Not in edit mode, so reset form to readonly.
                 End If
-            Else : InYearGradeEffort.Enabled = True : InYearGradeEffort.FormMode = 2 'Not in edit mode, so reset form to readonly.
+            Else : InYearGradeEffort.Enabled = True : InYearGradeEffort.FormMode = Enums.FormMode.EditForm 'Not in edit mode, so reset form to readonly.
             End If
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
@@ -309,9 +309,9 @@ Public Class InYearGradeEffort_Details
     Private Sub btnSaveandClose_Click(sender As Object, e As EventArgs) Handles btnSaveandClose.Click
         Try
             If SaveData() Then
-                InYearGradeEffort.Enabled = True : InYearGradeEffort.FormMode = 2 'Not in edit mode, so reset form to readonly.
+                InYearGradeEffort.Enabled = True : InYearGradeEffort.FormMode = Enums.FormMode.EditForm 'Not in edit mode, so reset form to readonly.
                 ' Clearing the fields also makes HasDataChanged false for the closing check.
-                If DataAction = 1 Then 'User was inserting a record, so reset the fields
+                If DataAction = Enums.DataAction.INSERT Then 'User was inserting a record, so reset the fields
                     txtDescription.Text = ""
                     txtOrderBy.Text = ""
                     chkObsolete.Checked = False
@@ -355,7 +355,7 @@ Public Class InYearGradeEffort_Details
         'Step 1 - High level logic
         SaveData = False
         Select Case DataAction
-            Case 1 'Insert
+            Case Enums.DataAction.INSERT 'Insert
                 If ValidateData() = "" Then
                     ID = InsertData()
                     If ID > 0 Then 'We have a new record
@@ -364,7 +364,7 @@ Public Class InYearGradeEffort_Details
                     End If
                 Else : MsgBox(ValidateData())
                 End If
-            Case 2 'Update
+            Case Enums.DataAction.UPDATE 'Update
                 Dim intResult As Integer = DataAction_Update()
                 If intResult = 3 Or intResult = 4 Then
                     ' In a single-line If, every colon-separated statement after Then is
