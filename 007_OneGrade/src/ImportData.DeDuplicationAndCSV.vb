@@ -39,34 +39,34 @@ Partial Public Class ImportData
                                     ' duplicate data was found, select it to remove the duplicate data
                                     Dim stuid As String = ""
                                     Dim autid As String = ""
-                                    Dim AdmCommon As Integer = 0
+                                    Dim mdtRow As Integer = 0
                                     Dim firstoccurrance As Boolean = False
                                     Dim dupRow As Integer = 0
                                     For dupRow = 0 To dupdt.Rows.Count - 1 Step +1
                                         stuid = dupdt.Rows(dupRow).Item(0).ToString
                                         autid = dupdt.Rows(dupRow).Item(1).ToString
                                         firstoccurrance = False
-                                        For AdmCommon = 0 To mdt.Rows.Count - 1 Step +1
+                                        For mdtRow = 0 To mdt.Rows.Count - 1 Step +1
                                             ' The dupdt keys sit at columns 0 and 1, while the
                                             ' matching mdt keys sit one place to the right, at
                                             ' columns 1 and 2. Keys are compared as text and are
                                             ' case-sensitive. The first matching row is kept and
                                             ' every later match is removed.
-                                            If mdt.Rows.Item(AdmCommon).Item(1).ToString = stuid And mdt.Rows.Item(AdmCommon).Item(2).ToString = autid And firstoccurrance = False Then
+                                            If mdt.Rows.Item(mdtRow).Item(1).ToString = stuid And mdt.Rows.Item(mdtRow).Item(2).ToString = autid And firstoccurrance = False Then
                                                 firstoccurrance = True
-                                            ElseIf mdt.Rows.Item(AdmCommon).Item(1).ToString = stuid And mdt.Rows.Item(AdmCommon).Item(2).ToString = autid And firstoccurrance = True Then
-                                                mdt.Rows.RemoveAt(AdmCommon)
+                                            ElseIf mdt.Rows.Item(mdtRow).Item(1).ToString = stuid And mdt.Rows.Item(mdtRow).Item(2).ToString = autid And firstoccurrance = True Then
+                                                mdt.Rows.RemoveAt(mdtRow)
                                                 ' RemoveAt shifts every later row up by one, so the
                                                 ' index is stepped back to re-examine the row that
                                                 ' has moved into this slot.
-                                                AdmCommon = AdmCommon - 1
+                                                mdtRow = mdtRow - 1
                                             End If
                                             ' The For bound was fixed when the loop began, so once
                                             ' rows are removed the index could run past the end of
                                             ' the shrunken table. Stopping after the last current
                                             ' row has been checked prevents that. With an empty
                                             ' mdt the loop body never runs.
-                                            If AdmCommon = mdt.Rows.Count - 1 Then
+                                            If mdtRow = mdt.Rows.Count - 1 Then
                                                 Exit For
                                             End If
                                         Next
@@ -81,7 +81,7 @@ Partial Public Class ImportData
                                     Dim SDATE As String = ""
                                     Dim TpIn As String = ""
                                     Dim DDaw As String = ""
-                                    Dim AcmdCom As Integer = 0
+                                    Dim mdtRow As Integer = 0
                                     Dim firstOccur As Boolean = False
                                     Dim dupRow As Integer = 0
                                     For dupRow = 0 To dupdt.Rows.Count - 1 Step +1
@@ -96,29 +96,29 @@ Partial Public Class ImportData
                                         ' part must match its text exactly.
                                         DDaw = Replace(dupdt.Rows(dupRow).Item(5).ToString, " 00:00:00", "")
                                         firstOccur = False
-                                        For AcmdCom = 0 To mdt.Rows.Count - 1 Step +1
+                                        For mdtRow = 0 To mdt.Rows.Count - 1 Step +1
                                             ' mdt column 6 takes no part in this match. The award
                                             ' date is compared from mdt column 7 against dupdt
                                             ' column 5.
-                                            If mdt.Rows.Item(AcmdCom).Item(1).ToString = StudentRef And
-                                mdt.Rows.Item(AcmdCom).Item(2).ToString = AYID And
-                                mdt.Rows.Item(AcmdCom).Item(3).ToString = SRID And
-                                mdt.Rows.Item(AcmdCom).Item(4).ToString = SDATE And
-                                mdt.Rows.Item(AcmdCom).Item(5).ToString = TpIn And
-                                Replace(mdt.Rows.Item(AcmdCom).Item(7).ToString, " 00:00:00", "") = DDaw And
+                                            If mdt.Rows.Item(mdtRow).Item(1).ToString = StudentRef And
+                                mdt.Rows.Item(mdtRow).Item(2).ToString = AYID And
+                                mdt.Rows.Item(mdtRow).Item(3).ToString = SRID And
+                                mdt.Rows.Item(mdtRow).Item(4).ToString = SDATE And
+                                mdt.Rows.Item(mdtRow).Item(5).ToString = TpIn And
+                                Replace(mdt.Rows.Item(mdtRow).Item(7).ToString, " 00:00:00", "") = DDaw And
                                 firstOccur = False Then
                                                 firstOccur = True
-                                            ElseIf mdt.Rows.Item(AcmdCom).Item(1).ToString = StudentRef And
-                                mdt.Rows.Item(AcmdCom).Item(2).ToString = AYID And
-                                mdt.Rows.Item(AcmdCom).Item(3).ToString = SRID And
-                                mdt.Rows.Item(AcmdCom).Item(4).ToString = SDATE And
-                                mdt.Rows.Item(AcmdCom).Item(5).ToString = TpIn And
-                                Replace(mdt.Rows.Item(AcmdCom).Item(7).ToString, " 00:00:00", "") = DDaw And
+                                            ElseIf mdt.Rows.Item(mdtRow).Item(1).ToString = StudentRef And
+                                mdt.Rows.Item(mdtRow).Item(2).ToString = AYID And
+                                mdt.Rows.Item(mdtRow).Item(3).ToString = SRID And
+                                mdt.Rows.Item(mdtRow).Item(4).ToString = SDATE And
+                                mdt.Rows.Item(mdtRow).Item(5).ToString = TpIn And
+                                Replace(mdt.Rows.Item(mdtRow).Item(7).ToString, " 00:00:00", "") = DDaw And
                                 firstOccur = True Then
-                                                mdt.Rows.RemoveAt(AcmdCom)
-                                                AcmdCom = AcmdCom - 1
+                                                mdt.Rows.RemoveAt(mdtRow)
+                                                mdtRow = mdtRow - 1
                                             End If
-                                            If AcmdCom = mdt.Rows.Count - 1 Then
+                                            If mdtRow = mdt.Rows.Count - 1 Then
                                                 Exit For
                                             End If
                                         Next
@@ -309,29 +309,29 @@ Partial Public Class ImportData
 
                                     'So values are (STU | RAI)
 
-                                    Dim GsVar As String = ""
-                                    Dim HsVar As String = ""
+                                    Dim firstKey As String = ""
+                                    Dim secondKey As String = ""
 
-                                    Dim PSCount As Integer = 0
-                                    Dim MaVar As Boolean = False
+                                    Dim mdtRow As Integer = 0
+                                    Dim firstFound As Boolean = False
 
-                                    Dim SCount As Integer = 0
+                                    Dim dupRow As Integer = 0
 
-                                    For SCount = 0 To dupdt.Rows.Count - 1
-                                        GsVar = dupdt.Rows(SCount).Item(0).ToString
-                                        HsVar = dupdt.Rows(SCount).Item(1).ToString
-                                        MaVar = False
-                                        For PSCount = 0 To mdt.Rows.Count - 1   'Loop through the mdt version of the world
-                                            If mdt.Rows.Item(PSCount).Item(1).ToString = GsVar And mdt.Rows.Item(PSCount).Item(2).ToString = HsVar And MaVar = False Then
-                                                MaVar = True    'We found a duplicate, so set the flag to detect another one
-                                            ElseIf mdt.Rows.Item(PSCount).Item(1).ToString = GsVar And mdt.Rows.Item(PSCount).Item(2).ToString = HsVar And MaVar = True Then
+                                    For dupRow = 0 To dupdt.Rows.Count - 1
+                                        firstKey = dupdt.Rows(dupRow).Item(0).ToString
+                                        secondKey = dupdt.Rows(dupRow).Item(1).ToString
+                                        firstFound = False
+                                        For mdtRow = 0 To mdt.Rows.Count - 1   'Loop through the mdt version of the world
+                                            If mdt.Rows.Item(mdtRow).Item(1).ToString = firstKey And mdt.Rows.Item(mdtRow).Item(2).ToString = secondKey And firstFound = False Then
+                                                firstFound = True    'We found a duplicate, so set the flag to detect another one
+                                            ElseIf mdt.Rows.Item(mdtRow).Item(1).ToString = firstKey And mdt.Rows.Item(mdtRow).Item(2).ToString = secondKey And firstFound = True Then
                                                 'We found another duplicate, the first was skipped so REMOVE this one
-                                                mdt.Rows.RemoveAt(PSCount)
-                                                PSCount = PSCount - 1
+                                                mdt.Rows.RemoveAt(mdtRow)
+                                                mdtRow = mdtRow - 1
                                             End If
-                                            If PSCount = mdt.Rows.Count - 1 Then
+                                            If mdtRow = mdt.Rows.Count - 1 Then
                                                 'We have reached the end of the data to check
-                                                'so exit out of this SCount loop and and proceed to the next GsVar
+                                                'so exit out of this dupRow loop and and proceed to the next firstKey
                                                 Exit For
                                             End If
                                         Next
@@ -344,38 +344,38 @@ Partial Public Class ImportData
                                     'All values are (STU | MRN)
                                     'We remove the case and ensure key fields are filled (just in case)
 
-                                    Dim GsVar As String = ""
-                                    Dim HsVar As String = ""
+                                    Dim firstKey As String = ""
+                                    Dim secondKey As String = ""
 
-                                    Dim PSCount As Integer = 0
-                                    Dim MaVar As Boolean = False
+                                    Dim mdtRow As Integer = 0
+                                    Dim firstFound As Boolean = False
 
-                                    Dim SCount As Integer = 0
+                                    Dim dupRow As Integer = 0
 
                                     'Step 1 - Deal with instance when STUMODULERESULT is entered more than ONCE for an AIM
 
-                                    For SCount = 0 To dupdt.Rows.Count - 1
+                                    For dupRow = 0 To dupdt.Rows.Count - 1
                                         ' Step 1 keys on dupdt column 0 alone against mdt column
                                         ' 1, ignoring case. Any row that shares this one value
                                         ' with an earlier row is removed, whatever its other
                                         ' column holds.
-                                        GsVar = dupdt.Rows(SCount).Item(0).ToString.ToLower
-                                        MaVar = False
-                                        Dim Qsz = mdt.Rows.Count
+                                        firstKey = dupdt.Rows(dupRow).Item(0).ToString.ToLower
+                                        firstFound = False
+                                        Dim mdtCount = mdt.Rows.Count
                                         ' A blank key is skipped, so rows with an empty value here
                                         ' are never removed in this step.
-                                        If Len(GsVar) > 0 Then
-                                            For PSCount = 0 To Qsz - 1   'Loop through the mdt version of the world
-                                                If mdt.Rows.Item(PSCount).Item(1).ToString.ToLower = GsVar And MaVar = False Then
+                                        If Len(firstKey) > 0 Then
+                                            For mdtRow = 0 To mdtCount - 1   'Loop through the mdt version of the world
+                                                If mdt.Rows.Item(mdtRow).Item(1).ToString.ToLower = firstKey And firstFound = False Then
                                                     'Found duplicate
-                                                    MaVar = True
-                                                ElseIf mdt.Rows.Item(PSCount).Item(1).ToString.ToLower = GsVar And MaVar = True Then
+                                                    firstFound = True
+                                                ElseIf mdt.Rows.Item(mdtRow).Item(1).ToString.ToLower = firstKey And firstFound = True Then
                                                     'Found a sceond duplicate
-                                                    mdt.Rows.RemoveAt(PSCount)
-                                                    PSCount = PSCount - 1
+                                                    mdt.Rows.RemoveAt(mdtRow)
+                                                    mdtRow = mdtRow - 1
                                                 End If
 
-                                                If PSCount = mdt.Rows.Count - 1 Then
+                                                If mdtRow = mdt.Rows.Count - 1 Then
                                                     Exit For
                                                 End If
 
@@ -386,27 +386,27 @@ Partial Public Class ImportData
                                     'Step2 - Deal with situation where someone may be trying to load more than one
                                     'MinResult for a given MODULE_NAME.  We are only loading one!
 
-                                    MaVar = False
-                                    For SCount = 0 To dupdt.Rows.Count - 1
+                                    firstFound = False
+                                    For dupRow = 0 To dupdt.Rows.Count - 1
                                         ' Step 2 does the same with dupdt column 1 against mdt
                                         ' column 2 alone, again ignoring case and skipping blank
                                         ' keys. After both steps, each non-blank value in either
                                         ' column appears at most once.
-                                        HsVar = dupdt.Rows(SCount).Item(1).ToString.ToLower
-                                        MaVar = False
-                                        Dim Qsz = mdt.Rows.Count
-                                        If Len(HsVar) > 0 Then
-                                            For PSCount = 0 To Qsz - 1   'Loop through the mdt version of the world
-                                                If mdt.Rows.Item(PSCount).Item(2).ToString.ToLower = HsVar And MaVar = False Then
+                                        secondKey = dupdt.Rows(dupRow).Item(1).ToString.ToLower
+                                        firstFound = False
+                                        Dim mdtCount = mdt.Rows.Count
+                                        If Len(secondKey) > 0 Then
+                                            For mdtRow = 0 To mdtCount - 1   'Loop through the mdt version of the world
+                                                If mdt.Rows.Item(mdtRow).Item(2).ToString.ToLower = secondKey And firstFound = False Then
                                                     'Found duplicate
-                                                    MaVar = True
-                                                ElseIf mdt.Rows.Item(PSCount).Item(2).ToString.ToLower = HsVar And MaVar = True Then
+                                                    firstFound = True
+                                                ElseIf mdt.Rows.Item(mdtRow).Item(2).ToString.ToLower = secondKey And firstFound = True Then
                                                     'Found a sceond duplicate
-                                                    mdt.Rows.RemoveAt(PSCount)
-                                                    PSCount = PSCount - 1
+                                                    mdt.Rows.RemoveAt(mdtRow)
+                                                    mdtRow = mdtRow - 1
                                                 End If
 
-                                                If PSCount = mdt.Rows.Count - 1 Then
+                                                If mdtRow = mdt.Rows.Count - 1 Then
                                                     Exit For
                                                 End If
 
