@@ -517,11 +517,11 @@ Partial Public Class EngMatImportData
                 If (IIf(String.IsNullOrWhiteSpace(r.Cells(i).Value.ToString), "", Trim(r.Cells(i).Value.ToString))).Contains("(!)") = True Then
                     r.Cells(i).Style.BackColor = Color.Red
                     r.Cells(i).Style.ForeColor = Color.White
-                    Dim u As Integer = InStr(1, Trim(Trim(r.Cells(i).Value)).ToUpper, "(!)", CompareMethod.Text) + 3
-                    Dim z = Mid(Trim(r.Cells(i).Value).ToString, u)
-                    Dim w = Trim(Mid(Trim(r.Cells(i).Value).ToString, 1, u - 4))
-                    r.Cells(i).ToolTipText = z
-                    r.Cells(i).Value = w
+                    Dim alertsubstringStartPos As Integer = InStr(1, Trim(Trim(r.Cells(i).Value)).ToUpper, "(!)", CompareMethod.Text) + 3
+                    Dim strTooltip = Mid(Trim(r.Cells(i).Value).ToString, alertsubstringStartPos)
+                    Dim strValue = Trim(Mid(Trim(r.Cells(i).Value).ToString, 1, alertsubstringStartPos - 4))
+                    r.Cells(i).ToolTipText = strTooltip
+                    r.Cells(i).Value = strValue
                 End If
             Next
         Next

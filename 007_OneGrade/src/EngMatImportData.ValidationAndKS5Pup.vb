@@ -68,13 +68,13 @@ Partial Public Class EngMatImportData
         End Try
 
 
-        Dim R As Integer = 1
+        Dim nextID As Integer = 1
         Dim CC As Integer = 0
 
         ' IDs come back from the query as 0 and are renumbered here from 1 in sheet order.
         For CC = 0 To dt.Rows.Count - 1
-            dt.Rows(CC).Item("ID") = R
-            R = R + 1
+            dt.Rows(CC).Item("ID") = nextID
+            nextID = nextID + 1
         Next
 
         numberOfColumns = ImportSpec.Count ' number of columns that I want

@@ -72,28 +72,28 @@ Public Class Home
             'Application Version
             lblGUIVersion.Text = Application.ProductVersion.ToString
 
-            Dim c As DBConnectionString = New DBConnectionString
-            If c.ConnectionOK Then
+            Dim dbc As DBConnectionString = New DBConnectionString
+            If dbc.ConnectionOK Then
                 lblDBConnection.Text = "OK"
             Else
                 lblDBConnection.Text = "Cannot connect to database.  Please use System Maintenance | Database Configuration from the main menu."
             End If
 
             'Database Name
-            If c.ConnectionOK Then
-                Dim g As String = SystemChecks.DatabaseCheck()
-                If Len(g) > 0 Then
-                    lblDBName.Text = g
+            If dbc.ConnectionOK Then
+                Dim strDatabaseCheck As String = SystemChecks.DatabaseCheck()
+                If Len(strDatabaseCheck) > 0 Then
+                    lblDBName.Text = strDatabaseCheck
                     ' Stopping here leaves the version and licence labels with their previous
                     ' text, which is "text" and " " on first load.
                     Exit Sub
                 Else
-                    lblDBName.Text = c.DatabaseName
+                    lblDBName.Text = dbc.DatabaseName
                 End If
 
                 'Database Version
-                Dim v As String = SystemChecks.DBVersion()
-                lblDBVersion.Text = v
+                Dim strDBVersion As String = SystemChecks.DBVersion()
+                lblDBVersion.Text = strDBVersion
 
                 'Licence Key
                 Dim h As String = (SystemChecks.LicenceCheck)
