@@ -213,8 +213,7 @@ Public Class EngMatInYear_Details
     End Sub
 
     Private Function ValidateData() As String
-        Dim strMessage As String = ""
-        Return strMessage
+        Return ""
     End Function
     ''' <summary>
     ''' Checks all twelve points, including those hidden by showHidetxtFields, so a hidden box still

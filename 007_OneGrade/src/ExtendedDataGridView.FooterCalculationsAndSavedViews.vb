@@ -314,7 +314,6 @@ Partial Public Class ExtendedDataGridView
 
     Private Sub btnFilter_Click(sender As Object, e As EventArgs) Handles btnFilter.Click
         Try
-            Dim tmp = filterlistarray
             ' The dialog is given the current filter and sort arrays so it opens with the filter
             ' in force.
             Dim filterdetailsform As New FilterDetails(Me.ParentForm, mDataViewName, mColumnArrayListName, filterlistarray, sortorderarray)
