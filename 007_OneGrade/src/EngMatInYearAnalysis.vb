@@ -613,9 +613,9 @@ Public Class EngMatInYearAnalysis
             End Using
 
 
-            ' English is the default subject, despite the variable name.
-            Dim CurrentAcademicYear As String = "English"
-            cboEngMat.SelectedValue = CurrentAcademicYear
+            ' English is the default subject.
+            Dim DefaultEngMatType As String = "English"
+            cboEngMat.SelectedValue = DefaultEngMatType
 
         Catch ex As Exception
             Dim msg As String = "There was a problem connecting to the SQL Server Database." & vbCrLf _

@@ -876,27 +876,27 @@ Public Class Est_Act_VAAnalysis
         'Find the previous academic years by subtracting from the selected year's AcademicYearNo.
         Dim strPrevAcYr As String
         Dim strPrevAcYr2 As String
-        Dim strPrevAcYr3 As String
-        ' Despite its name, this holds the selected year itself. The three lookups find the years
+        Dim strSelectedAcYrID As String
+        ' This holds the selected year itself. The three lookups find the years
         ' whose AcademicYearNo is 1, 2 and 3 lower.
-        strPrevAcYr3 = cboAcademicYearID.SelectedValue.ToString
+        strSelectedAcYrID = cboAcademicYearID.SelectedValue.ToString
 
         ' The example assumes AcademicYearNo values run one apart per year. If the selected year
         ' has AcademicYearNo 20, the headers use the IDs for numbers 19, 18 and 17. With no row
         ' for a number, that header has no year in it.
         strPrevAcYr = SQLData.GetSingleSQLStringValue("SELECT AcademicYear.AcademicYearID FROM AcademicYear
-                                                    WHERE AcademicYear.AcademicYearNo = (SELECT AcademicYearNo - 1 FROM AcademicYear WHERE AcademicYearID = '" & Replace(strPrevAcYr3, "'", "''") & "')")
+                                                    WHERE AcademicYear.AcademicYearNo = (SELECT AcademicYearNo - 1 FROM AcademicYear WHERE AcademicYearID = '" & Replace(strSelectedAcYrID, "'", "''") & "')")
 
         strPrevAcYr2 = SQLData.GetSingleSQLStringValue("SELECT AcademicYear.AcademicYearID FROM AcademicYear
-                                                    WHERE AcademicYear.AcademicYearNo = (SELECT AcademicYearNo - 2 FROM AcademicYear WHERE AcademicYearID = '" & Replace(strPrevAcYr3, "'", "''") & "')")
+                                                    WHERE AcademicYear.AcademicYearNo = (SELECT AcademicYearNo - 2 FROM AcademicYear WHERE AcademicYearID = '" & Replace(strSelectedAcYrID, "'", "''") & "')")
 
         Dim strAcYrMinusThree As String = SQLData.GetSingleSQLStringValue("SELECT AcademicYear.AcademicYearID FROM AcademicYear
-                                                    WHERE AcademicYear.AcademicYearNo = (SELECT AcademicYearNo - 3 FROM AcademicYear WHERE AcademicYearID = '" & Replace(strPrevAcYr3, "'", "''") & "')")
+                                                    WHERE AcademicYear.AcademicYearNo = (SELECT AcademicYearNo - 3 FROM AcademicYear WHERE AcademicYearID = '" & Replace(strSelectedAcYrID, "'", "''") & "')")
 
         arrL2(0).Add("EstPoints_L3VAStu")
-        arrL2(0).Add("Est (" & strPrevAcYr3 & ") (Final)")
+        arrL2(0).Add("Est (" & strSelectedAcYrID & ") (Final)")
         arrL2(1).Add("EstGrade_L3VAStu")
-        arrL2(1).Add("Est G (" & strPrevAcYr3 & ") (Final)")
+        arrL2(1).Add("Est G (" & strSelectedAcYrID & ") (Final)")
         arrL2(2).Add("EstPoints_AcYrMin1")
         arrL2(2).Add("Est (" & strPrevAcYr & ")")
         arrL2(3).Add("EstPoints_AcYrMin2")
@@ -920,11 +920,11 @@ Public Class Est_Act_VAAnalysis
         arrL2(10).Add("Est G+ (<=" & strAcYrMinusThree & ")")
 
         arrL2(11).Add("ActPoints_L3VAStu")
-        arrL2(11).Add("Act (" & strPrevAcYr3 & ") (Final)")
+        arrL2(11).Add("Act (" & strSelectedAcYrID & ") (Final)")
         arrL2(12).Add("ActGrade_L3VAStu")
-        arrL2(12).Add("Act G (" & strPrevAcYr3 & ") (Final)")
+        arrL2(12).Add("Act G (" & strSelectedAcYrID & ") (Final)")
         arrL2(13).Add("VAScore_L3VAStu")
-        arrL2(13).Add("VA (" & strPrevAcYr3 & ") (Final)")
+        arrL2(13).Add("VA (" & strSelectedAcYrID & ") (Final)")
 
         arrL2(14).Add("EnrolmentUserDefinedString1")
         ' The header is the user defined display name. When that name is empty, the column is
@@ -957,13 +957,13 @@ Public Class Est_Act_VAAnalysis
         'Code for Est Grade/Points (AcYr) VA (AcYR)
         arrL2(26).Add("EstPoints_AcYr")
         ' The in-year columns use the selected year, not the current calendar year.
-        arrL2(26).Add("Est (" & strPrevAcYr3 & ")")
+        arrL2(26).Add("Est (" & strSelectedAcYrID & ")")
         arrL2(27).Add("EstGrade_AcYr")
-        arrL2(27).Add("Est G (" & strPrevAcYr3 & ")")
+        arrL2(27).Add("Est G (" & strSelectedAcYrID & ")")
         arrL2(28).Add("EstGradeInflated_AcYr")
-        arrL2(28).Add("Est G+ (" & strPrevAcYr3 & ")")
+        arrL2(28).Add("Est G+ (" & strSelectedAcYrID & ")")
         arrL2(29).Add("EnrolmentGradeVAScore_vs_AcYr")
-        arrL2(29).Add("Enrol VA (" & strPrevAcYr3 & ")")
+        arrL2(29).Add("Enrol VA (" & strSelectedAcYrID & ")")
 
         'Additional User Defined Fields
         'Enrolment
