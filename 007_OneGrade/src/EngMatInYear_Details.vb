@@ -331,10 +331,10 @@ Public Class EngMatInYear_Details
             ' it to decide which argument MoveBackRecord gets.
             Dim orig_RowIndex As Integer = EngMatInYear.ExtendedDataGridView1.GetRowIndex(Me.ID)
             Select Case DataAction_Update()
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     'Invalid data
                     Exit Sub
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
                     'Valid data - updated successfully
                     'Refresh the row in the main grid
                     Me.TimerDisplay.Interval = 4000
@@ -357,7 +357,7 @@ Public Class EngMatInYear_Details
                     Me.SelectedRowIndex = EngMatInYear.ExtendedDataGridView1.SelectedRowIndex
 
                 ' With nothing changed, the main grid simply moves to the previous record.
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     'Data not changed - navigate to the previous record in the main display
                     EngMatInYear.ExtendedDataGridView1.MoveBackRecord(True)
             End Select
@@ -385,10 +385,10 @@ Public Class EngMatInYear_Details
 
             ' For result 1 nothing is saved, the grid does not move and the edits stay on screen.
             Select Case DataAction_Update()
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     'Invalid data
                     Exit Sub
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
                     'Valid data - updated successfully
                     'Refresh the row in the main grid
                     Me.TimerDisplay.Interval = 4000
@@ -409,7 +409,7 @@ Public Class EngMatInYear_Details
                     Me.SelectedRowIndex = EngMatInYear.ExtendedDataGridView1.SelectedRowIndex
 
                 ' With nothing changed, the main grid simply moves to the next record.
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     'Data not changed - navigate to the next record in the main display
                     EngMatInYear.ExtendedDataGridView1.MoveNextRecord(True)
             End Select
@@ -919,10 +919,10 @@ Public Class EngMatInYear_Details
         Dim UpdateResult As Integer = DataAction_Update()
 
         ' Both results 3 and 4 let the window close.
-        If UpdateResult = 3 Or UpdateResult = 4 Then
+        If UpdateResult = Enums.DataAction_Update.Update_Continue Or UpdateResult = Enums.DataAction_Update.NoUpdate_Continue Then
             'Data is either updated or has not changed
             DataSaved = True
-            If UpdateResult = 3 Then
+            If UpdateResult = Enums.DataAction_Update.Update_Continue Then
                 'Record updated successfully
                 Me.MainFormTimerDisplay.Interval = 4000
                 EngMatInYear.lblSaveInfo.Text = "The record was saved successfully"
@@ -948,7 +948,7 @@ Public Class EngMatInYear_Details
         ' 4 = data not changed
 
         'Local variable to capture return value
-        Dim ReturnValue As Integer = 4
+        Dim ReturnValue As Integer = Enums.DataAction_Update.NoUpdate_Continue
         ' An empty string from ValidateData means the data is valid. Any other text is shown to
         ' the user and blocks the update.
         If Me.ValidateData = "" Then
@@ -956,9 +956,9 @@ Public Class EngMatInYear_Details
             If Me.HasDataChanged Then
                 'Update the item
                 ' 1 is returned when any write fails, and 3 when every write succeeds.
-                ReturnValue = 1
+                ReturnValue = Enums.DataAction_Update.NoUpdate_NoContinue
                 If Me.UpdateData(Me.ID) Then
-                    ReturnValue = 3    'Record updated
+                    ReturnValue = Enums.DataAction_Update.Update_Continue    'Record updated
                 End If
             End If
         Else
@@ -966,7 +966,7 @@ Public Class EngMatInYear_Details
             'Display warning
             MsgBox(Me.ValidateData)
             'End the update process
-            ReturnValue = 1
+            ReturnValue = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
         Return ReturnValue
     End Function

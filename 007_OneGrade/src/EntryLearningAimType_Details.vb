@@ -157,9 +157,9 @@ Public Class EntryLearningAimType_Details
 
             Select Case result
                 ' Validation or the save failed and the message is already shown, so no move is made here.
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     Exit Sub
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
                     ' 4000 ms keeps the message visible for 4 seconds.
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -174,7 +174,7 @@ Public Class EntryLearningAimType_Details
                         EntryLearningAimType.ExtendedDataGridView1.MoveBackRecord(True)
                     End If
                     SelectedRowIndex = EntryLearningAimType.ExtendedDataGridView1.SelectedRowIndex
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     EntryLearningAimType.ExtendedDataGridView1.MoveBackRecord(True)
             End Select
             ID = EntryLearningAimType.ExtendedDataGridView1.SelectedRecordID
@@ -191,9 +191,9 @@ Public Class EntryLearningAimType_Details
             Dim result As Integer = DataAction_Update()
 
             Select Case result
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     Exit Sub
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
                     lblSaveInfo.Visible = True
@@ -207,7 +207,7 @@ Public Class EntryLearningAimType_Details
                         EntryLearningAimType.ExtendedDataGridView1.MoveNextRecord(True)
                     End If
                     SelectedRowIndex = EntryLearningAimType.ExtendedDataGridView1.SelectedRowIndex
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     EntryLearningAimType.ExtendedDataGridView1.MoveNextRecord(True)
             End Select
             ID = EntryLearningAimType.ExtendedDataGridView1.SelectedRecordID
@@ -410,9 +410,9 @@ Public Class EntryLearningAimType_Details
                 Dim result As Integer = DataAction_Update()
                 ' Result 4 (nothing changed) still counts as saved, so the form closes, but
                 ' without the save message.
-                If result = 3 Or result = 4 Then
+                If result = Enums.DataAction_Update.Update_Continue Or result = Enums.DataAction_Update.NoUpdate_Continue Then
                     blnDataSaved = True
-                    If result = 3 Then
+                    If result = Enums.DataAction_Update.Update_Continue Then
                         MainFormTimerDisplay.Interval = 4000
                         EntryLearningAimType.lblSaveInfo.Text = "The record was saved successfully"
                         EntryLearningAimType.lblSaveInfo.Visible = True
@@ -441,15 +441,15 @@ Public Class EntryLearningAimType_Details
     ''' </summary>
     Private Function DataAction_Update() As Integer
         ' Default 4: valid but unchanged.
-        Dim result As Integer = 4
+        Dim result As Integer = Enums.DataAction_Update.NoUpdate_Continue
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 UpdateData(ID)
-                If Not m_UpdateOK Then Return 1
+                If Not m_UpdateOK Then Return Enums.DataAction_Update.NoUpdate_NoContinue
                 EntryLearningAimType.ExtendedDataGridView1.RefreshGrid()
                 EntryLearningAimType.ExtendedDataGridView1.SelectRecord(ID)
                 result = -1     'Null the result value
-                result = 3
+                result = Enums.DataAction_Update.Update_Continue
 
                 If EntryLearningAimType.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False
@@ -460,7 +460,7 @@ Public Class EntryLearningAimType_Details
             End If
         Else
             MsgBox(ValidateData)
-            result = 1
+            result = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
         Return result
     End Function

@@ -212,11 +212,11 @@ Public Class GradingScheme_Ofqual_Details
             ' MoveBackRecord gets.
             Dim originalSortIndex As Integer = GradingScheme_Ofqual.ExtendedDataGridView1.GetRowIndex(ID)
             Select Case DataAction_Update()
-                Case 1 'An error occurred. Do nothing.
+                Case Enums.DataAction_Update.NoUpdate_NoContinue 'An error occurred. Do nothing.
                     ' Exit Try skips the reload below, so a failed validation leaves the user's
                     ' edits in the boxes and stays on the same record.
                     Exit Try
-                Case 3 'Data was saved
+                Case Enums.DataAction_Update.Update_Continue 'Data was saved
                     'Display the message
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -233,7 +233,7 @@ Public Class GradingScheme_Ofqual_Details
                     SelectedRowIndex = GradingScheme_Ofqual.ExtendedDataGridView1.SelectedRowIndex
                 ' Nothing was saved, so the grid order is unchanged and the move needs no position
                 ' check.
-                Case 4 'No data was changed and is null
+                Case Enums.DataAction_Update.NoUpdate_Continue 'No data was changed and is null
                     'Move record
                     GradingScheme_Ofqual.ExtendedDataGridView1.MoveBackRecord(True)
             End Select
@@ -256,9 +256,9 @@ Public Class GradingScheme_Ofqual_Details
             'Get row index before data is changed
             Dim originalSortIndex As Integer = GradingScheme_Ofqual.ExtendedDataGridView1.GetRowIndex(ID)
             Select Case DataAction_Update()
-                Case 1 'An error occurred. Do nothing.
+                Case Enums.DataAction_Update.NoUpdate_NoContinue 'An error occurred. Do nothing.
                     Exit Try
-                Case 3 'Data was saved
+                Case Enums.DataAction_Update.Update_Continue 'Data was saved
                     'Display the message
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -273,7 +273,7 @@ Public Class GradingScheme_Ofqual_Details
                         GradingScheme_Ofqual.ExtendedDataGridView1.MoveNextRecord(True)
                     End If
                     SelectedRowIndex = GradingScheme_Ofqual.ExtendedDataGridView1.SelectedRowIndex
-                Case 4 'No data was changed and is null
+                Case Enums.DataAction_Update.NoUpdate_Continue 'No data was changed and is null
                     'Move record
                     GradingScheme_Ofqual.ExtendedDataGridView1.MoveNextRecord(True)
             End Select
@@ -361,10 +361,10 @@ Public Class GradingScheme_Ofqual_Details
         Dim intAction As Integer = DataAction_Update()
         ' Code 4 counts as success, so Save & Close with nothing changed just closes without
         ' writing.
-        If intAction = 3 Or intAction = 4 Then   '3 = must save ; 4 = No change/empty so do nothing
+        If intAction = Enums.DataAction_Update.Update_Continue Or intAction = Enums.DataAction_Update.NoUpdate_Continue Then   '3 = must save ; 4 = No change/empty so do nothing
             'Data has been saved
             blnCanBeSaved = True
-            If intAction = 3 Then
+            If intAction = Enums.DataAction_Update.Update_Continue Then
                 ' The message goes on the main form's label because this dialog closes straight
                 ' away. The main-form timer hides it after 4000 ms.
                 MainFormTimerDisplay.Interval = 4000
@@ -396,13 +396,13 @@ Public Class GradingScheme_Ofqual_Details
         '3 : The existing row was updated successfully in the database
         '4 : No data was changed so there was nothing to do
         '
-        Dim intReturn As Integer = 4   'Return value - Default is return 4 : No data changed. No update action taken
+        Dim intReturn As Integer = Enums.DataAction_Update.NoUpdate_Continue   'Return value - Default is return 4 : No data changed. No update action taken
         'Is the existing or new data valid
         If ValidateData() = "" Then
             'Data is valid so save it
             If HasDataChanged() = True Then   'Changed record so update
                 If UpdateData(ID) = False Then
-                    Return 1
+                    Return Enums.DataAction_Update.NoUpdate_NoContinue
                 End If
                 'Update the main grid's data source so that the saved record is incorporated into the datasource 
                 GradingScheme_Ofqual.ExtendedDataGridView1.RefreshGrid()
@@ -411,7 +411,7 @@ Public Class GradingScheme_Ofqual_Details
                 GradingScheme_Ofqual.ExtendedDataGridView1.SelectRecord(ID)
                 'Data has been changed and saved
                 intReturn = -1
-                intReturn = 3
+                intReturn = Enums.DataAction_Update.Update_Continue
                 If GradingScheme_Ofqual.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False
                     btnNext.Enabled = False
@@ -421,7 +421,7 @@ Public Class GradingScheme_Ofqual_Details
         Else
             'Data is invalid so display error message
             MsgBox(ValidateData)
-            intReturn = 1
+            intReturn = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
         '
         DataAction_Update = intReturn

@@ -132,11 +132,11 @@ Public Class InYearGradeEffort_Details
             Dim intStart As Integer = InYearGradeEffort.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intResult As Integer = DataAction_Update()
             Select Case intResult
-                Case 1 'Error
+                Case Enums.DataAction_Update.NoUpdate_NoContinue 'Error
                     ' On a validation failure the window stays on the current record with the
                     ' user's edits intact.
                     Exit Sub
-                Case 3 'Updated a record
+                Case Enums.DataAction_Update.Update_Continue 'Updated a record
                     TimerDisplay.Interval = 4000 : lblSaveInfo.Text = "The record was saved successfully" : lblSaveInfo.Visible = True : TimerDisplay.Enabled = True
                     InYearGradeEffort.ExtendedDataGridView1.RefreshRow(intStart)
                     If InYearGradeEffort.ExtendedDataGridView1.GetRowIndex(ID) < intStart Then 'Record has moved down
@@ -145,7 +145,7 @@ Public Class InYearGradeEffort_Details
                         InYearGradeEffort.ExtendedDataGridView1.MoveBackRecord(True)
                     End If
                     SelectedRowIndex = InYearGradeEffort.ExtendedDataGridView1.SelectedRowIndex
-                Case 4 'No data has changed
+                Case Enums.DataAction_Update.NoUpdate_Continue 'No data has changed
                     InYearGradeEffort.ExtendedDataGridView1.MoveBackRecord(True)
             End Select
             'Refresh fields
@@ -163,9 +163,9 @@ Public Class InYearGradeEffort_Details
             Dim intStart As Integer = InYearGradeEffort.ExtendedDataGridView1.GetRowIndex(ID)
             Dim intResult As Integer = DataAction_Update()
             Select Case intResult
-                Case 1 'Error
+                Case Enums.DataAction_Update.NoUpdate_NoContinue 'Error
                     Exit Sub
-                Case 3 'Updated a record
+                Case Enums.DataAction_Update.Update_Continue 'Updated a record
                     TimerDisplay.Interval = 4000 : lblSaveInfo.Text = "The record was saved successfully" : lblSaveInfo.Visible = True : TimerDisplay.Enabled = True
                     InYearGradeEffort.ExtendedDataGridView1.RefreshRow(intStart)
                     If InYearGradeEffort.ExtendedDataGridView1.GetRowIndex(ID) > intStart Then 'Record has moved down
@@ -174,7 +174,7 @@ Public Class InYearGradeEffort_Details
                         InYearGradeEffort.ExtendedDataGridView1.MoveNextRecord(True)
                     End If
                     SelectedRowIndex = InYearGradeEffort.ExtendedDataGridView1.SelectedRowIndex
-                Case 4 'No data has changed
+                Case Enums.DataAction_Update.NoUpdate_Continue 'No data has changed
                     InYearGradeEffort.ExtendedDataGridView1.MoveNextRecord(True)
             End Select
             'Refresh fields
@@ -366,11 +366,11 @@ Public Class InYearGradeEffort_Details
                 End If
             Case Enums.DataAction.UPDATE 'Update
                 Dim intResult As Integer = DataAction_Update()
-                If intResult = 3 Or intResult = 4 Then
+                If intResult = Enums.DataAction_Update.Update_Continue Or intResult = Enums.DataAction_Update.NoUpdate_Continue Then
                     ' In a single-line If, every colon-separated statement after Then is
                     ' conditional, so the parent's message shows only when a record was actually
                     ' updated.
-                    SaveData = True : If intResult = 3 Then MainFormTimerDisplay.Interval = 4000 : InYearGradeEffort.lblSaveInfo.Text = "The record was saved successfully" : InYearGradeEffort.lblSaveInfo.Visible = True : MainFormTimerDisplay.Enabled = True
+                    SaveData = True : If intResult = Enums.DataAction_Update.Update_Continue Then MainFormTimerDisplay.Interval = 4000 : InYearGradeEffort.lblSaveInfo.Text = "The record was saved successfully" : InYearGradeEffort.lblSaveInfo.Visible = True : MainFormTimerDisplay.Enabled = True
                 Else
                     SaveData = False
                 End If
@@ -389,19 +389,19 @@ Public Class InYearGradeEffort_Details
         ' - 1 - Error
         ' - 3 - We updated a record
         ' - 4 - No data had changed
-        Dim intOrialResult As Integer = 4
+        Dim intOrialResult As Integer = Enums.DataAction_Update.NoUpdate_Continue
         ' Validation runs before the change check, so invalid input is reported even when nothing
         ' was edited.
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 m_UpdateFailed = False : UpdateData(ID)
-                If m_UpdateFailed Then Return 1
-                InYearGradeEffort.ExtendedDataGridView1.RefreshGrid() : InYearGradeEffort.ExtendedDataGridView1.SelectRecord(ID) : intOrialResult = -1 : intOrialResult = 3
+                If m_UpdateFailed Then Return Enums.DataAction_Update.NoUpdate_NoContinue
+                InYearGradeEffort.ExtendedDataGridView1.RefreshGrid() : InYearGradeEffort.ExtendedDataGridView1.SelectRecord(ID) : intOrialResult = -1 : intOrialResult = Enums.DataAction_Update.Update_Continue
                 If InYearGradeEffort.ExtendedDataGridView1.RowCount = 0 Then 'Empty table, so set flag to disable buttons.
                     btnBack.Enabled = False : btnNext.Enabled = False : btnAddAnother.Enabled = False : btnSaveandClose.Enabled = False
                 End If
             End If
-        Else : MsgBox(ValidateData()) : intOrialResult = 1
+        Else : MsgBox(ValidateData()) : intOrialResult = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
         ' The result is 4 when the data is valid and unchanged.
         Return intOrialResult

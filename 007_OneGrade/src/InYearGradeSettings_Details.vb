@@ -186,7 +186,7 @@ Public Class InYearGradeSettings_Details
             ' Read before the save so it can be compared with the grid's value after RefreshRow.
             Dim RecID As Integer = InYearGradeSettings.ExtendedDataGridView1.GetRowIndex(ID)
             Dim rv As Integer = DataAction_Update()
-            If rv = 1 Then
+            If rv = MoveAction.DoNothing Then
                 'do nothing
             ElseIf rv = MoveAction.ActionComplete Then
                 ' The saved message stays for 4000 ms, until TimerDisplay_Tick hides it.
@@ -220,7 +220,7 @@ Public Class InYearGradeSettings_Details
             ' Read before the save so it can be compared with the grid's value after RefreshRow.
             Dim RecID As Integer = InYearGradeSettings.ExtendedDataGridView1.GetRowIndex(ID)
             Dim rv As Integer = DataAction_Update()
-            If rv = 1 Then
+            If rv = MoveAction.DoNothing Then
                 'do nothing
             ElseIf rv = MoveAction.ActionComplete Then
                 TimerDisplay.Interval = 4000

@@ -358,10 +358,10 @@ Public Class InYear_Details
             ' DataAction_Update returns 1 (validation or save failed), 3 (changes written) or 4 (nothing
             ' to write). Only 3 and 4 move the record.
             Select Case intReturn
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     'Do nothing; keep the current record and its edits on screen
                     Exit Sub
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
                     'Set Info label and show
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -377,7 +377,7 @@ Public Class InYear_Details
                         InYear.ExtendedDataGridView1.MoveBackRecord(True)
                     End If
                     SelectedRowIndex = InYear.ExtendedDataGridView1.SelectedRowIndex
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     'If not updated then just move to the previous record 
                     InYear.ExtendedDataGridView1.MoveBackRecord(True)
             End Select
@@ -403,10 +403,10 @@ Public Class InYear_Details
             Dim intReturn As Integer = DataAction_Update()
 
             Select Case intReturn
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     'Do nothing; keep the current record and its edits on screen
                     Exit Sub
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
                     'Set Info label and show
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -421,7 +421,7 @@ Public Class InYear_Details
                         InYear.ExtendedDataGridView1.MoveNextRecord(True)
                     End If
                     SelectedRowIndex = InYear.ExtendedDataGridView1.SelectedRowIndex
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     'If not updated then just move to the next record 
                     InYear.ExtendedDataGridView1.MoveNextRecord(True)
             End Select
@@ -883,9 +883,9 @@ Public Class InYear_Details
         Dim blnReturn As Boolean = False
         Dim intReturn As Integer = DataAction_Update()
 
-        If intReturn = 3 Or intReturn = 4 Then
+        If intReturn = Enums.DataAction_Update.Update_Continue Or intReturn = Enums.DataAction_Update.NoUpdate_Continue Then
             blnReturn = True
-            If intReturn = 3 Then
+            If intReturn = Enums.DataAction_Update.Update_Continue Then
                 'Set Info label and show
                 MainFormTimerDisplay.Interval = 4000
                 InYear.lblSaveInfo.Text = "The record was saved successfully"
@@ -910,7 +910,7 @@ Public Class InYear_Details
     'Update the data to the database
     Private Function DataAction_Update() As Integer
         'Validate (refer to functions for each form screen or GradeFunctions if applicable)
-        Dim intReturn As Integer = 4
+        Dim intReturn As Integer = Enums.DataAction_Update.NoUpdate_Continue
 
         ' Returns 4 unless validation fails or something changed. Back/Next treat 4 as a plain
         ' move, and SaveData treats it as success.
@@ -919,7 +919,7 @@ Public Class InYear_Details
             If HasDataChanged() = True Then
                 Dim blnUpdated As Boolean = UpdateData(ID)
                 intReturn = -1
-                intReturn = If(blnUpdated, 3, 1)
+                intReturn = If(blnUpdated, Enums.DataAction_Update.Update_Continue, Enums.DataAction_Update.NoUpdate_NoContinue)
                 If InYear.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False
                     btnNext.Enabled = False
@@ -933,7 +933,7 @@ Public Class InYear_Details
             MsgBox(ValidateData)
             ' 1 makes Back/Next skip the move and makes SaveData return False, so the form stays
             ' open.
-            intReturn = 1
+            intReturn = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
         'Returns 3 if changes were saved, 4 if there was nothing to update, 1 if validation or saving failed
