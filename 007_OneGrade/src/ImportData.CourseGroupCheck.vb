@@ -21,7 +21,7 @@ Partial Public Class ImportData
 
         Dim ias_ExcelData_NotServer As Boolean = False
         Dim ips_ServerData_NotExcel As Boolean = False
-        Dim ightlistimportdataset As Boolean = False
+        Dim blnImportPlusEngMatIssue As Boolean = False
 
         Dim dt_Excel_GroupsOK As New DataTable
         Dim dt_ExistingEnrolment_Groups_OK As New DataTable
@@ -333,7 +333,7 @@ Partial Public Class ImportData
             Next outerGroup
 
             If dt_HTLEnrolment_Groups_OK.Rows.Count > 0 Then
-                ightlistimportdataset = True
+                blnImportPlusEngMatIssue = True
             End If
 
         End If
@@ -354,7 +354,7 @@ Partial Public Class ImportData
             m_dt_CheckGroups_GroupsWithMorethanOneCourse = dt_ExistingEnrolment_Groups_OK.Copy
         End If
 
-        If ightlistimportdataset = True Then
+        If blnImportPlusEngMatIssue = True Then
             ' The advice to change the retain setting is added only when retained enrolments were
             ' part of the comparison.
             If bln_HTLImport = True Then
