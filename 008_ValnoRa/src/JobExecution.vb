@@ -571,7 +571,6 @@ Partial Public Module JobExecution
                 Else
                     strResult = strResult + "Import Source Column Count Correct." + vbNewLine
 
-                    ' Connection Prog ID: 521386 - Start of Updated Revision
                     Dim dtSource As DataTable = Nothing
                     ' dtSource is kept exactly as read. _importTable gets a Copy with its own rows
                     ' just after this, so changes made through _importTable do not reach dtSource.
@@ -582,7 +581,6 @@ Partial Public Module JobExecution
                     ElseIf m_strImportSource = "CSV" Then
                         dtSource = ReadCSVFile(m_strCSVFilePathandName, ColSpecClassList)
                     End If
-                    ' Connection Prog ID: 521386 - End of Updated Revision
 
                     _importTable = dtSource.Copy
                     strResult = strResult + "Datasource data has been read into memory." + vbNewLine
@@ -680,7 +678,6 @@ Partial Public Module JobExecution
                         If ImportID = 22 Then
                             dtMulipleCourseGroupErrors = IdentifyGroupsWithMultipleCourses(dtSource)
                         End If
-                        ' Connection Prog ID: 510135 - End of Revision
 
                         If (dtMulipleCourseGroupErrors.Rows.Count > 0 And ImportID = 22) Then
                             ' A warning does not stop the import. It replaces strResult, so
@@ -707,7 +704,6 @@ Partial Public Module JobExecution
                             strResult = strResult + "Import will continue, but some affected enrolments will not show in OneGradePlus." + vbNewLine
                         End If
 
-                        ' Connection Prog ID: 509978 - Start of Inserted Revision
                         If intImportID_EM <> intImportID_VA Then
                             ' split up student data where needed
                             Split_Combined_Import_into_VA_EM(ImportID)
@@ -719,7 +715,6 @@ Partial Public Module JobExecution
                         Dim blnHasDeduplicationError As Boolean = False
                         If dtDuplicateStudents.Rows.Count > 0 Then
                             strResult = strResult + "(VA) Duplicate Data identified." + vbNewLine
-                            ' Start of Updated Revision (Connection ID: 710344)
                             ' We need to remove dupes only if the linked StudentLoginID was unique
                             ' Otherwise we have data that has already been dupe'd somewhere in a
                             ' non-standardised way which should be reported as an error.
@@ -730,7 +725,6 @@ Partial Public Module JobExecution
                                 blnHasDeduplicationError = False
                                 strResult = strResult + "(VA) Data has been de-duplicated." + vbNewLine
                             End If
-                            ' End of Updated Revision (Connection ID: 710344)
                         End If
 
                         'De duplicate the EM Data: Same routine but ResultID used to identify dupes. LoginID will always differ between three datasets
@@ -812,7 +806,6 @@ Partial Public Module JobExecution
                         Else
                             strResult = "ERROR: Data could not be de-duplicated." + vbNewLine + strResult
                         End If
-                        ' Connection Prog ID: 509978 - End of Inserted Revision
                     End If
                 End If
 
