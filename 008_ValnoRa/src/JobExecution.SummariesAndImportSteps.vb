@@ -126,7 +126,7 @@ Partial Public Module JobExecution
                     strReturn = mySQLComm.ExecuteScalar()
                 End Using
             Catch ex As Exception
-                Dim JobTimeoutDetails As String = " JobTimeout=" & CStr(intJobTimeout.ToString()) & ", "
+                Dim JobTimeoutDetails As String = " JobTimeout=" & intJobTimeout.ToString() & ", "
                 strReturn = "ERROR: There was a problem Populating the Summary data table" & strAcYrID & vbNewLine & JobTimeoutDetails & ex.Message & vbNewLine & ex.StackTrace
             End Try
         End Using
@@ -148,7 +148,7 @@ Partial Public Module JobExecution
                 End Using
             End Using
         Catch ex As Exception
-            Dim JobTimeoutDetails As String = " JobTimeout=" & CStr(intJobTimeout.ToString()) & ", "
+            Dim JobTimeoutDetails As String = " JobTimeout=" & intJobTimeout.ToString() & ", "
             strReturn = "ERROR: There was a problem Populating the Summary data table" & vbNewLine & JobTimeoutDetails & ex.Message & vbNewLine & ex.StackTrace
         End Try
         Return strReturn
@@ -170,7 +170,7 @@ Partial Public Module JobExecution
                 End Using
             End Using
         Catch ex As Exception
-            Dim JobTimeoutDetails As String = " JobTimeout=" & CStr(intJobTimeout.ToString()) & ", "
+            Dim JobTimeoutDetails As String = " JobTimeout=" & intJobTimeout.ToString() & ", "
             strReturn += "ERROR:There was a problem Populating the OGP Tables " & strAcYrID & vbNewLine & JobTimeoutDetails & ex.Message & ex.StackTrace
         End Try
         Return strReturn
@@ -194,7 +194,7 @@ Partial Public Module JobExecution
                 End Using
             End Using
         Catch ex As Exception
-            Dim JobTimeoutDetails As String = " JobTimeout=" & CStr(intJobTimeout.ToString()) & ", "
+            Dim JobTimeoutDetails As String = " JobTimeout=" & intJobTimeout.ToString() & ", "
             strReturn = "ERROR:(DB connection user must have db_ddladmin permission)." & vbNewLine & JobTimeoutDetails & ex.Message & vbNewLine & ex.StackTrace
         End Try
         Return strReturn
@@ -232,7 +232,7 @@ Partial Public Module JobExecution
                     End Using
                 End Using
             Catch ex As Exception
-                Dim JobTimeoutDetails As String = " JobTimeout=" & CStr(intJobTimeout.ToString()) & ", "
+                Dim JobTimeoutDetails As String = " JobTimeout=" & intJobTimeout.ToString() & ", "
                 strReturn = "ERROR:" & ex.Message & vbNewLine & JobTimeoutDetails & vbNewLine & ex.StackTrace
             End Try
         End If
