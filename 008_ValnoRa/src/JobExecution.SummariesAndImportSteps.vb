@@ -373,7 +373,7 @@ Partial Public Module JobExecution
                     m_strDataSource = strDataSource
                     ' The source timeout is stored only for SQL sources. A CSV job leaves the
                     ' previous value in place.
-                    m_strDataSourceTimeout = intDataSourceTimeout
+                    m_intDataSourceTimeout = intDataSourceTimeout
                     m_strImportDetails = "Server: " & strDBServer & " Database: " & strDBName & " DataSource: " & m_strDataSource
 
                 ElseIf m_strImportSource = "CSV" Then

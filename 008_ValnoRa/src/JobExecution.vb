@@ -6,7 +6,7 @@ Partial Public Module JobExecution
     ''' Zero or negative means no per-source timeout; GetDataSourceTimeout then falls back to
     ''' m_defaultTimeoutSeconds.
     ''' </summary>
-    Dim m_strDataSourceTimeout As Integer
+    Dim m_intDataSourceTimeout As Integer
     Dim _importTable, mdt_StronglyTyped As DataTable
     Dim _emImportData, mdt_EngMat_StronglyTyped As DataTable
     Dim m_ImportLib_VAImportID As Integer
@@ -50,8 +50,8 @@ Partial Public Module JobExecution
     ' Holds the default SQL Query timeout to be used if not defaulted
     Private Function GetDataSourceTimeout() As Integer
         Dim result As Integer = 0
-        If m_strDataSourceTimeout > 0 Then
-            result = m_strDataSourceTimeout
+        If m_intDataSourceTimeout > 0 Then
+            result = m_intDataSourceTimeout
         ElseIf m_defaultTimeoutSeconds > 0 Then
             result = m_defaultTimeoutSeconds
         End If
@@ -87,7 +87,7 @@ Partial Public Module JobExecution
         Try
 
             ' Initialise module variables
-            m_strDataSourceTimeout = 0
+            m_intDataSourceTimeout = 0
             ' The per-source timeout is cleared just above. jobTimeoutSeconds therefore becomes
             ' the fallback GetDataSourceTimeout uses whenever no per-source timeout is set
             ' afterwards.
