@@ -25,12 +25,12 @@ Partial Public Module JobExecution
                 ' An empty duplicate table skips all work, and the function returns False, the
                 ' same as for an unlisted ID.
                 If dupdt.Rows.Count > 0 Then
-                    Dim allserrunresolved As Boolean = False
+                    Dim allResolved As Boolean = False
                     Dim k As Integer = 0
                     ' Each pass removes duplicates for the keys in dupdt, then duplicates are
                     ' found again from the trimmed _importTable. The loop repeats until none are
                     ' returned.
-                    While allserrunresolved = False
+                    While allResolved = False
                         ' Every branch except 3 keeps the first row per key in table order and
                         ' removes the later ones. Only Results picks the surviving row by award
                         ' date.
@@ -140,10 +140,10 @@ Partial Public Module JobExecution
                                     rdt.Columns.Add(New DataColumn("StudentRef", GetType(String)))
                                     rdt.Columns.Add(New DataColumn("LearningAimRef", GetType(String)))
                                     rdt.Columns.Add(New DataColumn("DateAwarded", GetType(DateTime)))
-                                    ' If no row matches the key, earliestdt keeps the default Date
+                                    ' If no row matches the key, latestdt keeps the default Date
                                     ' value. That value differs from the placeholder, but the Else
                                     ' branch then finds no matching row, so nothing is removed.
-                                    Dim earliestdt As Date
+                                    Dim latestdt As Date
                                     For j = 0 To dtcount - 1
                                         If _importTable.Rows(j).Item(1).ToString() = derquincode And _importTable.Rows(j).Item(2).ToString() = derstudentincode And _importTable.Rows(j).Item(3).ToString().ToUpper() = derlearnrefcode And addedDup = False Then
                                             rdr = rdt.NewRow
@@ -162,13 +162,13 @@ Partial Public Module JobExecution
                                     Dim rr As Integer
                                     rr = 0
                                     If rdt.Rows.Count > 0 Then
-                                        earliestdt = rdt.Rows(0).Item(3)
+                                        latestdt = rdt.Rows(0).Item(3)
                                         For rr = 0 To rdt.Rows.Count - 1
-                                            ' earliestdt ends up holding the greatest DateAwarded
+                                            ' latestdt ends up holding the greatest DateAwarded
                                             ' among the matching rows. For example, rows dated
                                             ' blank, 01/09/2020 and 15/07/2021 give 15/07/2021.
-                                            If rdt.Rows(rr).Item(3) > earliestdt Then
-                                                earliestdt = rdt.Rows(rr).Item(3)
+                                            If rdt.Rows(rr).Item(3) > latestdt Then
+                                                latestdt = rdt.Rows(rr).Item(3)
                                             End If
                                         Next
                                     End If
@@ -177,7 +177,7 @@ Partial Public Module JobExecution
                                     ' matching row is kept. Day and month are both 01, so this
                                     ' text reads the same whether the culture puts day or month
                                     ' first.
-                                    If earliestdt = "01/01/1900 00:00:00" Then
+                                    If latestdt = "01/01/1900 00:00:00" Then
                                         For j = 0 To dtcount - 1
                                             If _importTable.Rows(j).Item(1).ToString() = derquincode And _importTable.Rows(j).Item(2).ToString() = derstudentincode And _importTable.Rows(j).Item(3).ToString().ToUpper() = derlearnrefcode And addedDup = False Then
                                                 addedDup = True
@@ -203,7 +203,7 @@ Partial Public Module JobExecution
                                                 ' different date and the row is removed. With
                                                 ' 15/07/2021 chosen, rows
                                                 ' dated blank or 01/09/2020 are removed.
-                                                If Len(LTrim(_importTable.Rows(j).Item(6).ToString())) = 0 OrElse CDate(_importTable.Rows(j).Item(6).ToString()) <> earliestdt Then
+                                                If Len(LTrim(_importTable.Rows(j).Item(6).ToString())) = 0 OrElse CDate(_importTable.Rows(j).Item(6).ToString()) <> latestdt Then
                                                     _importTable.Rows.RemoveAt(j)
                                                     j = j - 1
                                                 End If
@@ -711,9 +711,9 @@ Partial Public Module JobExecution
                         ' that the branch above reads, because it drives the next pass.
                         dupdt = GetTableDuplicates(_importTable, ImportID)
                         If dupdt.Rows.Count > 0 Then
-                            allserrunresolved = False
+                            allResolved = False
                         Else
-                            allserrunresolved = True
+                            allResolved = True
                         End If
                     End While
 
