@@ -4,7 +4,7 @@ Partial Public Module JobExecution
   Private Function CheckNumColumnsCSV(ByVal strCSVFileandPath As String, ByVal NumCols As Integer) As DataTable
     Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser
     parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(strCSVFileandPath)
-    Dim neof As Integer = 0
+    Dim recordCount As Integer = 0
     Dim dt_ColCount As DataTable = Nothing
     Dim col As DataColumn
     Dim row As DataRow
@@ -49,19 +49,19 @@ Partial Public Module JobExecution
           ' GetUpperBound gives the last index, so 5 fields give 4 and a count of 5.
           If NextField + 1 <> NumCols Then
             row = dt_ColCount.NewRow
-            row.Item("RowNumber") = neof + 1
+            row.Item("RowNumber") = recordCount + 1
             row.Item("ExpectedColumns") = NumCols
             row.Item("ActualColumns") = NextField + 1
             dt_ColCount.Rows.Add(row)
           End If
 
-          ' neof counts records that parsed; the reported RowNumber is 1-based.
-          neof += 1
+          ' recordCount counts records that parsed; the reported RowNumber is 1-based.
+          recordCount += 1
         End If
       Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
         If dt_ColCount Is Nothing Then dt_ColCount = NewColCountTable()
         row = dt_ColCount.NewRow
-        row.Item("RowNumber") = neof + 1
+        row.Item("RowNumber") = recordCount + 1
         row.Item("ExpectedColumns") = "Malformed Row"
         row.Item("ActualColumns") = ex.Message
         dt_ColCount.Rows.Add(row)
