@@ -524,7 +524,7 @@ Partial Public Module JobExecution
     End Function
 
     Public Function P_SplitCombinedImportsintoEM_VA(ByVal ImportID As Integer) As String
-        Dim sScript As String = ""
+        Dim strReturn As String = ""
         Try
             ' When the EM and VA IDs are equal there is no separate EM dataset. The same test
             ' controls the EM transfer and EM copy below.
@@ -533,9 +533,9 @@ Partial Public Module JobExecution
                 Split_Combined_Import_into_VA_EM(ImportID)
             End If
         Catch ex As Exception
-            sScript = ex.Message
+            strReturn = ex.Message
         End Try
-        Return sScript
+        Return strReturn
     End Function
 
     Public Function P_GetVADuplicates() As DataTable
@@ -578,7 +578,7 @@ Partial Public Module JobExecution
     End Function
 
     Public Function P_TransfertoStronglyTypedTable() As String
-        Dim sScript As String = ""
+        Dim strReturn As String = ""
         Try
             TransferImportDataToStronglyTypedTable(m_ImportLib_ImportSpecVA, m_ImportLib_VAImportID)
             If m_ImportLib_EMImportID <> m_ImportLib_VAImportID Then
@@ -586,37 +586,37 @@ Partial Public Module JobExecution
                 TransferEMImportDataToStronglyTypedTable(m_ImportLib_ImportSpecEM, m_ImportLib_EMImportID)
             End If
         Catch ex As Exception
-            sScript = ex.Message & vbNewLine & ex.StackTrace
+            strReturn = ex.Message & vbNewLine & ex.StackTrace
         End Try
-        Return sScript
+        Return strReturn
     End Function
 
     Public Function P_CopyVerifiedDatatoTempTable() As String
-        Dim sScript As String = ""
+        Dim strReturn As String = ""
         Try
-            sScript = CopyVerifiedImportDatatoTempTable(m_strImportSource, m_strImportDetails, "administrator", m_ImportLib_VAImportID)
+            strReturn = CopyVerifiedImportDatatoTempTable(m_strImportSource, m_strImportDetails, "administrator", m_ImportLib_VAImportID)
             If m_ImportLib_EMImportID <> m_ImportLib_VAImportID Then
                 ' When both copies run, only the EM call's text is returned, because it replaces
                 ' the VA text.
-                sScript = CopyVerifiedImportDatatoTempTable(m_strImportSource, m_strImportDetails, "administrator", m_ImportLib_EMImportID)
+                strReturn = CopyVerifiedImportDatatoTempTable(m_strImportSource, m_strImportDetails, "administrator", m_ImportLib_EMImportID)
             End If
         Catch ex As Exception
             ' On an exception, any text from a completed copy is kept in front of the message.
-            sScript = sScript & ex.Message & vbNewLine & ex.StackTrace
+            strReturn = strReturn & ex.Message & vbNewLine & ex.StackTrace
         End Try
-        Return sScript
+        Return strReturn
     End Function
 
     Public Function P_UpdateImportTableWithLastImportedAcYrIDs() As String
-        Dim sScript As String = ""
+        Dim strReturn As String = ""
         Try
             ' UPDATE failures inside the call reach the Catch below and are returned as the
             ' message text.
             UpdateImportTableWithLastImportedAcYrIDs(m_ImportLib_VAImportID, m_ImportLib_EMImportID)
         Catch ex As Exception
-            sScript = ex.Message & vbNewLine & ex.StackTrace
+            strReturn = ex.Message & vbNewLine & ex.StackTrace
         End Try
-        Return sScript
+        Return strReturn
     End Function
 
 End Module
