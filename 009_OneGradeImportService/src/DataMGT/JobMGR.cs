@@ -67,7 +67,7 @@ namespace OneGradeImportService.DataMGT
                     string impNameParam = "@ImportName";
                     string pollParam = "@PollDetails";
 
-                    SqlParameter paramDate = new SqlParameter(impNameParam, importName);
+                    SqlParameter paramImportName = new SqlParameter(impNameParam, importName);
                     SqlParameter paramDetails = new SqlParameter(pollParam, pollDetails);
 
                     using (SqlCommand cmd = new SqlCommand(sql, conn))
@@ -77,7 +77,7 @@ namespace OneGradeImportService.DataMGT
                         // provides.
                         cmd.CommandTimeout = _TimeoutSeconds;
                         cmd.CommandType = CommandType.StoredProcedure;
-                        cmd.Parameters.Add(paramDate);
+                        cmd.Parameters.Add(paramImportName);
                         cmd.Parameters.Add(paramDetails);
 
                         using (SqlDataAdapter da = new SqlDataAdapter(cmd))

@@ -69,7 +69,7 @@ namespace OneGradeImportService.Helpers
                 // uses it for timing.
                 string pollFrequency = settingsDTO.GetSettingValue( JobMGR.SystemSettings.ImportServicePollFrequency);
                 string SendTestEmail = settingsDTO.GetSettingValue(JobMGR.SystemSettings.ImportServiceSendTestEmail);
-                bool UseWithObjectHasEmptyResult = false;
+                bool allowWinAuthJobs = false;
                 // ToUpper means any casing of YES triggers the test email; a null setting value
                 // would throw and land in the outer catch.
                 if (SendTestEmail.ToUpper() == "YES")
@@ -292,10 +292,10 @@ namespace OneGradeImportService.Helpers
                             TraceHelper.TraceMsg(String.Format("{0}  Executing Job ID={1} JobScheduleID={2} JobName={3} ", UtilsHelper.GetLongTimeString(), JobID, JobScheduleID, JobName));
                             // Jobs run one after another on this thread; the poll does not
                             // continue until each job returns or times out.
-                            RetDTO j = ImportJob.ExecuteJob(cs, JobID, jobTimeoutSeconds, UseWithObjectHasEmptyResult);
-                            string FriendlyMsg = j.FriendlyMsg;
-                            string ErrMsg = j.ErrMsg;
-                            if (j.Success)
+                            RetDTO jobResult = ImportJob.ExecuteJob(cs, JobID, jobTimeoutSeconds, allowWinAuthJobs);
+                            string FriendlyMsg = jobResult.FriendlyMsg;
+                            string ErrMsg = jobResult.ErrMsg;
+                            if (jobResult.Success)
                             {
                                 string msg = "";
                                 if (string.IsNullOrEmpty(FriendlyMsg))
