@@ -64,7 +64,7 @@ namespace OneGradeImportService.Helpers
                 //  Poll SQL Server for Schedule Jobs
                 //------------------------------------------------------------
                 JobMGR JobMGR = new JobMGR(cs);
-                string machineName = System.Environment.MachineName.ToString();
+                string machineName = System.Environment.MachineName;
                 // The poll frequency is only echoed into messages here; nothing in this method
                 // uses it for timing.
                 string pollFrequency = settingsDTO.GetSettingValue( JobMGR.SystemSettings.ImportServicePollFrequency);

@@ -45,9 +45,8 @@ namespace OneGradeImportService.Helpers
                     WriteTextToFile((TraceLocation.Trim() + FullTraceFilename), message);
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                string t = ex.Message;
             }
         }
 
