@@ -75,20 +75,20 @@ namespace OneGradeImportService.Helpers
                 if (SendTestEmail.ToUpper() == "YES")
                 {
                     TraceHelper.TraceMsg(UtilsHelper.GetLongTimeString() + " Sending Test Email:");
-                    string assemblyNameUnderscoreServerSuffix = "";
+                    string assemblyNameUnderscoreServiceSuffix = "";
                     if (string.IsNullOrEmpty(serviceSuffix))
                     {
                         // With no suffix the name is used alone, giving e.g.
                         // "OneGradeImportService" instead of "OneGradeImportService_".
-                        assemblyNameUnderscoreServerSuffix = assemblyName ?? "";
+                        assemblyNameUnderscoreServiceSuffix = assemblyName ?? "";
                     }
                     else
                     {
-                        assemblyNameUnderscoreServerSuffix = $"{assemblyName}_{serviceSuffix}";
+                        assemblyNameUnderscoreServiceSuffix = $"{assemblyName}_{serviceSuffix}";
                     }
 
-                    var body = $"This is a Test Email from {assemblyNameUnderscoreServerSuffix} v{assemblyVersion}  Sent @ {DateTime.Now.ToString("dd/MM/yyyy")} {UtilsHelper.GetLongTimeString()} Server={machineName} PollFrequency={pollFrequency} minutes  DefaultJobTimeout={jobTimeoutSeconds} seconds";
-                    var subject = $"{assemblyNameUnderscoreServerSuffix} Test Email";
+                    var body = $"This is a Test Email from {assemblyNameUnderscoreServiceSuffix} v{assemblyVersion}  Sent @ {DateTime.Now.ToString("dd/MM/yyyy")} {UtilsHelper.GetLongTimeString()} Server={machineName} PollFrequency={pollFrequency} minutes  DefaultJobTimeout={jobTimeoutSeconds} seconds";
+                    var subject = $"{assemblyNameUnderscoreServiceSuffix} Test Email";
                     if (EmailHelper.CheckIfSendGeneralEmail(EmailHelper.TypeOfEmail.TEST, body, subject, settingsDTO))
                     {
                         // The setting is reset only after a successful send, so a failed send
