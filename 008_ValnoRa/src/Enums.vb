@@ -3,20 +3,20 @@
 ''' that DeDuplicateImportData handles with the same key layout.
 ''' </summary>
 Public Enum ImportFile
-    StudentReg = 1
-    StudentLearnerDev = 2
-    StudentCourse = 3
-    CourseIDVerify = 4
-    StaffIDMatch = 15
-    StaffIDCreate = 16
-    ExtendGroupStaff = 17
-    IntervMisAll = 27
-    IntervMisCourse = 28
-    IntervAction = 29
-    RemAll = 30
-    AchieveAll = 34
-    AchieveCourse = 35
-    RoomInfo = 36
+    Student = 1
+    Enrolment = 2
+    QualsOnEntry = 3
+    Course = 4
+    StaffUser = 15
+    StudentUser = 16
+    StaffTeachingGroup = 17
+    DeltaStudentValue = 27
+    DeltaEnrolmentInfo = 28
+    DeltaStudentIntervention = 29
+    DeltaStudentInfoFlag = 30
+    ILPAttendanceByRegister = 34
+    ILPAttendanceByCourse = 35
+    StudentImage = 36
 End Enum
 
 ''' <summary>
@@ -24,20 +24,20 @@ End Enum
 ''' that DeDuplicateEMImportData handles with the same key layout.
 ''' </summary>
 Public Enum tImportJob
-    LearningAims_Replace = 4
-    AttendanceSummary_Replace = 9
-    Enrolments_Replace = 10
-    ExternalQualifications_Replace = 11
-    Students_Replace = 12
-    Staff_UpdateUserNames = 15
-    Staff_ReplaceTutors = 16
-    TeacherGroupTeachers_Replace = 18
-    Other_Errors = 20
-    StudentDeltas_UpdateTakesPlace = 27
-    StudentDeltas_UpdateTakesPlaceInSubject = 28
-    Interventions_UpdateTakesPlace = 29
-    StudentDeltas_DeleteTakesPlacesUntied = 30
-    StaffRegisterGroups_Replace = 34
-    UserShortContactDetails_UpdateCustom = 35
-    UserContactDetails_UpdateCustom = 36
+    Course = 4
+    EngMatStudent = 9
+    EngMatEnrolment = 10
+    EngMatQualsOnEntry = 11
+    EngMatInYearGrade = 12
+    StaffUser = 15
+    StudentUser = 16
+    EngMatStaffTeachingGroup = 18
+    EngMatPersonalTargetGrade = 20
+    DeltaStudentValue = 27
+    DeltaEnrolmentInfo = 28
+    DeltaStudentIntervention = 29
+    DeltaStudentInfoFlag = 30
+    ILPAttendanceByRegister = 34
+    ILPAttendanceByCourse = 35
+    StudentImage = 36
 End Enum

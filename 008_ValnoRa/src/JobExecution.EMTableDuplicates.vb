@@ -14,7 +14,7 @@ Partial Public Module JobExecution
 
         Dim res_ROW As DataRow
         Select Case ImportID
-            Case tImportJob.AttendanceSummary_Replace
+            Case tImportJob.EngMatStudent
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StudentRef", GetType(String)))
 
@@ -37,7 +37,7 @@ Partial Public Module JobExecution
                 ' rows for year 2023 and student S1 become one. It also replaces res, so the names
                 ' listed must match the columns added above.
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "StudentRef")
-            Case tImportJob.Enrolments_Replace
+            Case tImportJob.EngMatEnrolment
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StudentRef", GetType(String)))
                 res.Columns.Add(New DataColumn("LearningAimRef", GetType(String)))
@@ -63,7 +63,7 @@ Partial Public Module JobExecution
                 Next
 
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "LearningAimRef", "CourseCode", "CompletionID", "StartDate", "ActualEndDate")
-            Case tImportJob.ExternalQualifications_Replace
+            Case tImportJob.EngMatQualsOnEntry
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StudentRef", GetType(String)))
                 res.Columns.Add(New DataColumn("LearningAimRef", GetType(String)))
@@ -89,7 +89,7 @@ Partial Public Module JobExecution
                 Next
 
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "LearningAimRef", "Description", "Grade", "DateAwarded")
-            Case tImportJob.LearningAims_Replace
+            Case tImportJob.Course
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("CourseCode", GetType(String)))
                 For Each gr As Object In From rows In table.AsEnumerable().GroupBy(Function(r) New With {Key .AcademicYearID = r(1), Key .CourseCode = r(2)}).Where(Function(g) g.Count > 1).ToList() Select rows
@@ -102,7 +102,7 @@ Partial Public Module JobExecution
                 Next
 
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "CourseCode")
-            Case tImportJob.Staff_UpdateUserNames
+            Case tImportJob.StaffUser
 
                 ' UserNames
                 res.Columns.Add(New DataColumn("StaffCode", GetType(String)))
@@ -136,7 +136,7 @@ Partial Public Module JobExecution
                 ' for a better user I refactored the query to return unique results for both StaffCode and UserName
                 res = res.DefaultView.ToTable(True, "StaffCode", "UserName")
 
-            Case tImportJob.Staff_ReplaceTutors
+            Case tImportJob.StudentUser
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("UserName", GetType(String)))
 
@@ -154,7 +154,7 @@ Partial Public Module JobExecution
                 ' for a better user I refactored the query to return unique results for both AcademicYearID and UserName
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "UserName")
 
-            Case tImportJob.TeacherGroupTeachers_Replace
+            Case tImportJob.EngMatStaffTeachingGroup
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StaffCode", GetType(String)))
                 res.Columns.Add(New DataColumn("TeachingGroupCode", GetType(String)))
@@ -171,7 +171,7 @@ Partial Public Module JobExecution
 
                 ' for a better user I refactored the query to return unique results for the full set of information in the view.
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "StaffCode", "TeachingGroupCode")
-            Case tImportJob.StudentDeltas_UpdateTakesPlace
+            Case tImportJob.DeltaStudentValue
 
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StudentRef", GetType(String)))
@@ -191,7 +191,7 @@ Partial Public Module JobExecution
 
                 ' duplicate rows can come through, the full set of information in the view will contain DeltaTriggerBand which we ignore.
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "DeltaCategoryName")
-            Case tImportJob.StudentDeltas_UpdateTakesPlaceInSubject
+            Case tImportJob.DeltaEnrolmentInfo
 
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StudentRef", GetType(String)))
@@ -211,7 +211,7 @@ Partial Public Module JobExecution
 
                 ' duplicate rows can come through, the full set of information in the view will contain DeltaTriggerBand which we ignore.
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "CourseCode", "DeltaCategoryName")
-            Case tImportJob.Interventions_UpdateTakesPlace
+            Case tImportJob.DeltaStudentIntervention
 
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StudentRef", GetType(String)))
@@ -234,7 +234,7 @@ Partial Public Module JobExecution
                 Next
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "CourseCode", "InterventionDate", "Information")
 
-            Case tImportJob.StudentDeltas_DeleteTakesPlacesUntied
+            Case tImportJob.DeltaStudentInfoFlag
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StudentRef", GetType(String)))
 
@@ -251,7 +251,7 @@ Partial Public Module JobExecution
 
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "StudentRef")
 
-            Case tImportJob.StaffRegisterGroups_Replace
+            Case tImportJob.ILPAttendanceByRegister
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StudentRef", GetType(String)))
                 res.Columns.Add(New DataColumn("RegisterDescription", GetType(String)))
@@ -268,7 +268,7 @@ Partial Public Module JobExecution
 
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "RegisterDescription")
 
-            Case tImportJob.UserShortContactDetails_UpdateCustom
+            Case tImportJob.ILPAttendanceByCourse
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StudentRef", GetType(String)))
                 res.Columns.Add(New DataColumn("CourseCode", GetType(String)))
@@ -283,7 +283,7 @@ Partial Public Module JobExecution
                 Next
                 res = res.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "CourseCode")
 
-            Case tImportJob.UserContactDetails_UpdateCustom
+            Case tImportJob.StudentImage
                 res.Columns.Add(New DataColumn("AcademicYearID", GetType(String)))
                 res.Columns.Add(New DataColumn("StudentRef", GetType(String)))
 
@@ -300,9 +300,9 @@ Partial Public Module JobExecution
 
             ' These jobs, and any ImportID not listed, get no duplicate check and return the empty
             ' table.
-            Case tImportJob.Students_Replace
+            Case tImportJob.EngMatInYearGrade
                 'Do nothing
-            Case tImportJob.Other_Errors
+            Case tImportJob.EngMatPersonalTargetGrade
                 'Do nothing
             Case Else
                 'Do nothing

@@ -12,7 +12,7 @@ Partial Public Module JobExecution
         Dim temp As New DataTable
         Dim dr As DataRow
         Select Case ImportID
-            Case ImportFile.StudentReg
+            Case ImportFile.Student
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StudentRef", GetType(System.String)))
                 ' The anonymous type uses Key fields, so two rows fall in the same group only when
@@ -37,7 +37,7 @@ Partial Public Module JobExecution
                 ' listed columns. For example, the three rows from a triple become one. The column
                 ' names listed must match those added above.
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "StudentRef")
-            Case ImportFile.StudentLearnerDev
+            Case ImportFile.Enrolment
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StudentRef", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("LearningAimRef", GetType(System.String)))
@@ -61,7 +61,7 @@ Partial Public Module JobExecution
                     TotalDuplicates += 1
                 Next
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "LearningAimRef", "CourseCode", "CompletionID", "StartDate")
-            Case ImportFile.StudentCourse
+            Case ImportFile.QualsOnEntry
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StudentRef", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("LearningAimRef", GetType(System.String)))
@@ -80,7 +80,7 @@ Partial Public Module JobExecution
                     TotalDuplicates += 1
                 Next
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "LearningAimRef")
-            Case ImportFile.CourseIDVerify
+            Case ImportFile.Course
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("CourseCode", GetType(System.String)))
                 Dim tableGr = table.AsEnumerable().GroupBy(Function(r) New With {Key .Key1 = r(1), Key .Key2 = r(2)}).Where(Function(gr) gr.Count > 1).ToList().Select(Function(rows) rows)
@@ -96,7 +96,7 @@ Partial Public Module JobExecution
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "CourseCode")
 
 
-            Case ImportFile.StaffIDMatch
+            Case ImportFile.StaffUser
                 temp.Columns.Add(New DataColumn("StaffCode", GetType(System.String)))
                 ' The staff code is compared in lower case. ToString turns a DBNull cell into an
                 ' empty string, so all blank codes group together and are reported as one
@@ -130,7 +130,7 @@ Partial Public Module JobExecution
                 ' and a user name with the same text stay as separate rows.
                 temp = temp.DefaultView.ToTable(True, "StaffCode", "UserName")
 
-            Case ImportFile.StaffIDCreate
+            Case ImportFile.StudentUser
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("UserName", GetType(System.String)))
                 ' Column 2 is skipped, so the key is the year in column 1 plus the value in column
@@ -147,7 +147,7 @@ Partial Public Module JobExecution
                 Next
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "UserName")
 
-            Case ImportFile.ExtendGroupStaff
+            Case ImportFile.StaffTeachingGroup
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StaffCode", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("TeachingGroupCode", GetType(System.String)))
@@ -164,7 +164,7 @@ Partial Public Module JobExecution
                 Next
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "StaffCode", "TeachingGroupCode")
 
-            Case ImportFile.IntervMisAll
+            Case ImportFile.DeltaStudentValue
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StudentRef", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("DeltaCategoryName", GetType(System.String)))
@@ -184,7 +184,7 @@ Partial Public Module JobExecution
                 Next
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "DeltaCategoryName")
 
-            Case ImportFile.IntervMisCourse
+            Case ImportFile.DeltaEnrolmentInfo
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StudentRef", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("CourseCode", GetType(System.String)))
@@ -203,7 +203,7 @@ Partial Public Module JobExecution
                 Next
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "CourseCode", "DeltaCategoryName")
 
-            Case ImportFile.IntervAction
+            Case ImportFile.DeltaStudentIntervention
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StudentRef", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("CourseCode", GetType(System.String)))
@@ -226,7 +226,7 @@ Partial Public Module JobExecution
                 Next
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "CourseCode", "InterventionDate", "Information")
 
-            Case ImportFile.RemAll '30
+            Case ImportFile.DeltaStudentInfoFlag '30
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StudentRef", GetType(System.String)))
                 ' The student key is upper-cased. A DBNull cell and an empty string both become ""
@@ -243,7 +243,7 @@ Partial Public Module JobExecution
                 Next
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "StudentRef")
 
-            Case ImportFile.AchieveAll '34
+            Case ImportFile.ILPAttendanceByRegister '34
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StudentRef", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("RegisterDescription", GetType(System.String)))
@@ -260,7 +260,7 @@ Partial Public Module JobExecution
                 Next
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "RegisterDescription")
 
-            Case ImportFile.AchieveCourse '35
+            Case ImportFile.ILPAttendanceByCourse '35
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StudentRef", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("CourseCode", GetType(System.String)))
@@ -277,7 +277,7 @@ Partial Public Module JobExecution
                 Next
                 temp = temp.DefaultView.ToTable(True, "AcademicYearID", "StudentRef", "CourseCode")
 
-            Case ImportFile.RoomInfo
+            Case ImportFile.StudentImage
                 temp.Columns.Add(New DataColumn("AcademicYearID", GetType(System.String)))
                 temp.Columns.Add(New DataColumn("StudentRef", GetType(System.String)))
                 Dim tableGr = table.AsEnumerable().GroupBy(Function(r) New With {Key .Key1 = r(1), Key .Key2 = r(2).ToString().ToUpper()}).Where(Function(gr) gr.Count > 1).ToList().Select(Function(rows) rows)
