@@ -798,7 +798,7 @@ namespace BrileDor.Controllers
                 }
                 else
                 {
-                    //06102020 E15295 need to convert the incoming questionAnswerID back into the 2 source option ids 
+                    //need to convert the incoming questionAnswerID back into the 2 source option ids 
                     int optionID = 0;
                     int option1ID = 0;
                     int option2ID = 0;
@@ -848,7 +848,7 @@ namespace BrileDor.Controllers
                             ret.SuccessMsg = "Option Updated";
                             ret.IsSuccess = true;
 
-                            //06102020 E15295 remove associated entry from cache
+                            //remove associated entry from cache
                             DynamicGradeSettings.RemoveFromCache(courseID);
                         }
                         else

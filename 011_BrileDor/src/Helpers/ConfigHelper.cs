@@ -242,7 +242,7 @@ namespace BrileDor.Helpers
             return val;
         }
 
-        //see #55069 OGP Windows integration authentication in different modes
+        //OGP Windows integration authentication in different modes
         public static bool IsOAuth()
         {
             string val = GetConfigurationManagerAppSettings("OGP_AUTH_MODE");
