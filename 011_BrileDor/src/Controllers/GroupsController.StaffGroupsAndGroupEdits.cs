@@ -14,12 +14,7 @@ using TC.DALHelpers;
 using BrileDor.BL.Extensions;
 using BrileDor.Helpers;
 using BrileDor.Models;
-using O_SecurityHelper = BrileDor.Helpers.SecurityHelper;
-using O_Trace = BrileDor.Helpers.TraceHelper;
-using M_CallType = TC.DAL.Utils.OGWPermission.CallType;
-using C_Session = BrileDor.Helpers.SessionHelper;
-using O_DataCache = BrileDor.Cache.DataCache;
-using O_SystemCache = BrileDor.Cache.SystemCache;
+using BrileDor.Cache;
 
 namespace BrileDor.Controllers
 {
@@ -31,11 +26,11 @@ namespace BrileDor.Controllers
         public ActionResult StaffGroups_AjaxRead([DataSourceRequest] DataSourceRequest request)
         {
             string pathName = this.PathGet(_ClassName);
-            HttpContext session = C_Session.PerformInitFunctions(System.Web.HttpContext.Current, pathName, true);
+            HttpContext session = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathName, true);
             CallType callType = CallType.READ;
-            if (!O_SecurityHelper.CheckUserAndPermission(session, this, pathName, _StaffPermission))
+            if (!SecurityHelper.CheckUserAndPermission(session, this, pathName, _StaffPermission))
             {
-                return JavaScript(O_SecurityHelper.PermissionRedirectURL(this, _StaffPermission, callType));
+                return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission, callType));
             }
 
             BaseViewModel resultsVM = new BaseViewModel();
@@ -51,12 +46,12 @@ namespace BrileDor.Controllers
             string conStr = this.GetConnectionString();
 
             // Get Current User ID
-            UserDetsDTO userDetailsDTO = O_SecurityHelper.GetUserLoginDetails(session);
+            UserDetsDTO userDetailsDTO = SecurityHelper.GetUserLoginDetails(session);
             int currentUserStaffID = -1;
             string loggedInStaffID = userDetailsDTO.StaffID;
             bool adminUser = userDetailsDTO.IsAdmin;
 
-            string academicYear = O_SystemCache.GetSelectedYear();
+            string academicYear = SystemCache.GetSelectedYear();
             if (string.IsNullOrEmpty(academicYear))
             {
                 resultsVM.IsSuccess = false;
@@ -64,12 +59,12 @@ namespace BrileDor.Controllers
             }
             else
             {
-                TeachingGroupsMGR teachingGroupsMGR = new TeachingGroupsMGR(C_Session.GetSessionParams(session));
+                TeachingGroupsMGR teachingGroupsMGR = new TeachingGroupsMGR(SessionHelper.GetSessionParams(session));
 
                 TeachingGroupListDTO teachingGroupListDTO = new TeachingGroupListDTO();
 
                 // Get the cached groups of the current user
-                List<TeachingGroupDTO> allMyGroups = O_DataCache.Groups.GetAllMyGroups(session);
+                List<TeachingGroupDTO> allMyGroups = DataCache.Groups.GetAllMyGroups(session);
 
                 string selectedGroupIDs = "";
                 if (session.Session["SELECTED_STAFFGROUPS_ID"] is object objSelectedStaffGroupsID1)
@@ -182,12 +177,12 @@ namespace BrileDor.Controllers
 
             if (resultsVM.IsSuccess)
             {
-                O_Trace.TraceNonError(session, pathName, "Success: " + resultsVM.SuccessMsg);
+                TraceHelper.TraceNonError(session, pathName, "Success: " + resultsVM.SuccessMsg);
                 return Json(listOfGroups.ToDataSourceResult(request));
             }
             else
             {
-                O_Trace.TraceNonError(session, pathName, "Error: " + resultsVM.ErrorMsg);
+                TraceHelper.TraceNonError(session, pathName, "Error: " + resultsVM.ErrorMsg);
                 var errorsAjax = new[]
                 {
                             "ERRORTYPE=AJAX",
@@ -211,18 +206,18 @@ namespace BrileDor.Controllers
         public ActionResult CreateNewGroup_AjaxPost(string typeOfData, int ownerID, string groupCode, string groupTitle, int courseID, int[] deptIDs)
         {
             string pathName = this.PathGet(_ClassName);
-            HttpContext session = C_Session.PerformInitFunctions(System.Web.HttpContext.Current, pathName, true);
+            HttpContext session = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathName, true);
             CallType callType = CallType.WRITE;
-            if (!O_SecurityHelper.CheckUserAndPermission(session, this, pathName, _StaffPermission))
+            if (!SecurityHelper.CheckUserAndPermission(session, this, pathName, _StaffPermission))
             {
-                return JavaScript(O_SecurityHelper.PermissionRedirectURL(this, _StaffPermission, callType));
+                return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission, callType));
             }
 
             if (IsOnlyAdministratorsCreateAdhocGroups())
             {
-                if (!O_SecurityHelper.CheckUserAndPermission(session, this, pathName, _AdminPermission))
+                if (!SecurityHelper.CheckUserAndPermission(session, this, pathName, _AdminPermission))
                 {
-                    return JavaScript(O_SecurityHelper.PermissionRedirectURL(this, _AdminPermission, callType));
+                    return JavaScript(SecurityHelper.PermissionRedirectURL(this, _AdminPermission, callType));
                 }
             }
 
@@ -291,7 +286,7 @@ namespace BrileDor.Controllers
             string academicYear = "";
             if (resultsVM.IsSuccess)
             {
-                academicYear = O_SystemCache.GetSelectedYear();
+                academicYear = SystemCache.GetSelectedYear();
                 if (string.IsNullOrEmpty(academicYear))
                 {
                     resultsVM.IsSuccess = false;
@@ -304,7 +299,7 @@ namespace BrileDor.Controllers
             if (resultsVM.IsSuccess)
             {
                 // Get the Staff ID
-                UserDetsDTO userDetailsDTO = O_SecurityHelper.GetUserLoginDetails(session);
+                UserDetsDTO userDetailsDTO = SecurityHelper.GetUserLoginDetails(session);
                 loggedInStaffID = userDetailsDTO.StaffID;
 
                 if (string.IsNullOrEmpty(loggedInStaffID))
@@ -326,7 +321,7 @@ namespace BrileDor.Controllers
                     deptIDsStr = string.Join(",", deptIDs);
                 }
 
-                TeachingGroupsMGR teachingGroupsMGR = new TeachingGroupsMGR(C_Session.GetSessionParams(session, MGRHelper.TimeoutTypes.WRITE));
+                TeachingGroupsMGR teachingGroupsMGR = new TeachingGroupsMGR(SessionHelper.GetSessionParams(session, MGRHelper.TimeoutTypes.WRITE));
                 BaseDTO results = teachingGroupsMGR.CreateNewGroup(academicYear, currentUserStaffID, typeOfData, courseID, ownerID, groupCode, groupTitle, deptIDsStr, "Adhoc");
                 if (results.Success)
                 {
@@ -343,19 +338,19 @@ namespace BrileDor.Controllers
 
             if (resultsVM.IsSuccess)
             {
-                O_DataCache.Groups.ClearAllgroups(session);
+                DataCache.Groups.ClearAllgroups(session);
 
-                C_Session.AddMsgToSession(session, "Group Created");
+                SessionHelper.AddMsgToSession(session, "Group Created");
 
 
-                O_Trace.TraceNonError(session, pathName, "Success: " + resultsVM.SuccessMsg);
+                TraceHelper.TraceNonError(session, pathName, "Success: " + resultsVM.SuccessMsg);
                 return Json(resultsVM, JsonRequestBehavior.AllowGet);
             }
             else
             {
                 string errMsg = resultsVM.FriendlyMsg + " Error=" + resultsVM.ErrorMsg;
-                O_Trace.TraceNonError(session, pathName, errMsg);
-                O_Trace.TraceError(session, pathName, errMsg);
+                TraceHelper.TraceNonError(session, pathName, errMsg);
+                TraceHelper.TraceError(session, pathName, errMsg);
 
                 return Json(resultsVM, JsonRequestBehavior.AllowGet);
             }
@@ -369,11 +364,11 @@ namespace BrileDor.Controllers
         public ActionResult ModifyGroup_AjaxPost(string typeOfData, int ownerID, int groupID, string groupCode, string groupTitle, int courseID, int[] deptIDs)
         {
             string pathName = this.PathGet(_ClassName);
-            HttpContext session = C_Session.PerformInitFunctions(System.Web.HttpContext.Current, pathName, true);
+            HttpContext session = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathName, true);
             CallType callType = CallType.WRITE;
-            if (!O_SecurityHelper.CheckUserAndPermission(session, this, pathName, _StaffPermission))
+            if (!SecurityHelper.CheckUserAndPermission(session, this, pathName, _StaffPermission))
             {
-                return JavaScript(O_SecurityHelper.PermissionRedirectURL(this, _StaffPermission, callType));
+                return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission, callType));
             }
 
             BaseViewModel resultsVM = new BaseViewModel();
@@ -432,7 +427,7 @@ namespace BrileDor.Controllers
             string academicYear = "";
             if (resultsVM.IsSuccess)
             {
-                academicYear = O_SystemCache.GetSelectedYear();
+                academicYear = SystemCache.GetSelectedYear();
                 if (string.IsNullOrEmpty(academicYear))
                 {
                     resultsVM.IsSuccess = false;
@@ -446,7 +441,7 @@ namespace BrileDor.Controllers
             if (resultsVM.IsSuccess)
             {
                 // Get the Staff ID
-                UserDetsDTO userDetailsDTO = O_SecurityHelper.GetUserLoginDetails(session);
+                UserDetsDTO userDetailsDTO = SecurityHelper.GetUserLoginDetails(session);
                 loggedInStaffID = userDetailsDTO.StaffID;
                 adminUser = userDetailsDTO.IsAdmin;
                 if (string.IsNullOrEmpty(loggedInStaffID))
@@ -460,7 +455,7 @@ namespace BrileDor.Controllers
                 }
             }
 
-            TeachingGroupsMGR teachingGroupsMGR = new TeachingGroupsMGR(C_Session.GetSessionParams(session, MGRHelper.TimeoutTypes.WRITE));
+            TeachingGroupsMGR teachingGroupsMGR = new TeachingGroupsMGR(SessionHelper.GetSessionParams(session, MGRHelper.TimeoutTypes.WRITE));
             if (resultsVM.IsSuccess)
             {
                 TeachingGroupDTO listDTO = teachingGroupsMGR.LoadGroupForID(academicYear, groupID);	// Load the Group
@@ -530,16 +525,16 @@ namespace BrileDor.Controllers
 
             if (resultsVM.IsSuccess)
             {
-                O_DataCache.Groups.ClearAllgroups(session);
+                DataCache.Groups.ClearAllgroups(session);
 
-                O_Trace.TraceNonError(session, pathName, "Success: " + resultsVM.SuccessMsg);
+                TraceHelper.TraceNonError(session, pathName, "Success: " + resultsVM.SuccessMsg);
                 return Json(resultsVM, JsonRequestBehavior.AllowGet);
             }
             else
             {
                 string errMsg = resultsVM.FriendlyMsg + " Error=" + resultsVM.ErrorMsg;
-                O_Trace.TraceNonError(session, pathName, errMsg);
-                O_Trace.TraceError(session, pathName, errMsg);
+                TraceHelper.TraceNonError(session, pathName, errMsg);
+                TraceHelper.TraceError(session, pathName, errMsg);
 
                 return Json(resultsVM, JsonRequestBehavior.AllowGet);
             }
@@ -553,18 +548,18 @@ namespace BrileDor.Controllers
         public ActionResult CopyGroup_AjaxPost(string typeOfData, int ownerID, int groupID, string groupCode, string groupTitle, int courseID, int[] deptIDs, bool copyStudents)
         {
             string pathName = this.PathGet(_ClassName);
-            HttpContext session = C_Session.PerformInitFunctions(System.Web.HttpContext.Current, pathName, true);
+            HttpContext session = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathName, true);
             CallType callType = CallType.WRITE;
-            if (!O_SecurityHelper.CheckUserAndPermission(session, this, pathName, _StaffPermission))
+            if (!SecurityHelper.CheckUserAndPermission(session, this, pathName, _StaffPermission))
             {
-                return JavaScript(O_SecurityHelper.PermissionRedirectURL(this, _StaffPermission, callType));
+                return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission, callType));
             }
 
             if (IsOnlyAdministratorsCreateAdhocGroups())
             {
-                if (!O_SecurityHelper.CheckUserAndPermission(session, this, pathName, _AdminPermission))
+                if (!SecurityHelper.CheckUserAndPermission(session, this, pathName, _AdminPermission))
                 {
-                    return JavaScript(O_SecurityHelper.PermissionRedirectURL(this, _AdminPermission, callType));
+                    return JavaScript(SecurityHelper.PermissionRedirectURL(this, _AdminPermission, callType));
                 }
             }
 
@@ -634,7 +629,7 @@ namespace BrileDor.Controllers
             string academicYear = "";
             if (resultsVM.IsSuccess)
             {
-                academicYear = O_SystemCache.GetSelectedYear();
+                academicYear = SystemCache.GetSelectedYear();
                 if (string.IsNullOrEmpty(academicYear))
                 {
                     resultsVM.IsSuccess = false;
@@ -647,7 +642,7 @@ namespace BrileDor.Controllers
             if (resultsVM.IsSuccess)
             {
                 // Get the Staff ID
-                UserDetsDTO userDetailsDTO = O_SecurityHelper.GetUserLoginDetails(session);
+                UserDetsDTO userDetailsDTO = SecurityHelper.GetUserLoginDetails(session);
                 loggedInStaffID = userDetailsDTO.StaffID;
                 bool adminUser = userDetailsDTO.IsAdmin;
                 if (string.IsNullOrEmpty(loggedInStaffID))
@@ -661,7 +656,7 @@ namespace BrileDor.Controllers
                 }
             }
 
-            TeachingGroupsMGR teachingGroupsMGR = new TeachingGroupsMGR(C_Session.GetSessionParams(session, MGRHelper.TimeoutTypes.WRITE));
+            TeachingGroupsMGR teachingGroupsMGR = new TeachingGroupsMGR(SessionHelper.GetSessionParams(session, MGRHelper.TimeoutTypes.WRITE));
             if (resultsVM.IsSuccess)
             {
                 TeachingGroupDTO listDTO = teachingGroupsMGR.LoadGroupForID(academicYear, groupID);	// Load the Group
@@ -712,18 +707,18 @@ namespace BrileDor.Controllers
 
             if (resultsVM.IsSuccess)
             {
-                O_DataCache.Groups.ClearAllgroups(session);
+                DataCache.Groups.ClearAllgroups(session);
 
-                C_Session.AddMsgToSession(session, "Group Copied");
+                SessionHelper.AddMsgToSession(session, "Group Copied");
 
-                O_Trace.TraceNonError(session, pathName, "Success: " + resultsVM.SuccessMsg);
+                TraceHelper.TraceNonError(session, pathName, "Success: " + resultsVM.SuccessMsg);
                 return Json(resultsVM, JsonRequestBehavior.AllowGet);
             }
             else
             {
                 string errMsg = resultsVM.FriendlyMsg + " Error=" + resultsVM.ErrorMsg;
-                O_Trace.TraceNonError(session, pathName, errMsg);
-                O_Trace.TraceError(session, pathName, errMsg);
+                TraceHelper.TraceNonError(session, pathName, errMsg);
+                TraceHelper.TraceError(session, pathName, errMsg);
 
                 return Json(resultsVM, JsonRequestBehavior.AllowGet);
             }
@@ -737,11 +732,11 @@ namespace BrileDor.Controllers
         public ActionResult DeleteGroup_AjaxPost(int groupID)
         {
             string pathName = this.PathGet(_ClassName);
-            HttpContext session = C_Session.PerformInitFunctions(System.Web.HttpContext.Current, pathName, true);
+            HttpContext session = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, pathName, true);
             CallType callType = CallType.WRITE;
-            if (!O_SecurityHelper.CheckUserAndPermission(session, this, pathName, _StaffPermission))
+            if (!SecurityHelper.CheckUserAndPermission(session, this, pathName, _StaffPermission))
             {
-                return JavaScript(O_SecurityHelper.PermissionRedirectURL(this, _StaffPermission, callType));
+                return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission, callType));
             }
 
             BaseViewModel resultsVM = new BaseViewModel();
@@ -763,7 +758,7 @@ namespace BrileDor.Controllers
             if (resultsVM.IsSuccess)
             {
                 // Get the Staff ID
-                UserDetsDTO userDetailsDTO = O_SecurityHelper.GetUserLoginDetails(session);
+                UserDetsDTO userDetailsDTO = SecurityHelper.GetUserLoginDetails(session);
                 loggedInStaffID = userDetailsDTO.StaffID;
                 if (string.IsNullOrEmpty(loggedInStaffID))
                 {
@@ -778,7 +773,7 @@ namespace BrileDor.Controllers
 
             if (resultsVM.IsSuccess)
             {
-                TeachingGroupsMGR teachingGroupsMGR = new TeachingGroupsMGR(C_Session.GetSessionParams(session, MGRHelper.TimeoutTypes.WRITE));
+                TeachingGroupsMGR teachingGroupsMGR = new TeachingGroupsMGR(SessionHelper.GetSessionParams(session, MGRHelper.TimeoutTypes.WRITE));
                 BaseDTO results = teachingGroupsMGR.DeleteGroup(loggedInStaffIdInt, groupID);
                 if (results.Success)
                 {
@@ -794,18 +789,18 @@ namespace BrileDor.Controllers
 
             if (resultsVM.IsSuccess)
             {
-                O_DataCache.Groups.ClearAllgroups(session);
+                DataCache.Groups.ClearAllgroups(session);
 
-                C_Session.AddMsgToSession(session, "Group Deleted");
+                SessionHelper.AddMsgToSession(session, "Group Deleted");
 
-                O_Trace.TraceNonError(session, pathName, "Success: " + resultsVM.SuccessMsg);
+                TraceHelper.TraceNonError(session, pathName, "Success: " + resultsVM.SuccessMsg);
                 return Json(resultsVM, JsonRequestBehavior.AllowGet);
             }
             else
             {
                 string errMsg = resultsVM.FriendlyMsg + " Error=" + resultsVM.ErrorMsg;
-                O_Trace.TraceNonError(session, pathName, errMsg);
-                O_Trace.TraceError(session, pathName, errMsg);
+                TraceHelper.TraceNonError(session, pathName, errMsg);
+                TraceHelper.TraceError(session, pathName, errMsg);
 
                 return Json(resultsVM, JsonRequestBehavior.AllowGet);
             }
