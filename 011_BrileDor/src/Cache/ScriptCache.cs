@@ -152,8 +152,8 @@ namespace BrileDor.Cache
             {
                 // A missing flag counts as logging off, so "switch on" is offered. Only the exact
                 // text "ON" counts as on.
-                object thisobj = context.Session["USER_LOGGING_FLAG"];
-                if (thisobj != null && thisobj.ToString() == "ON")
+                object userLoggingFlag = context.Session["USER_LOGGING_FLAG"];
+                if (userLoggingFlag != null && userLoggingFlag.ToString() == "ON")
                 {
                     retVal = false;
                 }
@@ -174,10 +174,10 @@ namespace BrileDor.Cache
             }
             else if (IsAdminOrStaff(context))
             {
-                object thisobj = context.Session["USER_LOGGING_FLAG"];
+                object userLoggingFlag = context.Session["USER_LOGGING_FLAG"];
                 // This is the counterpart of ShowSwitchLoggingOn. For admin and staff exactly one
                 // of the two is true whenever a trace location is set.
-                if (thisobj != null && thisobj.ToString() == "ON")
+                if (userLoggingFlag != null && userLoggingFlag.ToString() == "ON")
                 {
                     retVal = true;
                 }
@@ -1173,12 +1173,12 @@ namespace BrileDor.Cache
                 string suffix = isCumulative ? "Cumulative" : "InYear";
                 // The prefix shows the mode: Σ for cumulative and ≫ for in-year. For example,
                 // "Pupils" in cumulative mode becomes "Σ Pupils_Cumulative".
-                string surP   = isCumulative ? "Σ" : "≫";
+                string modePrefix = isCumulative ? "Σ" : "≫";
                 // A heading that already ends with the suffix, in any case, is left as is, so the
                 // prefix and suffix are never added twice.
                 if (!retVal.EndsWith(suffix, StringComparison.OrdinalIgnoreCase))
                 {
-                    retVal = $"{surP} {retVal}_{suffix}";
+                    retVal = $"{modePrefix} {retVal}_{suffix}";
                 }
             }
 
@@ -1343,13 +1343,13 @@ namespace BrileDor.Cache
             {
                 // Cumulative mode turns a heading "Pupils" into "Σ Pupils (Cumulative)". In-year
                 // mode gives "≫ Pupils (InYear)".
-                string surP   = isCumulative ? "Σ" : "≫";
+                string modePrefix = isCumulative ? "Σ" : "≫";
                 string Suffix = isCumulative ? " (Cumulative)" : " (InYear)";
                 // The suffix check ignores case, so a heading that already ends with "
                 // (cumulative)" is not wrapped again.
                 if (!colHdg.EndsWith(Suffix, StringComparison.OrdinalIgnoreCase))
                 {
-                    colHdg = $"{surP} {colHdg}{Suffix}";
+                    colHdg = $"{modePrefix} {colHdg}{Suffix}";
                 }
             }
 

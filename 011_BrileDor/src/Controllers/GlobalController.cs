@@ -161,19 +161,19 @@ namespace BrileDor.Controllers
 
             string connectionString = ConfigHelper.GetConnectionString();
 
-            string lanmeSearchString = "";
+            string searchPattern = "";
 
             //Check Search String
             if (String.IsNullOrEmpty(searchValue))
-                lanmeSearchString = "%";
+                searchPattern = "%";
             else
             {
                 if (filterType.ToUpper().Contains("EQUAL"))
-                    lanmeSearchString = searchValue.Trim();
+                    searchPattern = searchValue.Trim();
                 else if (filterType.ToUpper().Contains("CONTAINS"))
-                    lanmeSearchString = "%" + searchValue.Trim() + "%";
+                    searchPattern = "%" + searchValue.Trim() + "%";
                 else if (filterType.ToUpper().Contains("STARTS"))
-                    lanmeSearchString = searchValue.Trim() + "%";
+                    searchPattern = searchValue.Trim() + "%";
             }
 
             //Check Result Count
@@ -213,7 +213,7 @@ namespace BrileDor.Controllers
                 SearchResultListDTO searchDTO =
                     searchMGR.PerformSearch(sortValue,
                         chkVA, chkEnglish, chkMaths,
-                        academicYearId, lanmeSearchString, resultCount);
+                        academicYearId, searchPattern, resultCount);
 
                 if (searchDTO.Success)
                 {
@@ -326,15 +326,15 @@ namespace BrileDor.Controllers
             searchResultModel.IsMSearch = chkMaths;
 
             //Check Search
-            string lanmeSearchString = "";
+            string searchPattern = "";
             if (!String.IsNullOrEmpty(searchValue))
             {
                 if (filterType.ToUpper().Contains("EQUAL"))
-                    lanmeSearchString = searchValue.Trim();
+                    searchPattern = searchValue.Trim();
                 else if (filterType.ToUpper().Contains("CONTAINS"))
-                    lanmeSearchString = "%" + searchValue.Trim() + "%";
+                    searchPattern = "%" + searchValue.Trim() + "%";
                 else if (filterType.ToUpper().Contains("STARTS"))
-                    lanmeSearchString = searchValue.Trim() + "%";
+                    searchPattern = searchValue.Trim() + "%";
             }
 
 
@@ -368,7 +368,7 @@ namespace BrileDor.Controllers
                     connectionString, searchTimeout);
                 SearchResultListDTO searchDTO = searchMGR.PerformSearch(sortValue,
                     chkVA, chkEnglish, chkMaths, 
-                    academicYearId, lanmeSearchString, resultCount);
+                    academicYearId, searchPattern, resultCount);
 
                 if (searchDTO.Success)
                 {

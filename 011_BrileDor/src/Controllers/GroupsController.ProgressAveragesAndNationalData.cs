@@ -33,14 +33,14 @@ namespace BrileDor.Controllers
             // Each action resolves its task path and initialises the session first, because the
             // permission checks and all later session reads take the returned context, not the
             // controller's own HttpContext.
-            string mf_task = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, mf_task, true);
+            string procName = ControllerExtensions.PathGet(this, _ClassName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
 
             // Check permission
             if (SystemHelper.IsStudentMode(mode))
             {
                 // Check permissions (User level)
-                if (SecurityHelper.CheckUserAndPermission(context, this, mf_task, _StudentPermission) == false)
+                if (SecurityHelper.CheckUserAndPermission(context, this, procName, _StudentPermission) == false)
                 {
                     return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StudentPermission));
                 }
@@ -48,7 +48,7 @@ namespace BrileDor.Controllers
             else
             {
                 // Check permissions (User level)
-                if (SecurityHelper.CheckUserAndPermission(context, this, mf_task, _StaffPermission) == false)
+                if (SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission) == false)
                 {
                     return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission));
                 }
@@ -61,10 +61,10 @@ namespace BrileDor.Controllers
             // The chart is built only from the student list already held in the session under the
             // EM key. If nothing is stored there, the response is an empty JSON array rather than
             // an error.
-            var sla = context.Session[_SessionKeyStudentBeingEditedEM];
-            if (sla != null)
+            var sessionStudentList = context.Session[_SessionKeyStudentBeingEditedEM];
+            if (sessionStudentList != null)
             {
-                StudentListDTO StudentList = (StudentListDTO)sla;
+                StudentListDTO StudentList = (StudentListDTO)sessionStudentList;
                 // This sorts the list object held in the session in place, so later reads of the
                 // same session entry see it ordered by surname too. The chart points therefore
                 // come out in surname order.
@@ -82,7 +82,7 @@ namespace BrileDor.Controllers
                         var matchesStudyStatus = false;
                         // The untouched description is kept for the label, while the upper-cased,
                         // trimmed copy is used only for matching.
-                        var sas = student.CompletionDescription;
+                        var completionDescription = student.CompletionDescription;
                         var ss = student.CompletionDescription.ToUpper().Trim();
 
                         // The first branch that matches wins. "COMPLETE" and "TRANSFER" are
@@ -115,7 +115,7 @@ namespace BrileDor.Controllers
                             var priorityTableObj = new GraphDataViewModel
                             {
                                 DisplayMean = false,
-                                StudentName = student.Forenames + " " + student.Surname + " " + "(" + student.StudentRef + ")" + " " + sas,
+                                StudentName = student.Forenames + " " + student.Surname + " " + "(" + student.StudentRef + ")" + " " + completionDescription,
                                 XValue = Convert.ToDecimal(SankeyStartValue),
                                 YValue = Convert.ToDecimal(SankeyEndValue)
                             };
@@ -159,11 +159,11 @@ namespace BrileDor.Controllers
         /// <param name="request">Data Source Request</param>
         public ActionResult InYearProgressVsTargetAveragesGridVA_AjaxRead([DataSourceRequestAttribute] DataSourceRequest request, string typeOfData, string mode, string groupCode, string courseCode, string learnAimRef, string deptName, bool completedChecked, bool continuingChecked, bool withdrawnChecked, bool tempWithdrawnChecked, bool transferredChecked)
         {
-            string mf_task = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, mf_task, true);
+            string procName = ControllerExtensions.PathGet(this, _ClassName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
 
             // Check permissions (User level)
-            if (SecurityHelper.CheckUserAndPermission(context, this, mf_task, _StaffPermission) == false)
+            if (SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission) == false)
             {
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission));
             }
@@ -304,10 +304,10 @@ namespace BrileDor.Controllers
                     // Points averages are not taken from the database. They are recomputed from
                     // the session's VA student list. If that list is absent, the points columns
                     // are left unset.
-                    var sla = context.Session[_SessionKeyStudentBeingEditedVA];
-                    if (sla != null)
+                    var sessionStudentList = context.Session[_SessionKeyStudentBeingEditedVA];
+                    if (sessionStudentList != null)
                     {
-                        StudentListDTO StudentList = (StudentListDTO)sla;
+                        StudentListDTO StudentList = (StudentListDTO)sessionStudentList;
                         foreach (GroupAvgViewModel dataGridElement in viewModelList)
                         {
                             // need to calculate the averages values
@@ -417,13 +417,13 @@ namespace BrileDor.Controllers
 
             if (returnModel.IsSuccess == false)
             {
-                TraceHelper.TraceNonError(context, mf_task, "Error: " + returnModel.ErrorMsg);
+                TraceHelper.TraceNonError(context, procName, "Error: " + returnModel.ErrorMsg);
                 var returnErrModel = new DataSourceResult
                 {
                     Errors = new List<string>
                         {
                             "ERRORTYPE=AJAX",
-                            "PROCNAME=" + mf_task,
+                            "PROCNAME=" + procName,
                             "FriendlyMsg=" + returnModel.FriendlyMsg,
                             "ERRORMSG=" + returnModel.ErrorMsg,
                         },
@@ -431,7 +431,7 @@ namespace BrileDor.Controllers
                 return Json(returnErrModel);
             }
 
-            TraceHelper.TraceNonError(context, mf_task, "Success: " + returnModel.SuccessMsg);
+            TraceHelper.TraceNonError(context, procName, "Success: " + returnModel.SuccessMsg);
             // Paging, sorting and filtering from the Kendo request are applied to the finished
             // list, after the averages have been filled in.
             return Json(viewModelList.ToDataSourceResult(request), JsonRequestBehavior.AllowGet);
@@ -443,11 +443,11 @@ namespace BrileDor.Controllers
         /// <param name="request">Data Source Request</param>
         public ActionResult InYearProgressVsTargetAveragesGridEM_AjaxRead([DataSourceRequestAttribute] DataSourceRequest request, string typeOfData, string mode, string groupCode, string courseCode, string learnAimRef, string deptName, bool completedChecked, bool continuingChecked, bool withdrawnChecked, bool tempWithdrawnChecked, bool transferredChecked)
         {
-            string mf_task = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, mf_task, true);
+            string procName = ControllerExtensions.PathGet(this, _ClassName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
 
             // Check permissions (User level)
-            if (SecurityHelper.CheckUserAndPermission(context, this, mf_task, _StaffPermission) == false)
+            if (SecurityHelper.CheckUserAndPermission(context, this, procName, _StaffPermission) == false)
             {
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _StaffPermission));
             }
@@ -581,10 +581,10 @@ namespace BrileDor.Controllers
                     // This reads the EM session list, the same one the chart uses, so it is
                     // already in surname order if the chart ran first. In-year points come from
                     // the most recent in-year progress and final points from the capped progress.
-                    var sla = context.Session[_SessionKeyStudentBeingEditedEM];
-                    if (sla != null)
+                    var sessionStudentList = context.Session[_SessionKeyStudentBeingEditedEM];
+                    if (sessionStudentList != null)
                     {
-                        StudentListDTO StudentList = (StudentListDTO)sla;
+                        StudentListDTO StudentList = (StudentListDTO)sessionStudentList;
                         foreach (GroupAvgViewModel dataGridElement in viewModelList)
                         {
                             // need to calculate the averages values
@@ -682,13 +682,13 @@ namespace BrileDor.Controllers
 
             if (returnModel.IsSuccess == false)
             {
-                TraceHelper.TraceNonError(context, mf_task, "Error: " + returnModel.ErrorMsg);
+                TraceHelper.TraceNonError(context, procName, "Error: " + returnModel.ErrorMsg);
                 var returnErrModel = new DataSourceResult
                 {
                     Errors = new List<string>
                         {
                             "ERRORTYPE=AJAX",
-                            "PROCNAME=" + mf_task,
+                            "PROCNAME=" + procName,
                             "FriendlyMsg=" + returnModel.FriendlyMsg,
                             "ERRORMSG=" + returnModel.ErrorMsg,
                         },
@@ -696,7 +696,7 @@ namespace BrileDor.Controllers
                 return Json(returnErrModel);
             }
 
-            TraceHelper.TraceNonError(context, mf_task, "Success: " + returnModel.SuccessMsg);
+            TraceHelper.TraceNonError(context, procName, "Success: " + returnModel.SuccessMsg);
             return Json(viewModelList.ToDataSourceResult(request), JsonRequestBehavior.AllowGet);
         }
 
@@ -708,11 +708,11 @@ namespace BrileDor.Controllers
         [HttpPost]
         public ActionResult LoadStudentNationalData_AjaxPost(int ID, string yearValue)
         {
-            string mf_task = ControllerExtensions.PathGet(this, _ClassName);
-            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, mf_task, true);
+            string procName = ControllerExtensions.PathGet(this, _ClassName);
+            HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true);
 
             // Check permission (User Level)
-            if (!SecurityHelper.CheckUserAndPermission(context, this, mf_task, _NonePermission))
+            if (!SecurityHelper.CheckUserAndPermission(context, this, procName, _NonePermission))
             {
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this, _NonePermission));
             }
@@ -821,17 +821,17 @@ namespace BrileDor.Controllers
 
             if (returnModel.IsSuccess)
             {
-                TraceHelper.TraceNonError(context, mf_task, "Success: " + returnModel.SuccessMsg);
+                TraceHelper.TraceNonError(context, procName, "Success: " + returnModel.SuccessMsg);
                 return Json(returnModelSuccess, JsonRequestBehavior.AllowGet);
             }
 
-            TraceHelper.TraceNonError(context, mf_task, "Error: " + returnModel.ErrorMsg);
+            TraceHelper.TraceNonError(context, procName, "Error: " + returnModel.ErrorMsg);
             var returnErrModel = new DataSourceResult
             {
                 Errors = new List<string>
                         {
                             "ERRORTYPE=AJAX",
-                            "PROCNAME=" + mf_task,
+                            "PROCNAME=" + procName,
                             "FriendlyMsg=" + returnModel.FriendlyMsg,
                             "ERRORMSG=" + returnModel.ErrorMsg,
                         },

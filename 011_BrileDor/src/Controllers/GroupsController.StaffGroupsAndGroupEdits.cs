@@ -35,9 +35,9 @@ namespace BrileDor.Controllers
 
             BaseViewModel resultsVM = new BaseViewModel();
             string groupTypeProduct = "VA";
-            if (session.Session["SELECTED_STAFFGROUPS_TYPE"] is object objSelectedTestPlacementType1)
+            if (session.Session["SELECTED_STAFFGROUPS_TYPE"] is object objSelectedStaffGroupsType)
             {
-                groupTypeProduct = (string)objSelectedTestPlacementType1;
+                groupTypeProduct = (string)objSelectedStaffGroupsType;
             }
 
             List<GroupGridViewModel> listOfGroups = new List<GroupGridViewModel>();

@@ -107,7 +107,7 @@ namespace BrileDor.Controllers
 
             // Do the session mode/idref/cargo differ
             // from the current request parameters? 
-            bool dileEqual = true;
+            bool selectionChanged = true;
 
             // Select the current academic year
             string year = SystemCache.GetSelectedYear();
@@ -123,7 +123,7 @@ namespace BrileDor.Controllers
             else
             {
                 // The cached list can only be reused if a student list is already in session.
-                // Otherwise dileEqual stays true and a fresh load follows.
+                // Otherwise selectionChanged stays true and a fresh load follows.
                 if (context.Session[_SessionKeyStudentBeingEditedVA] != null)
                 {
                     // Check the criteria for getting the session data
@@ -138,19 +138,19 @@ namespace BrileDor.Controllers
 
                     // All four parts of the selection must match, ignoring case, before the
                     // session list is reused. A change to any one of product, year, mode or cargo
-                    // makes dileEqual true and forces a reload.
+                    // makes selectionChanged true and forces a reload.
                     if (sessionMode != null && sessionProduct.ToString().ToUpper() == "VA" && sessionYear.ToString().ToUpper() == year.ToUpper()
                         && sessionMode.ToString().ToUpper() == mode.ToUpper()
                         && sessionCargo.ToString().ToUpper() == cargoValue.ToUpper())
                     {
                         // Nothing has changed so the session data is used
-                        dileEqual = false;
+                        selectionChanged = false;
                     }
                 }
 
                 // The selection is saved before any data is loaded, so a later USE_CURRENT request
                 // sees these values even if the load below fails.
-                if (dileEqual)
+                if (selectionChanged)
                 {
                     // The selection has changed so ...
                     // Store the reporting period for use in other pages
@@ -529,7 +529,7 @@ namespace BrileDor.Controllers
 
                                 // IDREF and RECORDSTATUS are written only when the selection has
                                 // changed. On reuse, the values stored by the earlier load remain.
-                                if (dileEqual == true)
+                                if (selectionChanged == true)
                                 {
                                     // Setup the selection parameters
                                     context.Session["STUDENTS_IDREF_EMVA"] = groupID;
@@ -673,7 +673,7 @@ namespace BrileDor.Controllers
 
                                     // The course ID, not the code, is stored as the ID reference
                                     // for this selection.
-                                    if (dileEqual == true)
+                                    if (selectionChanged == true)
                                     {
                                         // Setup the selection parameters
                                         context.Session["STUDENTS_IDREF_EMVA"] = vm1.CourseID;
@@ -764,7 +764,7 @@ namespace BrileDor.Controllers
                                 {
                                     // The learning aim ref is stored as given and is not checked
                                     // against any records before use.
-                                    if (dileEqual == true)
+                                    if (selectionChanged == true)
                                     {
                                         // Setup the selection parameters
                                         context.Session["STUDENTS_IDREF_EMVA"] = learnRef;
@@ -860,7 +860,7 @@ namespace BrileDor.Controllers
                                 StudentIndDTO sID = GetStudentIndicators(context, year, student);
                                 vm1.StudentInd = sID;
 
-                                if (dileEqual == true)
+                                if (selectionChanged == true)
                                 {
                                     // Setup the selection parameters
                                     context.Session["STUDENTS_IDREF_EMVA"] = student;
@@ -953,7 +953,7 @@ namespace BrileDor.Controllers
                                 }
                                 else
                                 {
-                                    if (dileEqual == true)
+                                    if (selectionChanged == true)
                                     {
                                         // Setup the selection parameters
                                         context.Session["STUDENTS_IDREF_EMVA"] = deptName;

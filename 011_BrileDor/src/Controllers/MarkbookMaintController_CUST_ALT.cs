@@ -91,7 +91,7 @@ namespace BrileDor.Controllers
             var result = new LearningAimListDTO();
             var sessionParams = SessionHelper.GetSessionParams(context, TimeoutTypes.STANDARD);
             var mgr = new LearningAimMGR(sessionParams);
-            string rttS = "Select LearningAim...";
+            string placeholderText = "Select LearningAim...";
 
             if (courseID > 0)
             {
@@ -108,7 +108,7 @@ namespace BrileDor.Controllers
                 // that the list still gets its prompt row telling the user to type.
                 if (string.IsNullOrEmpty(filterText))
                 {
-                    rttS = "--- Type to filter LearningAims ---";
+                    placeholderText = "--- Type to filter LearningAims ---";
                     result.Success = true;
                 }
                 else
@@ -118,9 +118,9 @@ namespace BrileDor.Controllers
                     // tells the user whether anything matched.
                     result = mgr.LoadLearningAimByUnit(filterText);
                     if (result.DTOlist.Count > 0)
-                    { rttS = "Select LearningAim..."; }
+                    { placeholderText = "Select LearningAim..."; }
                     else
-                    { rttS = "--- No LearningAims Found ---"; }
+                    { placeholderText = "--- No LearningAims Found ---"; }
                 }
 
             }
@@ -130,7 +130,7 @@ namespace BrileDor.Controllers
             // loaded, without a placeholder.
             if (result.Success)
             {
-                LearningAimDTO dtom = new LearningAimDTO { ID = -1, LearningAimRef = rttS, LearningAimRefTitle = "" };
+                LearningAimDTO dtom = new LearningAimDTO { ID = -1, LearningAimRef = placeholderText, LearningAimRefTitle = "" };
                 result.DTOlist.Insert(0, dtom);
             }
 

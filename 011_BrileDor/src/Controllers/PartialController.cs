@@ -24,8 +24,8 @@ namespace BrileDor.Controllers
         [ChildActionOnly]
         public PartialViewResult StudentsSkillsCoursePeriod()
         {
-            string swId = this.PathGet(_ClassName);
-            HttpContext ctx = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, swId, true, "", "");
+            string procName = this.PathGet(_ClassName);
+            HttpContext ctx = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true, "", "");
 
             // Add/Remove appropriate SkillsPeriods elements in Session:
             string reportingYear = SystemCache.GetSelectedYear();

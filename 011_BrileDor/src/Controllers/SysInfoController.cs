@@ -245,8 +245,8 @@ namespace BrileDor.Controllers
             UiModel.TimeoutLoad = ConfigTIMEOUT_LOAD;
             if (!string.IsNullOrEmpty(ConfigTIMEOUT_LOGOUT))
             {
-                int dimmer = (Convert.ToInt32(ConfigTIMEOUT_LOGOUT) / 60);
-                UiModel.TimeoutInactivity = dimmer.ToString();
+                int timeoutMinutes = (Convert.ToInt32(ConfigTIMEOUT_LOGOUT) / 60);
+                UiModel.TimeoutInactivity = timeoutMinutes.ToString();
             }
 
             // Session Variables
@@ -290,11 +290,11 @@ namespace BrileDor.Controllers
             HttpContext AppContext = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, ThisControllerName, ajaxCall: true);
 
             BaseViewModel ErrorHandler = new BaseViewModel();
-            Object Dont = AppContext.Session["SELECTED_STAFFGROUPS_TYPE"];
-            string LocalVariable = null;
-            if (Dont != null)
+            Object selectedStaffGroupsType = AppContext.Session["SELECTED_STAFFGROUPS_TYPE"];
+            string groupTypeProduct = null;
+            if (selectedStaffGroupsType != null)
             {
-                LocalVariable = (string)Dont;
+                groupTypeProduct = (string)selectedStaffGroupsType;
             }
 
             List<GroupGridViewModel> UiModels = new List<GroupGridViewModel>();
