@@ -15,7 +15,6 @@ using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using System.Linq;
 using static TC.DAL.Utils.OGWPermission;
-using OHelpers = BrileDor.Helpers;
 
 namespace BrileDor.Controllers
 {
