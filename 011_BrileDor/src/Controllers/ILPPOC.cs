@@ -179,7 +179,7 @@ namespace BrileDor.Controllers
                 return Json(new {
                     Success = true,
                     Message = strResult,
-                    Data = (List<Dictionary<string, object>>)result.Data,
+                    Data = result.Data,
                     Columns = result.Columns
                 });
             }

@@ -605,7 +605,7 @@ namespace BrileDor.Controllers
 
 			var dalObject = new TC.DAL.DataMGT.MarkBookMGR(SessionHelper.GetSessionParams(context));
 
-			return await (Task<List<object>>)dalObject.GetElementGradeColours();
+			return await dalObject.GetElementGradeColours();
 		}
 
 		private async Task<(List<Tuple<TC.DAL.DataMGT.MarkBookMGR.MarkbookMain>> markbookMainList, TC.DAL.DataMGT.MarkBookMGR.PersonalDetails studentDetails)> GetMarkbookResubData(int elementId, int enrolmentID)

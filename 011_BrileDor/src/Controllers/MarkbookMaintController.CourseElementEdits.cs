@@ -363,7 +363,7 @@ namespace BrileDor.Controllers
                     int parentElementIDOfParent = 0;
                     int courseID = 0;
                     int parentElementID = 0;
-                    MarkbookMaintCourseElementDTO cedData = mgr.LoadElementData((int)ID);
+                    MarkbookMaintCourseElementDTO cedData = mgr.LoadElementData(ID);
                     courseID = cedData.CourseID;
                     parentElementID = cedData.DirectParentID; 
                     if (parentElementID > 0)

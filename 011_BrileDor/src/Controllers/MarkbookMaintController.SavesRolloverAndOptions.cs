@@ -155,9 +155,9 @@ namespace BrileDor.Controllers
                             // checked but GLH missing, the credit value is used.
                             int elementSize = 1;
                             if (unitGLHChecked && unitGLH.HasValue)
-                                elementSize = (int)unitGLH.Value;
+                                elementSize = unitGLH.Value;
                             else if (unitCreditValue.HasValue)
-                                elementSize = (int)unitCreditValue.Value;
+                                elementSize = unitCreditValue.Value;
                             else
                                 elementSize = 1;
 
