@@ -21,8 +21,7 @@ namespace BrileDor.BL
         private async Task<List<MarkBookTree>> GetMarkbookTreeData(int groupId, bool getRelatedGroups)
         {
             var markBookMgr = new MarkBookMGR(SessionHelper.GetSessionParams(SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, "MarkbookData", true), MGRHelper.TimeoutTypes.Normal));
-            var tree = await markBookMgr.GetMarkbookTree(groupId, getRelatedGroups);
-            return tree;
+            return await markBookMgr.GetMarkbookTree(groupId, getRelatedGroups);
         }
 
         public async Task<int?> GetMarkbookCourseOnGroup(int groupId)
@@ -255,8 +254,7 @@ namespace BrileDor.BL
 
 		public async Task<List<ElementType>> GetMarkbookElementType()
 		{
-			var elementTypes = await new MarkBookMGR(SessionHelper.GetSessionParams(SessionHelper.PerformInitFunctions(HttpContext.Current, "MarkbookData", true), MGRHelper.TimeoutTypes.Normal)).GetElementTypes();
-			return elementTypes;
+			return await new MarkBookMGR(SessionHelper.GetSessionParams(SessionHelper.PerformInitFunctions(HttpContext.Current, "MarkbookData", true), MGRHelper.TimeoutTypes.Normal)).GetElementTypes();
 		}
 
         public async Task<Dictionary<string, string>> GetMarkbookCompleteCheckColoursAsync()
@@ -317,8 +315,7 @@ namespace BrileDor.BL
             MGRHelper.SessionParams sessionParams = SessionHelper.GetSessionParams(SessionHelper.PerformInitFunctions(current, "MarkbookData"), MGRHelper.TimeoutTypes.Normal);
             // The groups load for the session's academic year and mode, and the filter string is
             // empty.
-            TeachingGroupListDTO teachingGroupListDTO = new TeachingGroupsMGR(sessionParams).LoadGroupsForMode(sessionParams.AcademicYear, SessionHelper.GetModeFromSession(current), SessionHelper.GetModeIDFromSession(current), "");
-            return teachingGroupListDTO;
+            return new TeachingGroupsMGR(sessionParams).LoadGroupsForMode(sessionParams.AcademicYear, SessionHelper.GetModeFromSession(current), SessionHelper.GetModeIDFromSession(current), "");
         }
 
         public async Task<List<ElementProgressDto>> GetGroupProgress(int groupID, bool isWithdrawnFiltered)

@@ -2394,37 +2394,32 @@ namespace BrileDor.Cache
         public static string GetAllMyGroupsCount(HttpContext context)
         {
             // This counts every group regardless of product.
-            string retVal = DataCache.Groups.GetAllMyGroups(context).Count.ToString();
-            return retVal;
+            return DataCache.Groups.GetAllMyGroups(context).Count.ToString();
         }
 
         public static string GetVAGroupsCount(HttpContext context)
         {
             string groupTypeProduct = "VA";
             // Product names are compared without regard to case.
-            string retVal = DataCache.Groups.GetAllMyGroups(context).Count(w => w.GroupTypeProduct.ToUpper() == groupTypeProduct.ToUpper()).ToString();
-            return retVal;
+            return DataCache.Groups.GetAllMyGroups(context).Count(w => w.GroupTypeProduct.ToUpper() == groupTypeProduct.ToUpper()).ToString();
         }
 
         public static string GetPastoralGroupsCount(HttpContext context)
         {
             string groupTypeProduct = "Pastoral";
-            string retVal = DataCache.Groups.GetAllMyGroups(context).Count(w => w.GroupTypeProduct.ToUpper() == groupTypeProduct.ToUpper()).ToString();
-            return retVal;
+            return DataCache.Groups.GetAllMyGroups(context).Count(w => w.GroupTypeProduct.ToUpper() == groupTypeProduct.ToUpper()).ToString();
         }
 
         public static string GetEnglishGroupsCount(HttpContext context)
         {
             string groupTypeProduct = "English";
-            string retVal = DataCache.Groups.GetAllMyGroups(context).Count(w => w.GroupTypeProduct.ToUpper() == groupTypeProduct.ToUpper()).ToString();
-            return retVal;
+            return DataCache.Groups.GetAllMyGroups(context).Count(w => w.GroupTypeProduct.ToUpper() == groupTypeProduct.ToUpper()).ToString();
         }
 
         public static string GetMathsGroupsCount(HttpContext context)
         {
             string groupTypeProduct = "Maths";
-            string retVal = DataCache.Groups.GetAllMyGroups(context).Count(w => w.GroupTypeProduct.ToUpper() == groupTypeProduct.ToUpper()).ToString();
-            return retVal;
+            return DataCache.Groups.GetAllMyGroups(context).Count(w => w.GroupTypeProduct.ToUpper() == groupTypeProduct.ToUpper()).ToString();
         }
 
         public static string GetMyDeptsCount(HttpContext context)
@@ -2605,9 +2600,7 @@ namespace BrileDor.Cache
 
         public static string MyDetailsText(HttpContext context)
         {
-            string retVal = "My Details...";
-
-            return retVal;
+            return "My Details...";
         }
         #endregion
 

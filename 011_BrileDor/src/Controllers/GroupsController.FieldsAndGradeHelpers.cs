@@ -125,8 +125,7 @@ namespace BrileDor.Controllers
             // The output order is ALL, VA, ENGLISH, MATHS, PASTORAL, e.g.
             // "ALL=10,VA=3,ENGLISH=2,MATHS=4,PASTORAL=1"; anything parsing it relies on these
             // labels.
-            string groupData = "ALL=" + countAll + ",VA=" + countVA + ",ENGLISH=" + countEng + ",MATHS=" + countMaths + ",PASTORAL=" + countPast;
-            return groupData;
+            return "ALL=" + countAll + ",VA=" + countVA + ",ENGLISH=" + countEng + ",MATHS=" + countMaths + ",PASTORAL=" + countPast;
         }
         //*************************************************************************
 

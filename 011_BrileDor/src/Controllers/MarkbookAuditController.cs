@@ -97,9 +97,7 @@ namespace BrileDor.Controllers
             var sessionParams = SessionHelper.GetSessionParams(SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, fullPath, true, "", ""));
             string selectedYear = SystemCache.GetSelectedYear();
 
-            List<MarkBookMGR.GroupDto> groups = await new MarkBookMGR(sessionParams).GetGroupsByAcademicYear(selectedYear, groupId);
-
-            return groups;
+            return await new MarkBookMGR(sessionParams).GetGroupsByAcademicYear(selectedYear, groupId);
         }
 
         #endregion

@@ -482,8 +482,7 @@ namespace BrileDor.Controllers
                 }
             }
 
-            var result = Json(sSuccessMsg, JsonRequestBehavior.AllowGet);
-            return result;
+            return Json(sSuccessMsg, JsonRequestBehavior.AllowGet);
         }
         #endregion
 

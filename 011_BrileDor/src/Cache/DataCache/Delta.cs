@@ -188,9 +188,7 @@ namespace BrileDor.Cache.DataCache
         /// </summary>
         public static bool IsDeltaWatchlistColHidden()
         {
-            bool retVal = true;
-
-            return retVal;
+            return true;
         }
 
         /// <summary>
