@@ -140,7 +140,7 @@ public class MarkbookController : Controller
 	{
 		// A missing flag throws rather than defaulting, unlike flag 37. The value is lowered so
 		// the view gets "true" or "false" as JavaScript literals.
-		SystemFlagDTO d = SystemFlagsCache.GetSystemFlagByID(29);
+		SystemFlagDTO d = SystemFlagsCache.GetSystemFlagByID((int)SystemFlagsCache.SystemSettingFlags.MarkbookCanEditMarksRecordedByOthers);
 		if (d == null)
 		{
 			throw new Exception("Cannot find SystemSettingFlag ID 29");
@@ -150,7 +150,7 @@ public class MarkbookController : Controller
 
 	private async Task<string> GetMarkbookDefaultAutoSave()
 	{
-		SystemFlagDTO d = SystemFlagsCache.GetSystemFlagByID(30);
+		SystemFlagDTO d = SystemFlagsCache.GetSystemFlagByID((int)SystemFlagsCache.SystemSettingFlags.MarkbookDefaultAutoSave);
 		if (d == null)
 		{
 			throw new Exception("Cannot find SystemSettingFlag ID 30");
@@ -160,7 +160,7 @@ public class MarkbookController : Controller
 
 	private bool GetOnlyMarkbookAdministratorsCanCreateMarkbook()
 	{
-		return SystemFlagsCache.GetSystemFlagByID(37)?.FlagValue ?? false;
+		return SystemFlagsCache.GetSystemFlagByID((int)SystemFlagsCache.SystemSettingFlags.OnlyMarkbookAdministratorsCanCreateMarkbook)?.FlagValue ?? false;
 	}
 
 	[HttpGet]

@@ -528,7 +528,7 @@ namespace BrileDor.Controllers
                             // Elements of type 3 have their Size and OutOfPoints shown as null and
                             // ReportToParents as false, whatever the stored values are. The course
                             // element list does not apply this rule.
-                            if (element.ElementTypeID == 3)
+                            if (element.ElementTypeID == (int)MarkBookElementType.ProgressCriterion)
                             {
                                 element.Size = null;
                             }
@@ -536,7 +536,7 @@ namespace BrileDor.Controllers
                             {
                                 element.Size = a.Size;
                             }
-                            if (element.ElementTypeID == 3)
+                            if (element.ElementTypeID == (int)MarkBookElementType.ProgressCriterion)
                             {
                                 element.OutOfPoints = null;
                             }
@@ -545,7 +545,7 @@ namespace BrileDor.Controllers
                                 element.OutOfPoints = a.OutOfPoints;
                             }
                             element.OrderBy = a.OrderBy;
-                            if (element.ElementTypeID == 3)
+                            if (element.ElementTypeID == (int)MarkBookElementType.ProgressCriterion)
                             {
                                 element.ReportToParents = false;
                             }

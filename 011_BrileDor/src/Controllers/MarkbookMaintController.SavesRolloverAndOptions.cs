@@ -166,7 +166,7 @@ namespace BrileDor.Controllers
                                 // The order is incremented only for units that are actually
                                 // attempted, so skipped rows leave no gaps in the numbering.
                                 unitOrder++;
-                                int elementTypeID = 1; //unit
+                                int elementTypeID = (int)MarkBookElementType.Unit;
                                 BaseDTO elementSaveDTO = MGR.SaveCourseElementData(
                                     (int)loggedonID, //int staffID, 
                                     0, //int markbookOptionID, 
@@ -360,7 +360,7 @@ namespace BrileDor.Controllers
                                             // the IDs differ between courses. If no match is
                                             // found, targetDirectParentID stays -1 and the L2/L3
                                             // branches below report the parent as not found.
-                                            if (sourceElementTypeID > 1)
+                                            if (sourceElementTypeID > (int)MarkBookElementType.Unit)
                                             {
                                                 MarkbookMaintCourseElementDTO targetParentElementDTO = GetTargetElementByNameType(targetElementsList.DTOlist, sourceParentElementCode, sourceDirectParentTypeID);
                                                 if (targetParentElementDTO != null)
@@ -372,11 +372,11 @@ namespace BrileDor.Controllers
                                             //create the new element - get the last orderByID - based upon typeid and directparentid
                                             foreach (MarkbookMaintCourseElementDTO elementDTO in targetElementsList.DTOlist)
                                             {
-                                                if (elementDTO.ElementTypeID == 1 && elementDTO.OrderBy > unitOrder)
+                                                if (elementDTO.ElementTypeID == (int)MarkBookElementType.Unit && elementDTO.OrderBy > unitOrder)
                                                     unitOrder = elementDTO.OrderBy;
-                                                if (elementDTO.ElementTypeID == 2 && elementDTO.DirectParentID == targetDirectParentID && elementDTO.OrderBy > criteriaOrder)
+                                                if (elementDTO.ElementTypeID == (int)MarkBookElementType.Assessment && elementDTO.DirectParentID == targetDirectParentID && elementDTO.OrderBy > criteriaOrder)
                                                     criteriaOrder = elementDTO.OrderBy;
-                                                if (elementDTO.ElementTypeID == 3 && elementDTO.DirectParentID == targetDirectParentID && elementDTO.OrderBy > measureOrder)
+                                                if (elementDTO.ElementTypeID == (int)MarkBookElementType.ProgressCriterion && elementDTO.DirectParentID == targetDirectParentID && elementDTO.OrderBy > measureOrder)
                                                     measureOrder = elementDTO.OrderBy;
                                             }
 

@@ -532,21 +532,21 @@ namespace BrileDor.Controllers
                                 // columns, in that order. A row with any other ID is ignored. If a
                                 // student has two rows of the same level, the later row overwrites
                                 // the earlier one.
-                                if (dto.ElementTypeID == 1)
+                                if (dto.ElementTypeID == (int)MarkBookElementType.Unit)
                                 {
                                     vm.UnitValue = dto.PercentComplete;
                                     vm.UnitSumComplete = dto.SumComplete;
                                     vm.UnitCountOfAvailable = dto.CountOfAvailable;
                                     vm.UnitProgress = dto.Progress;
                                 }
-                                else if (dto.ElementTypeID == 2)
+                                else if (dto.ElementTypeID == (int)MarkBookElementType.Assessment)
                                 {
                                     vm.AssessmentValue = dto.PercentComplete;
                                     vm.AssessmentSumComplete = dto.SumComplete;
                                     vm.AssessmentCountOfAvailable = dto.CountOfAvailable;
                                     vm.AssessmentProgress = dto.Progress;
                                 }
-                                else if (dto.ElementTypeID == 3)
+                                else if (dto.ElementTypeID == (int)MarkBookElementType.ProgressCriterion)
                                 {
                                     vm.CriteriaValue = dto.PercentComplete;
                                     vm.CriteriaSumComplete = dto.SumComplete;
