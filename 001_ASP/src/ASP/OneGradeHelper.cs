@@ -116,7 +116,7 @@ public static System.Web.WebPages.HelperResult GetUserAdminURL() {
         {
             get
             {
-                return ((System.Web.HttpApplication)(Context.ApplicationInstance));
+                return Context.ApplicationInstance;
             }
         }
     }
