@@ -76,7 +76,7 @@ namespace OneGradeWeb
                 else
                 {
                     // An empty or unknown Tab value falls back to the Core progress detail tab.
-                    if (!((IEnumerable<string>)strArray1).Where<string>((Func<string, bool>)(a => a == this.Tab)).Any<string>())
+                    if (!strArray1.Where<string>(a => a == this.Tab).Any<string>())
                         this.Tab = "InYearProgressDetailCore";
                 }
             }
@@ -98,7 +98,7 @@ namespace OneGradeWeb
                     {
                         // Only the two English tabs are accepted here. A Core or Maths tab name
                         // passed with an English course is replaced.
-                        if (!((IEnumerable<string>)strArray2).Where<string>((Func<string, bool>)(a => a == this.Tab)).Any<string>())
+                        if (!strArray2.Where<string>(a => a == this.Tab).Any<string>())
                             this.Tab = "InYearProgressDetailEnglish";
                     }
                 }
@@ -121,7 +121,7 @@ namespace OneGradeWeb
                     else
                     {
                         // Only the two Maths tabs are accepted here.
-                        if (!((IEnumerable<string>)strArray3).Where<string>((Func<string, bool>)(a => a == this.Tab)).Any<string>())
+                        if (!strArray3.Where<string>(a => a == this.Tab).Any<string>())
                             this.Tab = "InYearProgressDetailMaths";
                     }
                 }
@@ -172,8 +172,8 @@ namespace OneGradeWeb
                     dataHelper.SQLQuery = str2 + " UNION " + str1;
             }
             // RecordID is the course ID from the URL. Both queries need both parameters.
-            dataHelper.AddParameter("CourseID", (object)URLHelper.RecordID(), SqlDbType.Int);
-            dataHelper.AddParameter("AcademicYearCode", (object)URLHelper.GetViewedAcademicYearCode(), SqlDbType.VarChar);
+            dataHelper.AddParameter("CourseID", URLHelper.RecordID(), SqlDbType.Int);
+            dataHelper.AddParameter("AcademicYearCode", URLHelper.GetViewedAcademicYearCode(), SqlDbType.VarChar);
             // CreateRecord maps the selected columns onto CourseView by name, so the query aliases
             // must match its property names.
             this.CourseView = dataHelper.CreateRecord<CourseView>();
@@ -195,7 +195,7 @@ namespace OneGradeWeb
             };
             DataHelper dataHelper = new DataHelper();
             dataHelper.SQLQuery = "SELECT CourseCode FROM Course WHERE ID = @CourseID";
-            dataHelper.AddParameter("CourseID", (object)URLHelper.RecordID(), SqlDbType.Int);
+            dataHelper.AddParameter("CourseID", URLHelper.RecordID(), SqlDbType.Int);
             // The code is passed as returned, without the Trim that the other tabs apply.
             addedGroupedCtlViewModel.Filter = dataHelper.ExecuteScalar();
             addedGroupedCtlViewModel.Initialise();
@@ -206,7 +206,7 @@ namespace OneGradeWeb
         {
             DataHelper dataHelper = new DataHelper();
             dataHelper.SQLQuery = "SELECT CourseCode FROM Course WHERE ID = @ID";
-            dataHelper.AddParameter("ID", (object)URLHelper.RecordID(), SqlDbType.Int);
+            dataHelper.AddParameter("ID", URLHelper.RecordID(), SqlDbType.Int);
             ReportingInYearVsFinalGradeViewModel gradeViewModel = new ReportingInYearVsFinalGradeViewModel()
             {
                 FilterColumn = "CourseCode",
@@ -220,7 +220,7 @@ namespace OneGradeWeb
         {
             DataHelper dataHelper = new DataHelper();
             dataHelper.SQLQuery = "SELECT CourseCode FROM Course WHERE ID = @ID";
-            dataHelper.AddParameter("ID", (object)URLHelper.RecordID(), SqlDbType.Int);
+            dataHelper.AddParameter("ID", URLHelper.RecordID(), SqlDbType.Int);
             ReportingInYearVsTargetGradeViewModel gradeViewModel = new ReportingInYearVsTargetGradeViewModel()
             {
                 FilterColumn = "CourseCode",
@@ -250,7 +250,7 @@ namespace OneGradeWeb
         {
             DataHelper dataHelper = new DataHelper();
             dataHelper.SQLQuery = "SELECT CourseCode FROM Course WHERE ID = @ID";
-            dataHelper.AddParameter("ID", (object)URLHelper.RecordID(), SqlDbType.Int);
+            dataHelper.AddParameter("ID", URLHelper.RecordID(), SqlDbType.Int);
             ReportingEMCappedInYearViewModel inYearViewModel = new ReportingEMCappedInYearViewModel()
             {
                 FilterColumn = "CourseCode",
@@ -264,7 +264,7 @@ namespace OneGradeWeb
         {
             DataHelper dataHelper = new DataHelper();
             dataHelper.SQLQuery = "SELECT CourseCode FROM Course WHERE ID = @ID";
-            dataHelper.AddParameter("ID", (object)URLHelper.RecordID(), SqlDbType.Int);
+            dataHelper.AddParameter("ID", URLHelper.RecordID(), SqlDbType.Int);
             ReportingEMCappedInYearVsFinalViewModel inYearVsFinalViewModel = new ReportingEMCappedInYearVsFinalViewModel()
             {
                 FilterColumn = "CourseCode",
@@ -423,19 +423,19 @@ namespace OneGradeWeb
                 // areas. The English/maths part uses its own teaching group function.
                 // string.Format ignores an argument whose placeholder is absent, so this also
                 // works when only one licence is valid.
-                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, (object)("(E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyTeachingGroup(@StaffID, @AcademicYearCode)) OR E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode))) AND "), (object)("(E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyEngMatTeachingGroup(@StaffID, @AcademicYearCode)) OR E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN(SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode))) AND "));
+                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, "(E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyTeachingGroup(@StaffID, @AcademicYearCode)) OR E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode))) AND ", "(E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyEngMatTeachingGroup(@StaffID, @AcademicYearCode)) OR E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN(SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode))) AND ");
             }
             else if (GridLearningAimSelectionTab == LearningAimSelectionViewModel.GridLearningAimSelectionType.AllLearningAimInStaffArea)
             {
                 grid.MethodLoad = "GridLearningAimSelection_AllLearningAimInStaffArea";
-                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, (object)("E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND "), (object)("E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND "));
+                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, "E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND ", "E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND ");
             }
             else if (GridLearningAimSelectionTab == LearningAimSelectionViewModel.GridLearningAimSelectionType.AllLearningAim)
             {
                 grid.MethodLoad = "GridLearningAimSelection_AllLearningAim";
                 // Empty strings remove both placeholders, which leaves only the academic year
                 // condition.
-                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, (object)string.Empty, (object)string.Empty);
+                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, string.Empty, string.Empty);
             }
             grid.SQLQueryParameters = queryParameterList;
             grid.GridColumns = gridColumnList;
@@ -512,13 +512,13 @@ namespace OneGradeWeb
             // headed by the configured text.
             for (int index = 1; index <= 4; ++index)
             {
-                if (userDefinedFields.UserDefinedFieldsEnabled("UserDefinedString" + (object)index, "Course"))
+                if (userDefinedFields.UserDefinedFieldsEnabled("UserDefinedString" + index, "Course"))
                 {
                     ++num;
                     gridColumnList.Add(new GridColumn()
                     {
-                        ColumnID = "UserDefinedString" + (object)index,
-                        ColumnName = userDefinedFields.UserDefinedFieldsText("UserDefinedString" + (object)index, "Course"),
+                        ColumnID = "UserDefinedString" + index,
+                        ColumnName = userDefinedFields.UserDefinedFieldsText("UserDefinedString" + index, "Course"),
                         Width = 2,
                         HasDropdownFilter = true
                     });
@@ -526,7 +526,7 @@ namespace OneGradeWeb
                 flag = true;
             }
             if (flag)
-                gridColumnList.Where<GridColumn>((Func<GridColumn, bool>)(a => a.ColumnID == "Title")).FirstOrDefault<GridColumn>().Width = 7;
+                gridColumnList.Where<GridColumn>(a => a.ColumnID == "Title").FirstOrDefault<GridColumn>().Width = 7;
             Dictionary<string, string> extraLinkParameters = new Dictionary<string, string>();
             extraLinkParameters.Add("CoreEngMat", "Core");
             CacheUserPermission cacheUserPermission = new CacheUserPermission();
@@ -597,19 +597,19 @@ namespace OneGradeWeb
                 // The staff restriction works the same way as in the learning aim grid.
                 // Placeholder {0} filters the value-added part and {1} filters the English/maths
                 // part.
-                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, (object)("(E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyTeachingGroup(@StaffID, @AcademicYearCode)) OR E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode))) AND "), (object)("(E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyEngMatTeachingGroup(@StaffID, @AcademicYearCode)) OR E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN(SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode))) AND "));
+                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, "(E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyTeachingGroup(@StaffID, @AcademicYearCode)) OR E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode))) AND ", "(E.TeachingGroupCode IN (SELECT TeachingGroupCode FROM dbo.Staff_MyEngMatTeachingGroup(@StaffID, @AcademicYearCode)) OR E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN(SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode))) AND ");
             }
             else if (GridCourseSelectionTab == CourseSelectionViewModel.GridCourseSelectionType.AllCourseInStaffArea)
             {
                 grid.MethodLoad = "GridCourseSelection_AllCourseInStaffArea";
-                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, (object)("E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND "), (object)("E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND "));
+                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, "E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND ", "E." + CollegeStructureHelper.CollegeStructureColumnName() + " IN (SELECT CollegeStructure FROM dbo.Staff_MyCollegeStructure(@StaffID, @AcademicYearCode)) AND ");
             }
             else if (GridCourseSelectionTab == CourseSelectionViewModel.GridCourseSelectionType.AllCourse)
             {
                 grid.MethodLoad = "GridCourseSelection_AllCourse";
                 // With no restriction, every course in the viewed year that appears in a licensed
                 // source is listed.
-                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, (object)string.Empty, (object)string.Empty);
+                grid.SQLQueryLoad = string.Format(grid.SQLQueryLoad, string.Empty, string.Empty);
             }
             grid.SQLQueryParameters = queryParameterList;
             grid.GridColumns = gridColumnList;
