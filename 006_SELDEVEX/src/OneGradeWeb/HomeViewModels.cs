@@ -56,11 +56,10 @@ namespace OneGradeWeb
         "InYearProgressDetailMaths"
             };
             CoreEngMat? coreEngMat = this.CoreEngMat;
-            CoreEngMat coreEngMat1 = OneGradeEnum.CoreEngMat.Core;
             // A nullable comparison written as GetValueOrDefault() == X & HasValue is true only
             // when CoreEngMat is set and equals X. A null value fails all three branches and
             // reaches the return below.
-            if (coreEngMat.GetValueOrDefault() == coreEngMat1 & coreEngMat.HasValue)
+            if (coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.Core & coreEngMat.HasValue)
             {
                 // The side panel's "Report" and "Edit" icons override any requested Tab. Without
                 // an icon, the requested Tab is kept only if it is listed for this type; otherwise
@@ -82,9 +81,7 @@ namespace OneGradeWeb
             }
             else
             {
-                CoreEngMat? nullable = this.CoreEngMat;
-                CoreEngMat english = OneGradeEnum.CoreEngMat.English;
-                if (nullable.GetValueOrDefault() == english & nullable.HasValue)
+                if (coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.English & coreEngMat.HasValue)
                 {
                     if (requestValue == "Report")
                     {
@@ -104,11 +101,9 @@ namespace OneGradeWeb
                 }
                 else
                 {
-                    CoreEngMat? coreEngMat2 = this.CoreEngMat;
-                    CoreEngMat maths = OneGradeEnum.CoreEngMat.Maths;
                     // If CoreEngMat is null or any other value, the method returns here and Tab
                     // keeps whatever the request passed in, unchecked.
-                    if (!(coreEngMat2.GetValueOrDefault() == maths & coreEngMat2.HasValue))
+                    if (!(coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.Maths & coreEngMat.HasValue))
                         return;
                     if (requestValue == "Report")
                     {
@@ -156,17 +151,13 @@ namespace OneGradeWeb
             else
                 this.CoreEngMat = new CoreEngMat?();
             CoreEngMat? coreEngMat = this.CoreEngMat;
-            CoreEngMat coreEngMat1 = OneGradeEnum.CoreEngMat.Core;
-            if (coreEngMat.GetValueOrDefault() == coreEngMat1 & coreEngMat.HasValue)
+            if (coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.Core & coreEngMat.HasValue)
             {
                 dataHelper.SQLQuery = str2;
             }
             else
             {
-                coreEngMat = this.CoreEngMat;
-                CoreEngMat coreEngMat2 = OneGradeEnum.CoreEngMat.English;
-                CoreEngMat maths = OneGradeEnum.CoreEngMat.Maths;
-                if ((coreEngMat.GetValueOrDefault() == coreEngMat2 & coreEngMat.HasValue) || (coreEngMat.GetValueOrDefault() == maths & coreEngMat.HasValue))
+                if ((coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.English & coreEngMat.HasValue) || (coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.Maths & coreEngMat.HasValue))
                     dataHelper.SQLQuery = str1;
                 else if (!coreEngMat.HasValue)
                     dataHelper.SQLQuery = str2 + " UNION " + str1;
@@ -354,15 +345,13 @@ namespace OneGradeWeb
             List<GridButton> gridButtonList = new List<GridButton>();
             if (cacheUserPermission.HasPermission(Permission.PermissionCategory.Page, Permission.PermissionType.Edit, "Learning Aim Detail"))
             {
-                List<GridButton> list = gridButtonList;
                 GridButton gridButton1 = new GridButton();
                 gridButton1.ButtonType = GridButton.buttonType.Link;
                 gridButton1.CommandName = "Link";
                 gridButton1.ButtonClass = "glyphicon-option-horizontal";
                 gridButton1.URL = "Search/LearningAimDetail";
                 gridButton1.ExtraLinkParameters = extraLinkParameters;
-                GridButton gridButton2 = gridButton1;
-                list.Add(gridButton2);
+                gridButtonList.Add(gridButton1);
             }
             Grid grid = new Grid();
             grid.HasAddNewButton = false;
@@ -402,17 +391,15 @@ namespace OneGradeWeb
                 grid.SQLQueryLoad = "SELECT DISTINCT 'Value Added' AS CoreEngMat, LA.* FROM EstActVA E INNER JOIN (SELECT LearningAimRef, LearningAimRefTitle, LearningAimRefType, NotionalNVQLevel, AwardBodyCode, ID FROM LearningAim UNION ALL SELECT 'ZPROG','ZPROG','','','',-1) LA ON E.LearningAimRef = LA.LearningAimRef WHERE {0} AcademicYearID = @AcademicYearCode ";
             if (flag & licenceIsValid)
             {
-                Grid grid1 = grid;
                 // UNION is added only when both parts are present, so a single licence yields a
                 // single SELECT.
-                grid1.SQLQueryLoad = grid1.SQLQueryLoad + "UNION ";
+                grid.SQLQueryLoad = grid.SQLQueryLoad + "UNION ";
             }
             if (licenceIsValid)
             {
-                Grid grid1 = grid;
                 // The English/maths type comes from the aim title, using the same "Math" rule as
                 // the course detail query.
-                grid1.SQLQueryLoad = grid1.SQLQueryLoad + "SELECT DISTINCT CASE WHEN LA.LearningAimRefTitle LIKE '%Math%' THEN 'Maths' ELSE 'English' END AS CoreEngMat, LA.* FROM EngMat_Enrolment_InYear E INNER JOIN (SELECT LearningAimRef, LearningAimRefTitle, LearningAimRefType, NotionalNVQLevel, AwardBodyCode, ID FROM LearningAim UNION ALL SELECT 'ZPROG','ZPROG','','','',-1) LA ON E.LearningAimRef = LA.LearningAimRef WHERE {1} AcademicYearID = @AcademicYearCode ";
+                grid.SQLQueryLoad = grid.SQLQueryLoad + "SELECT DISTINCT CASE WHEN LA.LearningAimRefTitle LIKE '%Math%' THEN 'Maths' ELSE 'English' END AS CoreEngMat, LA.* FROM EngMat_Enrolment_InYear E INNER JOIN (SELECT LearningAimRef, LearningAimRefTitle, LearningAimRefType, NotionalNVQLevel, AwardBodyCode, ID FROM LearningAim UNION ALL SELECT 'ZPROG','ZPROG','','','',-1) LA ON E.LearningAimRef = LA.LearningAimRef WHERE {1} AcademicYearID = @AcademicYearCode ";
             }
             if (GridLearningAimSelectionTab == LearningAimSelectionViewModel.GridLearningAimSelectionType.MyLearningAim)
             {
@@ -535,15 +522,13 @@ namespace OneGradeWeb
             // Detail page.
             if (cacheUserPermission.HasPermission(Permission.PermissionCategory.Page, Permission.PermissionType.Edit, "Course Detail"))
             {
-                List<GridButton> list = gridButtonList;
                 GridButton gridButton1 = new GridButton();
                 gridButton1.ButtonType = GridButton.buttonType.Link;
                 gridButton1.CommandName = "Link";
                 gridButton1.ButtonClass = "glyphicon-option-horizontal";
                 gridButton1.URL = "Search/CourseDetail";
                 gridButton1.ExtraLinkParameters = extraLinkParameters;
-                GridButton gridButton2 = gridButton1;
-                list.Add(gridButton2);
+                gridButtonList.Add(gridButton1);
             }
             Grid grid = new Grid();
             grid.HasAddNewButton = false;
@@ -581,15 +566,13 @@ namespace OneGradeWeb
                 grid.SQLQueryLoad = "SELECT DISTINCT 'Value Added' AS CoreEngMat, C.ID, E.CourseCode, E.CourseTitle AS Title, E.CourseUserDefinedString1 AS UserDefinedString1, E.CourseUserDefinedString2 AS UserDefinedString2, E.CourseUserDefinedString3 AS UserDefinedString3, E.CourseUserDefinedString4 AS UserDefinedString4 FROM EstActVA E INNER JOIN Course C ON E.CourseCode = C.CourseCode AND E.AcademicYearID = C.AcademicYearID WHERE {0} E.AcademicYearID = @AcademicYearCode ";
             if (flag1 & licenceIsValid)
             {
-                Grid grid1 = grid;
-                grid1.SQLQueryLoad = grid1.SQLQueryLoad + "UNION ";
+                grid.SQLQueryLoad = grid.SQLQueryLoad + "UNION ";
             }
             if (licenceIsValid)
             {
-                Grid grid1 = grid;
                 // Here the type comes from the enrolment's own aim title rather than from
                 // LearningAim.
-                grid1.SQLQueryLoad = grid1.SQLQueryLoad + "SELECT DISTINCT CASE WHEN E.LearningAimRefTitle LIKE '%Math%' THEN 'Maths' ELSE 'English' END AS CoreEngMat, C.ID, E.CourseCode, E.CourseTitle AS Title, E.CourseUserDefinedString1 AS UserDefinedString1, E.CourseUserDefinedString2 AS UserDefinedString2, E.CourseUserDefinedString3 AS UserDefinedString3, E.CourseUserDefinedString4 AS UserDefinedString4 FROM EngMat_Enrolment_InYear E INNER JOIN Course C ON E.CourseCode = C.CourseCode AND E.AcademicYearID = C.AcademicYearID WHERE {1} E.AcademicYearID = @AcademicYearCode ";
+                grid.SQLQueryLoad = grid.SQLQueryLoad + "SELECT DISTINCT CASE WHEN E.LearningAimRefTitle LIKE '%Math%' THEN 'Maths' ELSE 'English' END AS CoreEngMat, C.ID, E.CourseCode, E.CourseTitle AS Title, E.CourseUserDefinedString1 AS UserDefinedString1, E.CourseUserDefinedString2 AS UserDefinedString2, E.CourseUserDefinedString3 AS UserDefinedString3, E.CourseUserDefinedString4 AS UserDefinedString4 FROM EngMat_Enrolment_InYear E INNER JOIN Course C ON E.CourseCode = C.CourseCode AND E.AcademicYearID = C.AcademicYearID WHERE {1} E.AcademicYearID = @AcademicYearCode ";
             }
             if (GridCourseSelectionTab == CourseSelectionViewModel.GridCourseSelectionType.MyCourse)
             {
