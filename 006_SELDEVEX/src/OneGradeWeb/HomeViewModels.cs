@@ -38,19 +38,19 @@ namespace OneGradeWeb
         {
             this.Tab = URLHelper.GetRequestValue("Tab");
             string requestValue = URLHelper.GetRequestValue("SidePanelIcon");
-            string[] strArray1 = new string[4]
+            string[] coreTabs = new string[4]
             {
         "ReportingValueAddedGrouped",
         "InYearVsTargetGrade",
         "InYearVsFinalGrade",
         "InYearProgressDetailCore"
             };
-            string[] strArray2 = new string[2]
+            string[] englishTabs = new string[2]
             {
         "ReportingStudentEnglish",
         "InYearProgressDetailEnglish"
             };
-            string[] strArray3 = new string[2]
+            string[] mathsTabs = new string[2]
             {
         "ReportingStudentMaths",
         "InYearProgressDetailMaths"
@@ -75,7 +75,7 @@ namespace OneGradeWeb
                 else
                 {
                     // An empty or unknown Tab value falls back to the Core progress detail tab.
-                    if (!strArray1.Where<string>(a => a == this.Tab).Any<string>())
+                    if (!coreTabs.Where<string>(a => a == this.Tab).Any<string>())
                         this.Tab = "InYearProgressDetailCore";
                 }
             }
@@ -95,7 +95,7 @@ namespace OneGradeWeb
                     {
                         // Only the two English tabs are accepted here. A Core or Maths tab name
                         // passed with an English course is replaced.
-                        if (!strArray2.Where<string>(a => a == this.Tab).Any<string>())
+                        if (!englishTabs.Where<string>(a => a == this.Tab).Any<string>())
                             this.Tab = "InYearProgressDetailEnglish";
                     }
                 }
@@ -116,7 +116,7 @@ namespace OneGradeWeb
                     else
                     {
                         // Only the two Maths tabs are accepted here.
-                        if (!strArray3.Where<string>(a => a == this.Tab).Any<string>())
+                        if (!mathsTabs.Where<string>(a => a == this.Tab).Any<string>())
                             this.Tab = "InYearProgressDetailMaths";
                     }
                 }
@@ -138,11 +138,11 @@ namespace OneGradeWeb
             // Counts are per completion status, and withdrawn covers CompletionID 3 and 6
             // together. MAX(LearningAimRef) reduces each course to a single aim. Because of the
             // INNER JOIN, a course with no enrolments in the viewed year returns no row.
-            string str1 = "SELECT CASE WHEN LA.LearningAimRefTitle LIKE '%Math%' THEN 'Maths' ELSE 'English' END AS CoreEngMat, C.*, Q.LearningAimRef, Q.CountOfStarter, Q.CountOfContinuer, Q.CountOfComplete, Q.CountOfWithdrawn, Q.CountOfTransfer, LA.LearningAimRefTitle, LA.NotionalNVQLevel, LA.AwardBodyCode FROM Course C INNER JOIN (SELECT CourseID, MAX(LearningAimRef) AS LearningAimRef, COUNT(ID) AS CountOfStarter, SUM(CASE WHEN CompletionID = 1 THEN 1 ELSE 0 END) AS CountOfContinuer, SUM(CASE WHEN CompletionID = 2 THEN 1 ELSE 0 END) AS CountOfComplete, SUM(CASE WHEN CompletionID IN (3,6) THEN 1 ELSE 0 END) AS CountOfWithdrawn, SUM(CASE WHEN CompletionID = 4 THEN 1 ELSE 0 END) AS CountOfTransfer FROM EngMatEnrolment WHERE AcademicYearID = @AcademicYearCode GROUP BY CourseID) Q ON C.ID = Q.CourseID LEFT JOIN LearningAim LA ON Q.LearningAimRef = LA.LearningAimRef WHERE C.ID = @CourseID ";
-            // This query has the same column list as str1 but reads Enrolment and labels every row
+            string engMatQuery = "SELECT CASE WHEN LA.LearningAimRefTitle LIKE '%Math%' THEN 'Maths' ELSE 'English' END AS CoreEngMat, C.*, Q.LearningAimRef, Q.CountOfStarter, Q.CountOfContinuer, Q.CountOfComplete, Q.CountOfWithdrawn, Q.CountOfTransfer, LA.LearningAimRefTitle, LA.NotionalNVQLevel, LA.AwardBodyCode FROM Course C INNER JOIN (SELECT CourseID, MAX(LearningAimRef) AS LearningAimRef, COUNT(ID) AS CountOfStarter, SUM(CASE WHEN CompletionID = 1 THEN 1 ELSE 0 END) AS CountOfContinuer, SUM(CASE WHEN CompletionID = 2 THEN 1 ELSE 0 END) AS CountOfComplete, SUM(CASE WHEN CompletionID IN (3,6) THEN 1 ELSE 0 END) AS CountOfWithdrawn, SUM(CASE WHEN CompletionID = 4 THEN 1 ELSE 0 END) AS CountOfTransfer FROM EngMatEnrolment WHERE AcademicYearID = @AcademicYearCode GROUP BY CourseID) Q ON C.ID = Q.CourseID LEFT JOIN LearningAim LA ON Q.LearningAimRef = LA.LearningAimRef WHERE C.ID = @CourseID ";
+            // This query has the same column list as engMatQuery but reads Enrolment and labels every row
             // 'Core'. The two column lists must stay in the same order and types so that the UNION
             // below still works.
-            string str2 = "SELECT 'Core' AS CoreEngMat, C.*, Q.LearningAimRef, Q.CountOfStarter, Q.CountOfContinuer, Q.CountOfComplete, Q.CountOfWithdrawn, Q.CountOfTransfer, LA.LearningAimRefTitle, LA.NotionalNVQLevel, LA.AwardBodyCode FROM Course C INNER JOIN (SELECT CourseID, MAX(LearningAimRef) AS LearningAimRef, COUNT(ID) AS CountOfStarter, SUM(CASE WHEN CompletionID = 1 THEN 1 ELSE 0 END) AS CountOfContinuer, SUM(CASE WHEN CompletionID = 2 THEN 1 ELSE 0 END) AS CountOfComplete, SUM(CASE WHEN CompletionID IN (3,6) THEN 1 ELSE 0 END) AS CountOfWithdrawn, SUM(CASE WHEN CompletionID = 4 THEN 1 ELSE 0 END) AS CountOfTransfer FROM Enrolment WHERE AcademicYearID = @AcademicYearCode GROUP BY CourseID) Q ON C.ID = Q.CourseID LEFT JOIN LearningAim LA ON Q.LearningAimRef = LA.LearningAimRef WHERE C.ID = @CourseID";
+            string coreQuery = "SELECT 'Core' AS CoreEngMat, C.*, Q.LearningAimRef, Q.CountOfStarter, Q.CountOfContinuer, Q.CountOfComplete, Q.CountOfWithdrawn, Q.CountOfTransfer, LA.LearningAimRefTitle, LA.NotionalNVQLevel, LA.AwardBodyCode FROM Course C INNER JOIN (SELECT CourseID, MAX(LearningAimRef) AS LearningAimRef, COUNT(ID) AS CountOfStarter, SUM(CASE WHEN CompletionID = 1 THEN 1 ELSE 0 END) AS CountOfContinuer, SUM(CASE WHEN CompletionID = 2 THEN 1 ELSE 0 END) AS CountOfComplete, SUM(CASE WHEN CompletionID IN (3,6) THEN 1 ELSE 0 END) AS CountOfWithdrawn, SUM(CASE WHEN CompletionID = 4 THEN 1 ELSE 0 END) AS CountOfTransfer FROM Enrolment WHERE AcademicYearID = @AcademicYearCode GROUP BY CourseID) Q ON C.ID = Q.CourseID LEFT JOIN LearningAim LA ON Q.LearningAimRef = LA.LearningAimRef WHERE C.ID = @CourseID";
             // A CoreEngMat value on the request takes precedence over the course's own type.
             // Enum.Parse is case-sensitive by default and throws on a name that is not a
             // CoreEngMat member.
@@ -153,14 +153,14 @@ namespace OneGradeWeb
             CoreEngMat? coreEngMat = this.CoreEngMat;
             if (coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.Core & coreEngMat.HasValue)
             {
-                dataHelper.SQLQuery = str2;
+                dataHelper.SQLQuery = coreQuery;
             }
             else
             {
                 if ((coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.English & coreEngMat.HasValue) || (coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.Maths & coreEngMat.HasValue))
-                    dataHelper.SQLQuery = str1;
+                    dataHelper.SQLQuery = engMatQuery;
                 else if (!coreEngMat.HasValue)
-                    dataHelper.SQLQuery = str2 + " UNION " + str1;
+                    dataHelper.SQLQuery = coreQuery + " UNION " + engMatQuery;
             }
             // RecordID is the course ID from the URL. Both queries need both parameters.
             dataHelper.AddParameter("CourseID", URLHelper.RecordID(), SqlDbType.Int);
@@ -345,13 +345,13 @@ namespace OneGradeWeb
             List<GridButton> gridButtonList = new List<GridButton>();
             if (cacheUserPermission.HasPermission(Permission.PermissionCategory.Page, Permission.PermissionType.Edit, "Learning Aim Detail"))
             {
-                GridButton gridButton1 = new GridButton();
-                gridButton1.ButtonType = GridButton.buttonType.Link;
-                gridButton1.CommandName = "Link";
-                gridButton1.ButtonClass = "glyphicon-option-horizontal";
-                gridButton1.URL = "Search/LearningAimDetail";
-                gridButton1.ExtraLinkParameters = extraLinkParameters;
-                gridButtonList.Add(gridButton1);
+                GridButton gridButton = new GridButton();
+                gridButton.ButtonType = GridButton.buttonType.Link;
+                gridButton.CommandName = "Link";
+                gridButton.ButtonClass = "glyphicon-option-horizontal";
+                gridButton.URL = "Search/LearningAimDetail";
+                gridButton.ExtraLinkParameters = extraLinkParameters;
+                gridButtonList.Add(gridButton);
             }
             Grid grid = new Grid();
             grid.HasAddNewButton = false;
@@ -522,13 +522,13 @@ namespace OneGradeWeb
             // Detail page.
             if (cacheUserPermission.HasPermission(Permission.PermissionCategory.Page, Permission.PermissionType.Edit, "Course Detail"))
             {
-                GridButton gridButton1 = new GridButton();
-                gridButton1.ButtonType = GridButton.buttonType.Link;
-                gridButton1.CommandName = "Link";
-                gridButton1.ButtonClass = "glyphicon-option-horizontal";
-                gridButton1.URL = "Search/CourseDetail";
-                gridButton1.ExtraLinkParameters = extraLinkParameters;
-                gridButtonList.Add(gridButton1);
+                GridButton gridButton = new GridButton();
+                gridButton.ButtonType = GridButton.buttonType.Link;
+                gridButton.CommandName = "Link";
+                gridButton.ButtonClass = "glyphicon-option-horizontal";
+                gridButton.URL = "Search/CourseDetail";
+                gridButton.ExtraLinkParameters = extraLinkParameters;
+                gridButtonList.Add(gridButton);
             }
             Grid grid = new Grid();
             grid.HasAddNewButton = false;

@@ -259,29 +259,29 @@ namespace OneGradeWeb
                 // Grades show whenever their point is enabled. Notes (width 2) and effort (width
                 // 1) also need the progress group expanded. For example, an enabled point with
                 // progress collapsed gives grade width 1, notes 0 and effort 0.
-                int w1 = ProgressColumnEnabled ? 1 : 0;
-                int w2_1 = ShowColumnsProgress && ProgressColumnEnabled ? 1 : 0;
-                int w2_2 = ShowColumnsProgress && ProgressColumnEnabled ? 2 : 0;
+                int gradeWidth = ProgressColumnEnabled ? 1 : 0;
+                int effortWidth = ShowColumnsProgress && ProgressColumnEnabled ? 1 : 0;
+                int notesWidth = ShowColumnsProgress && ProgressColumnEnabled ? 2 : 0;
 
                 if (pgt == PermissionGroupType.Staff)
                 {
                     // Only staff columns can be saved on the grid. The grade drop-down loads per
                     // row using the static fields declared above.
-                    Columns.Add(new GridColumn() { ColumnID = "Point" + i + "_Grade", ColumnName = pc.ProgressColumnDescription(i, URLHelper.GetViewedAcademicYearCode()), Width = w1, CanDirectlySaveOnGrid = true, CSSClass = "ColumnProgress", DropDownList = btnDDLGrade, InputControlType = PageControlType.DropDownListSingleSelect });
+                    Columns.Add(new GridColumn() { ColumnID = "Point" + i + "_Grade", ColumnName = pc.ProgressColumnDescription(i, URLHelper.GetViewedAcademicYearCode()), Width = gradeWidth, CanDirectlySaveOnGrid = true, CSSClass = "ColumnProgress", DropDownList = btnDDLGrade, InputControlType = PageControlType.DropDownListSingleSelect });
 
                     // The notes column is its own tooltip source, so long text can be read while
                     // the cell is narrow.
-                    Columns.Add(new GridColumn() { ColumnID = "Point" + i + "_Notes", TooltipColumnID = "Point" + i + "_Notes", ColumnName = "Notes", Width = w2_2, CanDirectlySaveOnGrid = true, CSSClass = "ColumnProgress" });
+                    Columns.Add(new GridColumn() { ColumnID = "Point" + i + "_Notes", TooltipColumnID = "Point" + i + "_Notes", ColumnName = "Notes", Width = notesWidth, CanDirectlySaveOnGrid = true, CSSClass = "ColumnProgress" });
 
                     // This setting is read again on every point iteration. The result is the same
                     // for all eight, so effort columns are either all present or all absent.
                     bool ShowInYearEffortGrade = new CacheSystemSettingFlag().SystemSettingValue(SystemSetting.SystemSettingFlagName.ShowInYearEffortGrade);
                     if (ShowInYearEffortGrade == true)
-                        Columns.Add(new GridColumn() { ColumnID = "Point" + i + "_EffortDescription", ColumnName = cUDF.UserDefinedFieldsText("InYearEffortGrade", "n/a"), Width = w2_1, CanDirectlySaveOnGrid = true, CSSClass = "ColumnProgress", DropDownList = btnDDLEffortGrade, InputControlType = PageControlType.DropDownListSingleSelect });
+                        Columns.Add(new GridColumn() { ColumnID = "Point" + i + "_EffortDescription", ColumnName = cUDF.UserDefinedFieldsText("InYearEffortGrade", "n/a"), Width = effortWidth, CanDirectlySaveOnGrid = true, CSSClass = "ColumnProgress", DropDownList = btnDDLEffortGrade, InputControlType = PageControlType.DropDownListSingleSelect });
                 }
                 else
                 {
-                    Columns.Add(new GridColumn() { ColumnID = "Point" + i + "_Grade", ColumnName = pc.ProgressColumnDescription(i, URLHelper.GetViewedAcademicYearCode()), Width = w1, CSSClass = "ColumnProgress" });
+                    Columns.Add(new GridColumn() { ColumnID = "Point" + i + "_Grade", ColumnName = pc.ProgressColumnDescription(i, URLHelper.GetViewedAcademicYearCode()), Width = gradeWidth, CSSClass = "ColumnProgress" });
 
                     // For non-staff the notes column is always width 0, and it is not hidden by
                     // the progress toggle, because it has no Style.
@@ -289,7 +289,7 @@ namespace OneGradeWeb
 
                     bool ShowInYearEffortGrade = new CacheSystemSettingFlag().SystemSettingValue(SystemSetting.SystemSettingFlagName.ShowInYearEffortGrade);
                     if (ShowInYearEffortGrade == true)
-                        Columns.Add(new GridColumn() { ColumnID = "Point" + i + "_EffortDescription", ColumnName = cUDF.UserDefinedFieldsText("InYearEffortGrade", "n/a"), Width = w2_1, CSSClass = "ColumnProgress" });
+                        Columns.Add(new GridColumn() { ColumnID = "Point" + i + "_EffortDescription", ColumnName = cUDF.UserDefinedFieldsText("InYearEffortGrade", "n/a"), Width = effortWidth, CSSClass = "ColumnProgress" });
                 }
             }
 

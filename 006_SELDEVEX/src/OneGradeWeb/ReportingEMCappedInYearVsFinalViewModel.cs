@@ -212,19 +212,19 @@ namespace OneGradeWeb
                 decimal MinIYProgress = DashboardSection.DashboardData.AsEnumerable().Min(r => r.Field<decimal>("XValue"));
                 // Half-width is the larger of |min| and max, padded 10% and rounded up: min -3.2,
                 // max 2.5 gives 3.2 * 1.1 = 3.52, so the axis runs -4 to 4.
-                decimal ViewAxis =  (Math.Abs(MinIYProgress) > MaxIYProgress) ? Math.Abs(MinIYProgress) : MaxIYProgress;
+                decimal HAxisLimit =  (Math.Abs(MinIYProgress) > MaxIYProgress) ? Math.Abs(MinIYProgress) : MaxIYProgress;
                 // Math.Ceiling on a decimal returns decimal; the cast does not change the value.
-                ViewAxis = (decimal)Math.Ceiling(ViewAxis * 1.1m);
+                HAxisLimit = (decimal)Math.Ceiling(HAxisLimit * 1.1m);
 
                 decimal MaxFinalProgress = DashboardSection.DashboardData.AsEnumerable().Max(r => r.Field<decimal>("YValue"));
                 decimal MinFinalProgress = DashboardSection.DashboardData.AsEnumerable().Min(r => r.Field<decimal>("YValue"));
-                decimal ViewAxis2 = (Math.Abs(MinFinalProgress) > MaxFinalProgress) ? Math.Abs(MinFinalProgress) : MaxFinalProgress;
-                ViewAxis2 = (decimal)Math.Ceiling(ViewAxis2 * 1.1m);
+                decimal VAxisLimit = (Math.Abs(MinFinalProgress) > MaxFinalProgress) ? Math.Abs(MinFinalProgress) : MaxFinalProgress;
+                VAxisLimit = (decimal)Math.Ceiling(VAxisLimit * 1.1m);
 
-                DashboardSectionGraph.DashboardSection.DashboardSectionView.ChartMinHAxisValue = -1 * ViewAxis;
-                DashboardSectionGraph.DashboardSection.DashboardSectionView.ChartMaxHAxisValue = ViewAxis;
-                DashboardSectionGraph.DashboardSection.DashboardSectionView.ChartMinVAxisValue = -1 * ViewAxis2;
-                DashboardSectionGraph.DashboardSection.DashboardSectionView.ChartMaxVAxisValue = ViewAxis2;
+                DashboardSectionGraph.DashboardSection.DashboardSectionView.ChartMinHAxisValue = -1 * HAxisLimit;
+                DashboardSectionGraph.DashboardSection.DashboardSectionView.ChartMaxHAxisValue = HAxisLimit;
+                DashboardSectionGraph.DashboardSection.DashboardSectionView.ChartMinVAxisValue = -1 * VAxisLimit;
+                DashboardSectionGraph.DashboardSection.DashboardSectionView.ChartMaxVAxisValue = VAxisLimit;
 
                 DashboardSectionGraph.JSOutput = DashboardSectionGraph.GenerateJavascript();
             }

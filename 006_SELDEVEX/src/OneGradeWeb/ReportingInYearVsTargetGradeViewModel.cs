@@ -139,10 +139,10 @@ namespace OneGradeWeb
             DashboardSectionView.ChartHasAnimation = false;
             // A zero value is drawn as 0.01.
             DashboardSectionView.NumberToUseForZero = 0.01;
-            List<DashboardSectionColumnView> list2 = new List<DashboardSectionColumnView>();
-            list2.Add(new DashboardSectionColumnView { ColumnID = "StudentNameAndRef", ColumnName = "Student", IsStatisticalColumn = false });
-            list2.Add(new DashboardSectionColumnView { ColumnID = "YValue", ColumnName = "In Year Versus Target", IsStatisticalColumn = true, FormatColumnBackColour = "Colour" });
-            DashboardSection.DashboardSectionColumns = list2;
+            List<DashboardSectionColumnView> columnList = new List<DashboardSectionColumnView>();
+            columnList.Add(new DashboardSectionColumnView { ColumnID = "StudentNameAndRef", ColumnName = "Student", IsStatisticalColumn = false });
+            columnList.Add(new DashboardSectionColumnView { ColumnID = "YValue", ColumnName = "In Year Versus Target", IsStatisticalColumn = true, FormatColumnBackColour = "Colour" });
+            DashboardSection.DashboardSectionColumns = columnList;
             DashboardSection.SQLQueryParameters = new System.Collections.Generic.List<QueryParameter>();
             // {0} takes the completion filter and {1} takes the colour CASE expression, through
             // string.Format below. Any literal brace added to this text must be doubled. YValue IS

@@ -183,14 +183,14 @@ namespace SELDEVEX
             }
 
             //Convert the columns to a Data View
-            baseView item2 = (baseView)Activator.CreateInstance(Type.GetType(DataViewName));
+            baseView record = (baseView)Activator.CreateInstance(Type.GetType(DataViewName));
             foreach (XMLColumn Column in Columns)
             {
                 if (!Column.IsPrimaryKey)
                 {
                     if (Column.UseRecordID)
                     {
-                        item2.GetType().GetProperty(Column.ColumnName).SetValue(item2, Convert.ToInt32(URLHelper.RecordID()));
+                        record.GetType().GetProperty(Column.ColumnName).SetValue(record, Convert.ToInt32(URLHelper.RecordID()));
                     }
                     else if (Column.UseForeignKey)
                     {
@@ -200,43 +200,43 @@ namespace SELDEVEX
                         if (!LegitimateSaveColumn.Contains(Column.ForeignKeyColumn)) { throw new ArgumentException("The Column " + Column.ForeignKeyColumn + " is not a valid column"); }
                         DataHelper.SQLQuery = "SELECT MAX(" + Column.ColumnName + ") FROM " + Column.ForeignKeyTable + " WHERE " + Column.ForeignKeyColumn + " = @ForeignKeyData";
                         DataHelper.AddParameter("ForeignKeyData", Column.ForeignKeyData, SqlDbType.VarChar);
-                        item2.GetType().GetProperty(Column.ColumnName).SetValue(item2, Convert.ToInt32(DataHelper.ExecuteScalar()));
+                        record.GetType().GetProperty(Column.ColumnName).SetValue(record, Convert.ToInt32(DataHelper.ExecuteScalar()));
                     }
-                    else if(item2.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(string))
+                    else if(record.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(string))
                     {
-                        item2.GetType().GetProperty(Column.ColumnName).SetValue(item2, Column.ColumnData);
+                        record.GetType().GetProperty(Column.ColumnName).SetValue(record, Column.ColumnData);
                     }
-                    else if (item2.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(int) || item2.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(int?))
-                    {
-                        if (!string.IsNullOrEmpty(Column.ColumnData))
-                        {
-                            item2.GetType().GetProperty(Column.ColumnName).SetValue(item2, int.Parse(Column.ColumnData));
-                        }
-                        else
-                        {
-                            item2.GetType().GetProperty(Column.ColumnName).SetValue(item2, null);
-                        }
-                    }
-                    else if (item2.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(DateTime) || item2.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(DateTime?))
+                    else if (record.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(int) || record.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(int?))
                     {
                         if (!string.IsNullOrEmpty(Column.ColumnData))
                         {
-                            item2.GetType().GetProperty(Column.ColumnName).SetValue(item2, DateTime.Parse(Column.ColumnData));
+                            record.GetType().GetProperty(Column.ColumnName).SetValue(record, int.Parse(Column.ColumnData));
                         }
                         else
                         {
-                            item2.GetType().GetProperty(Column.ColumnName).SetValue(item2, null);
+                            record.GetType().GetProperty(Column.ColumnName).SetValue(record, null);
                         }
                     }
-                    else if (item2.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(bool))
+                    else if (record.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(DateTime) || record.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(DateTime?))
                     {
-                        item2.GetType().GetProperty(Column.ColumnName).SetValue(item2, bool.Parse(Column.ColumnData));
+                        if (!string.IsNullOrEmpty(Column.ColumnData))
+                        {
+                            record.GetType().GetProperty(Column.ColumnName).SetValue(record, DateTime.Parse(Column.ColumnData));
+                        }
+                        else
+                        {
+                            record.GetType().GetProperty(Column.ColumnName).SetValue(record, null);
+                        }
+                    }
+                    else if (record.GetType().GetProperty(Column.ColumnName).PropertyType == typeof(bool))
+                    {
+                        record.GetType().GetProperty(Column.ColumnName).SetValue(record, bool.Parse(Column.ColumnData));
                     }
 
                     
                 }
             }
-            DataList.Add(item2);
+            DataList.Add(record);
         }
 
         public void SaveDataList()
