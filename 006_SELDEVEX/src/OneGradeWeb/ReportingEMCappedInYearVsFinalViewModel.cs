@@ -213,13 +213,12 @@ namespace OneGradeWeb
                 // Half-width is the larger of |min| and max, padded 10% and rounded up: min -3.2,
                 // max 2.5 gives 3.2 * 1.1 = 3.52, so the axis runs -4 to 4.
                 decimal HAxisLimit =  (Math.Abs(MinIYProgress) > MaxIYProgress) ? Math.Abs(MinIYProgress) : MaxIYProgress;
-                // Math.Ceiling on a decimal returns decimal; the cast does not change the value.
-                HAxisLimit = (decimal)Math.Ceiling(HAxisLimit * 1.1m);
+                HAxisLimit = Math.Ceiling(HAxisLimit * 1.1m);
 
                 decimal MaxFinalProgress = DashboardSection.DashboardData.AsEnumerable().Max(r => r.Field<decimal>("YValue"));
                 decimal MinFinalProgress = DashboardSection.DashboardData.AsEnumerable().Min(r => r.Field<decimal>("YValue"));
                 decimal VAxisLimit = (Math.Abs(MinFinalProgress) > MaxFinalProgress) ? Math.Abs(MinFinalProgress) : MaxFinalProgress;
-                VAxisLimit = (decimal)Math.Ceiling(VAxisLimit * 1.1m);
+                VAxisLimit = Math.Ceiling(VAxisLimit * 1.1m);
 
                 DashboardSectionGraph.DashboardSection.DashboardSectionView.ChartMinHAxisValue = -1 * HAxisLimit;
                 DashboardSectionGraph.DashboardSection.DashboardSectionView.ChartMaxHAxisValue = HAxisLimit;
