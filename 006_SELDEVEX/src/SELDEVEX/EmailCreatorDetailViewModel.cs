@@ -88,7 +88,7 @@ namespace SELDEVEX
 
                 dataHelper.SQLQuery = "SELECT ProcessAgentTaskID FROM vProcessAgentTaskEvent WHERE ProcessAgentTaskEventTypeName = 'Email' AND EventForeignKeyID = @MessageCreatorID";
                 processAgentTaskQueueView.ProcessAgentTaskID = int.Parse(dataHelper.ExecuteScalar());
-                processAgentTaskQueueView.ProcessAgentTaskQueueStatusID = 1;
+                processAgentTaskQueueView.ProcessAgentTaskQueueStatusID = (int)SELDEVEX.ProcessAgent.ProcessAgentHelper.ProcessAgentTaskQueueStatusID.Queued;
                 processAgentTaskQueueView.StartTime = DateTime.Now;
 
                 dataHelper.SQLQuery = "SELECT ProcessAgentTaskQueueID, ProcessAgentTaskID, StartTime, ProcessAgentTaskQueueStatusID, CreatedBy, CreatedDate FROM ProcessAgentTaskQueue";

@@ -42,7 +42,7 @@ namespace SELDEVEX
 
         public override void PreAddNew()
         {
-            MessageTypeID = 1; //Only email type implemented, don't let user change this value on add.
+            MessageTypeID = (int)Message.MessageTypeID.Email; //Only email type implemented, don't let user change this value on add.
 
             if (CopyFromMessageCreatorID.HasValue)
             {
@@ -83,7 +83,7 @@ namespace SELDEVEX
 
             ProcessAgentTaskEventView processAgentTaskEventView = new ProcessAgentTaskEventView();
             processAgentTaskEventView.ProcessAgentTaskID = dataHelper.NewRecordID.Value;
-            processAgentTaskEventView.ProcessAgentTaskEventTypeID = 3;
+            processAgentTaskEventView.ProcessAgentTaskEventTypeID = (int)SELDEVEX.ProcessAgent.ProcessAgentHelper.ProcessAgentTaskEventTypeID.MessageCreator;
             processAgentTaskEventView.EventForeignKeyID = MessageCreatorID;
             processAgentTaskEventView.Enabled = true;
             processAgentTaskEventView.EventOrder = 1;

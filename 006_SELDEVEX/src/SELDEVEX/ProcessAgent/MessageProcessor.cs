@@ -56,7 +56,7 @@ namespace SELDEVEX.ProcessAgent
                         foreach (var vMessageQueue in vMessageQueues)
                         {
                             //Determine Message Type
-                            if (vMessageQueue.MessageTypeID == 1) //Email
+                            if (vMessageQueue.MessageTypeID == (int)Message.MessageTypeID.Email) //Email
                             {
                                 this.CurrentlyProcessedEmailID = vMessageQueue.MessageForeignKeyID;
                                 ProcessEmail();
@@ -148,7 +148,7 @@ namespace SELDEVEX.ProcessAgent
             // The queue row is matched on email ID and type 1, the same type that was processed.
             dh.SQLQuery = "SELECT * FROM MessageQueue WHERE MessageForeignKeyID = @EmailID AND MessageTypeID = @MessageTypeID";
             dh.AddParameter("EmailID", this.CurrentlyProcessedEmailID, SqlDbType.Int);
-            dh.AddParameter("MessageTypeID", 1, SqlDbType.Int);
+            dh.AddParameter("MessageTypeID", (int)Message.MessageTypeID.Email, SqlDbType.Int);
             vMessageQueueView vMessageQueue = dh.CreateRecord<vMessageQueueView>();
             dh.DeleteData(vMessageQueue, "MessageQueueID");
         }

@@ -61,7 +61,7 @@ namespace SELDEVEX.ProcessAgent
                     processAgentTaskQueue.StartTime = DateTime.Now;
                     // Each ready task is queued with status 1 and the current time as its start
                     // time.
-                    processAgentTaskQueue.ProcessAgentTaskQueueStatusID = 1; //Queued
+                    processAgentTaskQueue.ProcessAgentTaskQueueStatusID = (int)ProcessAgentHelper.ProcessAgentTaskQueueStatusID.Queued; //Queued
                     dataHelper.UpdateTable(processAgentTaskQueue, "ProcessAgentTaskQueueID");
                     counter++;
                 }
@@ -91,7 +91,7 @@ namespace SELDEVEX.ProcessAgent
                     vMessageQueueView MessageQueue = new vMessageQueueView();
                     MessageQueue.MessageForeignKeyID = dataRow.EmailID;
                     // Message type 1 is email.
-                    MessageQueue.MessageTypeID = 1;//Email
+                    MessageQueue.MessageTypeID = (int)Message.MessageTypeID.Email;//Email
                     dataHelper.SQLQuery = "SELECT * FROM MessageQueue";
                     dataHelper.UpdateTable(MessageQueue, "MessageQueueID");
                     counter++;
