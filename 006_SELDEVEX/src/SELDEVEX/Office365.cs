@@ -167,9 +167,9 @@ namespace SELDEVEX {
 
             try {
                 System.Net.Http.HttpClient httpClient = new System.Net.Http.HttpClient();
-                string findCalendarUrl = MicrosoftGraphURL;
+                string graphUrl = MicrosoftGraphURL;
 
-                JObject json = JObject.Parse((httpClient.GetAsync(findCalendarUrl)).Result.Content.ReadAsStringAsync().Result);
+                JObject json = JObject.Parse((httpClient.GetAsync(graphUrl)).Result.Content.ReadAsStringAsync().Result);
                 if (json["error"] != null) {
                     ApplicationHelper.SetApplicationValue(ApplicationHelper.ApplicationVariable.Office365ConnectionInvalidReason, json.ToString());
                 }
@@ -226,8 +226,8 @@ namespace SELDEVEX {
         public static JObject FindUser() {
             HttpClient httpClient = new System.Net.Http.HttpClient();
             httpClient.DefaultRequestHeaders.Add("Authorization", "Bearer " + FindAccessToken());
-            string findCalendarUrl = MicrosoftGraphURL + "users/";
-            JObject json = JObject.Parse((httpClient.GetAsync(findCalendarUrl)).Result.Content.ReadAsStringAsync().Result);
+            string findUserUrl = MicrosoftGraphURL + "users/";
+            JObject json = JObject.Parse((httpClient.GetAsync(findUserUrl)).Result.Content.ReadAsStringAsync().Result);
             return json;
         }
 
