@@ -52,13 +52,12 @@ namespace OneGradeWeb
         {
             // Values use the same "TableName|SystemName" form that the methods above split, and
             // only string fields on Course or Enrolment are offered.
-            DropDownList myDrop = new DropDownList
+            return new DropDownList
             {
                 SQLQuery = @"SELECT TableName + '|' + SystemName AS DataValue, TableName + '|' + SystemName AS DataText
                             FROM UserDefinedFields
                             WHERE TableName IN ('Course', 'Enrolment') AND SystemName LIKE '%string%'"
             };
-            return myDrop;
         }
         public CollegeStructureHelper()
         {

@@ -36,8 +36,7 @@ namespace SELDEVEX
         {
             get
             {
-                List<QueryParameter> queryParameters = new List<QueryParameter>();
-                return queryParameters;
+                return new List<QueryParameter>();
             }
         }
 

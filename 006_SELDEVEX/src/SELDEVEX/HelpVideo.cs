@@ -15,8 +15,7 @@ namespace SELDEVEX
         /// <returns></returns>
         public static String VideoURL()
         {
-            String URL = URLHelper.GetBaseUrl() + "/Help/Video/" + URLHelper.CurrentPageName() + ".mp4";
-            return URL;
+            return URLHelper.GetBaseUrl() + "/Help/Video/" + URLHelper.CurrentPageName() + ".mp4";
         }
 
         /// <summary>

@@ -227,8 +227,7 @@ namespace SELDEVEX {
             HttpClient httpClient = new System.Net.Http.HttpClient();
             httpClient.DefaultRequestHeaders.Add("Authorization", "Bearer " + FindAccessToken());
             string findUserUrl = MicrosoftGraphURL + "users/";
-            JObject json = JObject.Parse((httpClient.GetAsync(findUserUrl)).Result.Content.ReadAsStringAsync().Result);
-            return json;
+            return JObject.Parse((httpClient.GetAsync(findUserUrl)).Result.Content.ReadAsStringAsync().Result);
         }
 
         /// <summary>

@@ -41,8 +41,7 @@ namespace SELDEVEX
                 {
                     Byte[] bytes = (Byte[])dtImage.Rows[0][TableName];
                     MemoryStream memstr = new MemoryStream(bytes);
-                    FileStreamResult fileStream = new FileStreamResult(memstr, "image");
-                    return fileStream;
+                    return new FileStreamResult(memstr, "image");
                 }
                 else
                 {
