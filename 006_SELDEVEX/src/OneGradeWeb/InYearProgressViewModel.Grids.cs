@@ -899,8 +899,8 @@ namespace OneGradeWeb
                 // Values are URL-encoded inside the link, then HTML-encoded for the attribute and
                 // the text. Writing the property back replaces the raw code for the rest of
                 // rendering.
-                String y = "<a href='" + HttpUtility.HtmlAttributeEncode(LinkUrl) + @"'>" + HttpUtility.HtmlEncode(ColumnText) + @"</a>";
-                Record.GetType().GetProperty(Column.ColumnID).SetValue(Record, y);
+                String LinkHtml = "<a href='" + HttpUtility.HtmlAttributeEncode(LinkUrl) + @"'>" + HttpUtility.HtmlEncode(ColumnText) + @"</a>";
+                Record.GetType().GetProperty(Column.ColumnID).SetValue(Record, LinkHtml);
             }
 
             //Add popups & Tooltips
@@ -1718,7 +1718,7 @@ namespace OneGradeWeb
         /// </summary>
         public static DropDownList LoadDDLInYearProgressGrade()
         {
-            DropDownList dh = new DropDownList();
+            DropDownList ddl = new DropDownList();
 
             OneGradeEnum.GradeType GradeType = (OneGradeEnum.GradeType)Enum.Parse(typeof(OneGradeEnum.GradeType), URLHelper.GetRequestValue("StaticValueField1").Replace(" ", ""));
             string QualificationID = URLHelper.GetRequestValue("StaticValueField2");
@@ -1730,25 +1730,25 @@ namespace OneGradeWeb
             {
                 // Grades are trimmed and nulls become empty strings, so the saved first word
                 // matches the stored grade.
-                dh.SQLQuery = @"SELECT ISNULL(RTRIM(Grade), '') AS DataValue, ISNULL(RTRIM(Grade), '') AS DataText, Points FROM vQualificationGradePoints WHERE ID = @StaticValueField2";
+                ddl.SQLQuery = @"SELECT ISNULL(RTRIM(Grade), '') AS DataValue, ISNULL(RTRIM(Grade), '') AS DataText, Points FROM vQualificationGradePoints WHERE ID = @StaticValueField2";
             }
             else if (GradeType == OneGradeEnum.GradeType.CA)
             {
-                dh.SQLQuery = @"SELECT Grade AS DataValue, Grade AS DataText, Points FROM CA_QualType_Grade WHERE CA_QualTypeID = @StaticValueField3";
+                ddl.SQLQuery = @"SELECT Grade AS DataValue, Grade AS DataText, Points FROM CA_QualType_Grade WHERE CA_QualTypeID = @StaticValueField3";
             }
             else if (GradeType == OneGradeEnum.GradeType.PassOnly)
             {
-                dh.SQLQuery = @"SELECT Grade AS DataValue, Grade AS DataText, Points FROM UnGradedQualifications_PointsGrades WHERE ViewOnWebsite = 1";
+                ddl.SQLQuery = @"SELECT Grade AS DataValue, Grade AS DataText, Points FROM UnGradedQualifications_PointsGrades WHERE ViewOnWebsite = 1";
             }
             else if (GradeType == OneGradeEnum.GradeType.OfqualGraded)
             {
-                dh.SQLQuery = @"SELECT Grade AS DataValue, Grade AS DataText, Points FROM GradingScheme_Ofqual WHERE OfqualGradingScheme = @StaticValueField4";
+                ddl.SQLQuery = @"SELECT Grade AS DataValue, Grade AS DataText, Points FROM GradingScheme_Ofqual WHERE OfqualGradingScheme = @StaticValueField4";
             }
             else if (GradeType == OneGradeEnum.GradeType.NoGrade)
             {
                 // The description is appended in brackets. The save handlers store only the text
                 // before the first space.
-                dh.SQLQuery = @"SELECT Grade AS DataValue, Grade + ' (' + Description + ')' AS DataText, Points FROM GradingScheme_NoGrade";
+                ddl.SQLQuery = @"SELECT Grade AS DataValue, Grade + ' (' + Description + ')' AS DataText, Points FROM GradingScheme_NoGrade";
             }
             else if (GradeType == OneGradeEnum.GradeType.Maths || GradeType == OneGradeEnum.GradeType.English)
             {
@@ -1757,17 +1757,17 @@ namespace OneGradeWeb
                 // first three digits.
                 if (new CacheSystemSettingFlag().SystemSettingValue(SystemSetting.SystemSettingFlagName.UsePointSchemeFrom1920))
                 {
-                    dh.SQLQuery = @"SELECT Grade AS DataValue, Grade + ' (' + LEFT(CAST(CappedPoints_from1920 AS VARCHAR(10)),3) + ' Points)' AS DataText, CappedPoints_from1920 AS Points FROM EngMatLearningAimProgress WHERE DisplayInWeb = 1 AND LearningAimRef = @StaticValueField5";
+                    ddl.SQLQuery = @"SELECT Grade AS DataValue, Grade + ' (' + LEFT(CAST(CappedPoints_from1920 AS VARCHAR(10)),3) + ' Points)' AS DataText, CappedPoints_from1920 AS Points FROM EngMatLearningAimProgress WHERE DisplayInWeb = 1 AND LearningAimRef = @StaticValueField5";
                 }
                 else
                 {
-                    dh.SQLQuery = @"SELECT Grade AS DataValue, Grade + ' (' + LEFT(CAST(CappedPoints AS VARCHAR(10)),3) + ' Points)' AS DataText, CappedPoints AS Points FROM EngMatLearningAimProgress WHERE DisplayInWeb = 1 AND LearningAimRef = @StaticValueField5";
+                    ddl.SQLQuery = @"SELECT Grade AS DataValue, Grade + ' (' + LEFT(CAST(CappedPoints AS VARCHAR(10)),3) + ' Points)' AS DataText, CappedPoints AS Points FROM EngMatLearningAimProgress WHERE DisplayInWeb = 1 AND LearningAimRef = @StaticValueField5";
                 }
             }
 
             // Highest points first, so the best grade is at the top of the list.
-            dh.OrderByColumn = @"Points DESC";
-            return dh;
+            ddl.OrderByColumn = @"Points DESC";
+            return ddl;
         }
 
         /// <summary>
@@ -1776,29 +1776,29 @@ namespace OneGradeWeb
         /// </summary>
         public static DropDownList LoadDDLHighestStartGrade()
         {
-            DropDownList dh = new DropDownList();
+            DropDownList ddl = new DropDownList();
 
             if (new CacheSystemSettingFlag().SystemSettingValue(SystemSetting.SystemSettingFlagName.UsePointSchemeFrom1920))
             {
-                dh.SQLQuery = @"SELECT Grade AS DataValue, Grade + ' (' + LEFT(CAST(CappedPoints_from1920 AS VARCHAR(10)),3) + ' Points)' AS DataText, CappedPoints_from1920 AS Points FROM EngMatLearningAimBase WHERE LearningAimRef = 'MATHGCSE'";
+                ddl.SQLQuery = @"SELECT Grade AS DataValue, Grade + ' (' + LEFT(CAST(CappedPoints_from1920 AS VARCHAR(10)),3) + ' Points)' AS DataText, CappedPoints_from1920 AS Points FROM EngMatLearningAimBase WHERE LearningAimRef = 'MATHGCSE'";
             }
             else
             {
-                dh.SQLQuery = @"SELECT Grade AS DataValue, Grade + ' (' + LEFT(CAST(CappedPoints AS VARCHAR(10)),3) + ' Points)' AS DataText, CappedPoints AS Points FROM EngMatLearningAimBase WHERE LearningAimRef = 'MATHGCSE'";                
+                ddl.SQLQuery = @"SELECT Grade AS DataValue, Grade + ' (' + LEFT(CAST(CappedPoints AS VARCHAR(10)),3) + ' Points)' AS DataText, CappedPoints AS Points FROM EngMatLearningAimBase WHERE LearningAimRef = 'MATHGCSE'";                
             }
 
-            dh.OrderByColumn = @"Points DESC";
-            return dh;
+            ddl.OrderByColumn = @"Points DESC";
+            return ddl;
         }
 
         public static DropDownList LoadDDLEffortGrade()
         {
-            DropDownList dh = new DropDownList();
+            DropDownList ddl = new DropDownList();
             // Obsolete effort grades are left out of the list. The save handler still resolves
             // them from the full table, so old values keep their IDs.
-            dh.SQLQuery = @"SELECT Description AS DataValue, Description AS DataText FROM InYearGradeEffort WHERE Obsolete = 0";
-            dh.OrderByColumn = @"DataText ASC";
-            return dh;
+            ddl.SQLQuery = @"SELECT Description AS DataValue, Description AS DataText FROM InYearGradeEffort WHERE Obsolete = 0";
+            ddl.OrderByColumn = @"DataText ASC";
+            return ddl;
         }
 
         /// <summary>
@@ -2255,9 +2255,9 @@ namespace OneGradeWeb
 
         public static DropDownList LoadDDLInYearProgressAcademicYear()
         {
-            DropDownList dh = new DropDownList();
-            dh.SQLQuery = @"SELECT AcademicYearID AS DataValue, AcademicYearID AS DataText FROM AcademicYear WHERE Visible = 1";
-            return dh;
+            DropDownList ddl = new DropDownList();
+            ddl.SQLQuery = @"SELECT AcademicYearID AS DataValue, AcademicYearID AS DataText FROM AcademicYear WHERE Visible = 1";
+            return ddl;
         }
 
         /// <summary>

@@ -28,9 +28,9 @@ namespace SELDEVEX
             DashboardSections = new List<DashboardSection>();
             foreach (DashboardSectionView dsv in dashboardSectionViewList)
             {
-                DashboardSection dva = new DashboardSection();
-                dva.DashboardSectionView = dsv;
-                DashboardSections.Add(dva);
+                DashboardSection dashboardSection = new DashboardSection();
+                dashboardSection.DashboardSectionView = dsv;
+                DashboardSections.Add(dashboardSection);
             }
 
             PagePanel = new PagePanel();
