@@ -30,17 +30,17 @@ namespace OneGradeWeb
        )]
         public Grid GridEMStudentEnglish()
         {
-            // The maths filter value is read from the key with suffix 2 on the English grid, so
+            // The filter value is read from the key with suffix 2 on the English grid, so
             // both grids pass the same pair of request keys into one builder.
             string GridEMStudentEnglishHiddenVariables = URLHelper.GetRequestValue("GridEMStudentEnglishHiddenVariables");
-            string GridEMStudentMathsHiddenVariables = URLHelper.GetRequestValue("GridEMStudentEnglishHiddenVariables2");
+            string GridEMStudentEnglishHiddenVariables2 = URLHelper.GetRequestValue("GridEMStudentEnglishHiddenVariables2");
             // Enum.Parse throws when the suffix 3 value is missing or not a GradeType name, so the
             // client must always send it.
             GradeType gradeType = (GradeType)Enum.Parse(typeof(GradeType), URLHelper.GetRequestValue("GridEMStudentEnglishHiddenVariables3"));
 
             // The English and maths grids share one builder and differ only by the grade type
             // passed in.
-            return ReportingEMStudentCtlViewModel.CreateGridEMStudent(GridEMStudentEnglishHiddenVariables, GridEMStudentMathsHiddenVariables, gradeType);
+            return ReportingEMStudentCtlViewModel.CreateGridEMStudent(GridEMStudentEnglishHiddenVariables, GridEMStudentEnglishHiddenVariables2, gradeType);
         }
 
         [Permission(PermissionCategory.Page, PermissionType.Open,
@@ -98,11 +98,11 @@ namespace OneGradeWeb
             // As with the student grid, the second value comes from the English grid's key with
             // suffix 2.
             string GridEMEnrolmentEnglishHiddenVariables = URLHelper.GetRequestValue("GridEMEnrolmentEnglishHiddenVariables");
-            string GridEMEnrolmentMathsHiddenVariables = URLHelper.GetRequestValue("GridEMEnrolmentEnglishHiddenVariables2");
+            string GridEMEnrolmentEnglishHiddenVariables2 = URLHelper.GetRequestValue("GridEMEnrolmentEnglishHiddenVariables2");
             // A missing or unknown suffix 3 value makes Enum.Parse throw.
             GradeType gradeType = (GradeType)Enum.Parse(typeof(GradeType), URLHelper.GetRequestValue("GridEMEnrolmentEnglishHiddenVariables3"));
 
-            return ReportingEMEnrolmentCtlViewModel.CreateGridEMEnrolment(GridEMEnrolmentEnglishHiddenVariables, GridEMEnrolmentMathsHiddenVariables, gradeType);
+            return ReportingEMEnrolmentCtlViewModel.CreateGridEMEnrolment(GridEMEnrolmentEnglishHiddenVariables, GridEMEnrolmentEnglishHiddenVariables2, gradeType);
         }
 
         [Permission(PermissionCategory.Page, PermissionType.Open,

@@ -37,7 +37,7 @@ namespace OneGradeWeb
         public void LoadTab()
         {
             this.Tab = URLHelper.GetRequestValue("Tab");
-            string requestValue = URLHelper.GetRequestValue("SidePanelIcon");
+            string sidePanelIcon = URLHelper.GetRequestValue("SidePanelIcon");
             string[] coreTabs = new string[4]
             {
         "ReportingValueAddedGrouped",
@@ -64,11 +64,11 @@ namespace OneGradeWeb
                 // The side panel's "Report" and "Edit" icons override any requested Tab. Without
                 // an icon, the requested Tab is kept only if it is listed for this type; otherwise
                 // the in-year progress detail tab is used.
-                if (requestValue == "Report")
+                if (sidePanelIcon == "Report")
                 {
                     this.Tab = "ReportingValueAddedGrouped";
                 }
-                else if (requestValue == "Edit")
+                else if (sidePanelIcon == "Edit")
                 {
                     this.Tab = "InYearProgressDetailCore";
                 }
@@ -83,11 +83,11 @@ namespace OneGradeWeb
             {
                 if (coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.English & coreEngMat.HasValue)
                 {
-                    if (requestValue == "Report")
+                    if (sidePanelIcon == "Report")
                     {
                         this.Tab = "ReportingStudentEnglish";
                     }
-                    else if (requestValue == "Edit")
+                    else if (sidePanelIcon == "Edit")
                     {
                         this.Tab = "InYearProgressDetailEnglish";
                     }
@@ -105,11 +105,11 @@ namespace OneGradeWeb
                     // keeps whatever the request passed in, unchecked.
                     if (!(coreEngMat.GetValueOrDefault() == OneGradeEnum.CoreEngMat.Maths & coreEngMat.HasValue))
                         return;
-                    if (requestValue == "Report")
+                    if (sidePanelIcon == "Report")
                     {
                         this.Tab = "ReportingStudentMaths";
                     }
-                    else if (requestValue == "Edit")
+                    else if (sidePanelIcon == "Edit")
                     {
                         this.Tab = "InYearProgressDetailMaths";
                     }
@@ -126,7 +126,7 @@ namespace OneGradeWeb
         public void LoadPagePanel()
         {
             this.PagePanel = new PagePanel();
-            string requestValue = URLHelper.GetRequestValue("CourseSelectionTab");
+            string courseSelectionTab = URLHelper.GetRequestValue("CourseSelectionTab");
             this.PagePanel = HomeViewModel.LoadPagePanel(this.CoreEngMat);
         }
 
