@@ -58,11 +58,11 @@ namespace Installer
 
             // The product name and version are put into the designer texts that contain a {0}
             // placeholder.
-            string install = ConfigSetting.ProductName + " Installer Version " + ConfigSetting.InstallerVersion;
+            string installerTitle = ConfigSetting.ProductName + " Installer Version " + ConfigSetting.InstallerVersion;
 
-            this.Text = install;
-            lblAgreementHeader.Text = string.Format(lblAgreementHeader.Text, install);
-            lblFinishMessage.Text = string.Format(lblFinishMessage.Text, install);
+            this.Text = installerTitle;
+            lblAgreementHeader.Text = string.Format(lblAgreementHeader.Text, installerTitle);
+            lblFinishMessage.Text = string.Format(lblFinishMessage.Text, installerTitle);
 
             bool hasErrorLoadingWebsites = false;
 
