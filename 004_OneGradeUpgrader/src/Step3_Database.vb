@@ -419,7 +419,7 @@ Public Class Step3_Database
     End Function
 
     Private Function SQLConnectionString(AltDatabaseName As String) As String
-        Dim UseSQLAuth As Boolean = True
+        Dim UseWinAuth As Boolean = True
 
         SQLConnectionString = ""
         Dim SQLLogin As String
@@ -437,11 +437,11 @@ Public Class Step3_Database
         SQLPass = QuoteConnectionValue(txtPassword.Text)
         TimeOut = txttimeout.Text
 
-        ' UseSQLAuth holds True, so this first branch runs when Win Auth is ticked and builds a
+        ' UseWinAuth holds True, so this first branch runs when Win Auth is ticked and builds a
         ' Trusted_Connection string. The Case Else branch runs when the box is clear and puts the
         ' typed login and password into the string.
         Select Case chkWinAuth.Checked
-            Case UseSQLAuth
+            Case UseWinAuth
                 If SQLServer.Split(".").Length - 1 >= 3 Then
                     SQLConnectionString = "Data Source = " & SQLServer & ";Network Library=DBMSSOCN;Initial Catalog = " & SQLDB & ";Trusted_Connection=True;Connect Timeout=" & TimeOut & "" & ""
                 Else
