@@ -374,9 +374,9 @@ Public Class Step3_Database
         If LocalConn.State = ConnectionState.Closed Then
             LocalConn.ConnectionString = SQLConnectionString("")
             Try
-                Dim TempDB As String = ""
-                Using SqlCmd As New SqlCommandBuilder
-                    TempDB = SqlCmd.QuoteIdentifier(txtDatabase.Text)
+                Dim QuotedDB As String = ""
+                Using CmdBuilder As New SqlCommandBuilder
+                    QuotedDB = CmdBuilder.QuoteIdentifier(txtDatabase.Text)
                 End Using
 
                 ' QuoteIdentifier brackets the name and doubles any ']', e.g. One]Grade becomes
@@ -394,7 +394,7 @@ Public Class Step3_Database
                                                     ) 
                                             ,1,2,'')
                                         ,'')
-                                        AS Information ", TempDB, TempDB)
+                                        AS Information ", QuotedDB, QuotedDB)
 
                 ' If the columns use two collations, the result is a list such as "A, B" and can
                 ' never equal the database collation. If no column has a collation, ISNULL gives
