@@ -53,7 +53,7 @@ Public Class Step3_Database
 
     Private Sub btnTestConnection_Click(sender As Object, e As EventArgs) Handles btnTestConnection.Click
         Try
-            Dim DoesDBExist As Boolean = False
+            Dim TestPassed As Boolean = False
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             Dim st As String = ""
@@ -119,10 +119,10 @@ Public Class Step3_Database
 
                         ' ExecuteScalar gives Nothing when no row matches, and Len(Nothing) is 0.
                         ' So a length of 0 means no database has this name yet, and a new one may
-                        ' be created. DoesDBExist is then set True as the "test passed" flag that
+                        ' be created. TestPassed is then set True as the "test passed" flag that
                         ' the block below reads.
                         If Len(bDBCheck) = 0 Then
-                            DoesDBExist = True
+                            TestPassed = True
                             GlobalVariables.ValidSQLConnectionString = True
 
                         Else
@@ -164,7 +164,7 @@ Public Class Step3_Database
                         ' or scalar functions, so it counts as empty. If the database does not
                         ' exist, the query throws and the Catch below reports it.
                         If Len(returnValue) = 0 Then
-                            DoesDBExist = True
+                            TestPassed = True
                             GlobalVariables.ValidSQLConnectionString = True
                         Else
                             GlobalVariables.ValidSQLConnectionString = False
@@ -185,7 +185,7 @@ Public Class Step3_Database
             ' This is the only place that enables Next. The handlers at the end of the class
             ' disable it again when the name, server, credentials or either checkbox change, so a
             ' test must be passed again after those edits.
-            If DoesDBExist = True Then
+            If TestPassed = True Then
                 ' The label is hidden again after 4000 ms (4 s) by TimerDisplay_Tick.
                 TimerDisplay.Interval = 4000
                 lblTestConnection.Visible = True
