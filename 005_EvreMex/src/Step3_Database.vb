@@ -92,7 +92,7 @@ Public Class Step3_Database
             End If
 
 
-            Dim bDBCheck As String = ""
+            Dim FoundDB As String = ""
 
             Dim returnValue As String = ""
             ' All validation messages are gathered and shown together, and no connection is
@@ -113,7 +113,7 @@ Public Class Step3_Database
                             Command.Parameters.Item("@name").Value = txtDatabase.Text
                             Command.CommandType = CommandType.Text
                             Connection.Open()
-                            bDBCheck = Command.ExecuteScalar
+                            FoundDB = Command.ExecuteScalar
                             Connection.Close()
                         End Using
 
@@ -121,7 +121,7 @@ Public Class Step3_Database
                         ' So a length of 0 means no database has this name yet, and a new one may
                         ' be created. TestPassed is then set True as the "test passed" flag that
                         ' the block below reads.
-                        If Len(bDBCheck) = 0 Then
+                        If Len(FoundDB) = 0 Then
                             TestPassed = True
                             GlobalVariables.ValidSQLConnectionString = True
 
@@ -194,10 +194,10 @@ Public Class Step3_Database
                 Main.btnNext.Enabled = True
 
             Else
-                ' bDBCheck is filled only on the new-database path and returnValue only on the
+                ' FoundDB is filled only on the new-database path and returnValue only on the
                 ' existing-database path, so at most one of these messages appears. After an
                 ' exception both stay empty, and only the Catch message is shown.
-                If Len(bDBCheck) > 0 Then
+                If Len(FoundDB) > 0 Then
                     MsgBox("There was a problem testing the connection." & vbCrLf & "The database already exists.")
 
 
