@@ -553,8 +553,8 @@ Public Class Step5_Finish
 
         Dim ServerName As String = GlobalVariables.ServerName
         Dim DBWinAuth As Boolean = GlobalVariables.DBWinAuth
-        Dim DBWinAuth_Username As String = GlobalVariables.DBUsername
-        Dim DBWinAuth_Password As String = GlobalVariables.DBPassword
+        Dim SQLUsername As String = GlobalVariables.DBUsername
+        Dim SQLPassword As String = GlobalVariables.DBPassword
         Dim ConnectionTimeOut = GlobalVariables.Timeout
 
 
@@ -586,14 +586,14 @@ Public Class Step5_Finish
                 Result = "Data Source = " & ServerName &
                     ";Network Library=DBMSSOCN" &
                     ";Initial Catalog = " & databasename &
-                    ";User ID=" & DBWinAuth_Username &
-                    ";Password=""" & DBWinAuth_Password.Replace("""", """""") & """" &
+                    ";User ID=" & SQLUsername &
+                    ";Password=""" & SQLPassword.Replace("""", """""") & """" &
                     ";Connect Timeout=" & ConnectionTimeOut & ""
             Else
                 Result = "Server=" & ServerName &
                     ";Database=" & databasename &
-                    ";User Id=" & DBWinAuth_Username &
-                    ";Password=""" & DBWinAuth_Password.Replace("""", """""") & """" &
+                    ";User Id=" & SQLUsername &
+                    ";Password=""" & SQLPassword.Replace("""", """""") & """" &
                     ";Connect Timeout=" & ConnectionTimeOut & ""
             End If
         End If
