@@ -4,7 +4,7 @@ Public Class Step4_Confirm
     ''' Each label starts hidden and is shown only when its part is chosen for setup.
     ''' </summary>
     Public Sub ShowConfirmation()
-        Dim sBuilder As String = ""
+        Dim FolderText As String = ""
 
         'SQL Database
         If DoDatabase Then
@@ -12,9 +12,9 @@ Public Class Step4_Confirm
             ' For an existing database no folder sentence is added, so the text ends on an empty
             ' line.
             If (Not DBAlreadyExists) Then
-                sBuilder = "The database files shall be installed to " + DatabaseFolder + "."
+                FolderText = "The database files shall be installed to " + DatabaseFolder + "."
             End If
-            lblSQL.Text = "The database shall be installed on the SQL Server " + ServerName + "." & vbNewLine & "The database name is " & DatabaseName & "." & vbNewLine + sBuilder
+            lblSQL.Text = "The database shall be installed on the SQL Server " + ServerName + "." & vbNewLine & "The database name is " & DatabaseName & "." & vbNewLine + FolderText
         End If
 
         'Client GUI
