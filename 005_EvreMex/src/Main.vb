@@ -121,7 +121,6 @@ Public Class Main
             'Reset the cursor
             Cursor.Current = Cursors.Default
         End Try
-        msg = msg
         Return msg
     End Function
     '
