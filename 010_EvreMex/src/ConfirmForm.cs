@@ -307,8 +307,8 @@ namespace EvreMex
                                 // The OAuth settings are written only when OAuth is chosen.
                                 if (string.IsNullOrEmpty(Msg) && Global.OAuth == true)
                                 {
-                                    Msg = InstallActions.UpdateOAuthSettingsInConfig(Global.OAuthSetting1, Global.OAuthSetting2, Global.OAuthSetting3,
-                                        Global.OAuthSetting4, Global.OAuthSetting5, Global.OAuthSetting6, Global.OAuthSetting7, Global.OAuthEncrypt);
+                                    Msg = InstallActions.UpdateOAuthSettingsInConfig(Global.OAuthTenantId, Global.OAuthAppId, Global.OAuthCertificateType,
+                                        Global.OAuthCertificateData, Global.OAuthCertificatePassword, Global.OAuthCertificateLocation, Global.OAuthSecretCode, Global.OAuthEncrypt);
                                 }
 
                                 if (string.IsNullOrEmpty(Msg))
@@ -467,8 +467,8 @@ namespace EvreMex
 
                                             if (string.IsNullOrEmpty(Msg) && Global.OAuth == true)
                                             {
-                                                Msg = InstallActions.UpdateOAuthSettingsInConfig(Global.OAuthSetting1, Global.OAuthSetting2, Global.OAuthSetting3,
-                                                    Global.OAuthSetting4, Global.OAuthSetting5, Global.OAuthSetting6, Global.OAuthSetting7,
+                                                Msg = InstallActions.UpdateOAuthSettingsInConfig(Global.OAuthTenantId, Global.OAuthAppId, Global.OAuthCertificateType,
+                                                    Global.OAuthCertificateData, Global.OAuthCertificatePassword, Global.OAuthCertificateLocation, Global.OAuthSecretCode,
                                                     Global.OAuthEncrypt);
                                             }
 

@@ -4,7 +4,7 @@ using System.Windows.Forms;
 namespace EvreMex
 {
     /// <summary>
-    /// MS-OAuth 2.0 (Entra) settings of the website, stored in Global.OAuthSetting1..7 and written
+    /// MS-OAuth 2.0 (Entra) settings of the website, stored in Global.OAuthTenantId .. OAuthSecretCode and written
     /// to the OGP_OAUTH_* keys of web.config by ConfirmForm.
     /// </summary>
     public class OAuthForm : Form
@@ -21,7 +21,7 @@ namespace EvreMex
             WizardControls.AddLabel(this, "MS-OAuth 2.0 (Entra) Settings:", 95, 20);
 
             string[] captions = { "Tenant ID", "App ID", "Certificate Type", "Certificate Data", "Certificate Password", "Certificate Location", "Secret Code" };
-            string[] values = { Global.OAuthSetting1, Global.OAuthSetting2, Global.OAuthSetting3, Global.OAuthSetting4, Global.OAuthSetting5, Global.OAuthSetting6, Global.OAuthSetting7 };
+            string[] values = { Global.OAuthTenantId, Global.OAuthAppId, Global.OAuthCertificateType, Global.OAuthCertificateData, Global.OAuthCertificatePassword, Global.OAuthCertificateLocation, Global.OAuthSecretCode };
             txtSettings = new TextBox[captions.Length];
             for (int i = 0; i < captions.Length; i++)
             {
@@ -55,13 +55,13 @@ namespace EvreMex
                 return;
             }
 
-            Global.OAuthSetting1 = txtSettings[0].Text;
-            Global.OAuthSetting2 = txtSettings[1].Text;
-            Global.OAuthSetting3 = txtSettings[2].Text;
-            Global.OAuthSetting4 = txtSettings[3].Text;
-            Global.OAuthSetting5 = txtSettings[4].Text;
-            Global.OAuthSetting6 = txtSettings[5].Text;
-            Global.OAuthSetting7 = txtSettings[6].Text;
+            Global.OAuthTenantId = txtSettings[0].Text;
+            Global.OAuthAppId = txtSettings[1].Text;
+            Global.OAuthCertificateType = txtSettings[2].Text;
+            Global.OAuthCertificateData = txtSettings[3].Text;
+            Global.OAuthCertificatePassword = txtSettings[4].Text;
+            Global.OAuthCertificateLocation = txtSettings[5].Text;
+            Global.OAuthSecretCode = txtSettings[6].Text;
             Global.OAuthEncrypt = chkEncrypt.Checked;
 
             if (mode != "NEW_WEBSITE")

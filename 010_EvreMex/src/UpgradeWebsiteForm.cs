@@ -119,15 +119,15 @@ namespace EvreMex
                 Global.DatabaseDatabase = InstallActions.GetWebsiteConfigItemValue("OGP_CONNECTION_DATABASE");
                 Global.DatabaseUser = InstallActions.GetWebsiteConfigItemValue("OGP_CONNECTION_USER");
                 Global.DatabasePassword = InstallActions.DecryptPassword(InstallActions.GetWebsiteConfigItemValue("OGP_CONNECTION_PASSWORD"));
-                if (string.IsNullOrEmpty(Global.OAuthSetting1))
+                if (string.IsNullOrEmpty(Global.OAuthTenantId))
                 {
-                    Global.OAuthSetting1 = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_TENANTID");
-                    Global.OAuthSetting2 = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_APPID");
-                    Global.OAuthSetting3 = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_CERTIFICATETYPE");
-                    Global.OAuthSetting4 = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_CERTIFICATEDATA");
-                    Global.OAuthSetting5 = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_CERTIFICATEPASSWORD");
-                    Global.OAuthSetting6 = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_CERTIFICATELOCATION");
-                    Global.OAuthSetting7 = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_SECRETCODE");
+                    Global.OAuthTenantId = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_TENANTID");
+                    Global.OAuthAppId = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_APPID");
+                    Global.OAuthCertificateType = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_CERTIFICATETYPE");
+                    Global.OAuthCertificateData = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_CERTIFICATEDATA");
+                    Global.OAuthCertificatePassword = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_CERTIFICATEPASSWORD");
+                    Global.OAuthCertificateLocation = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_CERTIFICATELOCATION");
+                    Global.OAuthSecretCode = InstallActions.GetWebsiteConfigItemValue("OGP_OAUTH_SECRETCODE");
                 }
             }
 
