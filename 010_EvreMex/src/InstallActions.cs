@@ -1677,11 +1677,11 @@ namespace EvreMex
         }
 
         /// <summary>
-        /// setting5 is the certificate password. It is encrypted only when encryptPassword is set,
+        /// certificatePassword is encrypted only when encryptPassword is set,
         /// it is non-empty, and it does not already start with "ENCRYPTED:" (ignoring case). The
         /// keys are only rewritten, so any key missing from web.config stays missing.
         /// </summary>
-        public static string UpdateOAuthSettingsInConfig(string setting1, string setting2, string setting3, string setting4, string setting5, string setting6, string setting7, bool encryptPassword)
+        public static string UpdateOAuthSettingsInConfig(string tenantId, string appId, string certificateType, string certificateData, string certificatePassword, string certificateLocation, string secretCode, bool encryptPassword)
         {
             // -- web.config
             string returnString = "";
@@ -1693,25 +1693,25 @@ namespace EvreMex
                 {
                     string txt = File.ReadAllText(selectedFilename);
 
-                    string passwordToSave = setting5;
+                    string passwordToSave = certificatePassword;
                     if (!string.IsNullOrEmpty(passwordToSave))
                     {
                         if (encryptPassword && !passwordToSave.StartsWith("ENCRYPTED:", StringComparison.OrdinalIgnoreCase))
                         {
-                            passwordToSave = "ENCRYPTED:" + LegacyEncryptDecrypt.Encrypt(setting5);
+                            passwordToSave = "ENCRYPTED:" + LegacyEncryptDecrypt.Encrypt(certificatePassword);
                         }
                     }
 
 
 
-                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_TENANTID", setting1);
+                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_TENANTID", tenantId);
 
-                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_APPID", setting2);
-                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_CERTIFICATETYPE", setting3);
-                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_CERTIFICATEDATA", setting4);
+                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_APPID", appId);
+                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_CERTIFICATETYPE", certificateType);
+                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_CERTIFICATEDATA", certificateData);
                     txt = ReplaceKeyValue(txt, "OGP_OAUTH_CERTIFICATEPASSWORD", passwordToSave);
-                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_CERTIFICATELOCATION", setting6);
-                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_SECRETCODE", setting7);
+                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_CERTIFICATELOCATION", certificateLocation);
+                    txt = ReplaceKeyValue(txt, "OGP_OAUTH_SECRETCODE", secretCode);
 
                     // This is always set to "true", whatever the other settings are.
                     txt = ReplaceKeyValue(txt, "owin:AutomaticAppStartup", "true");
