@@ -97,8 +97,7 @@ namespace EvreMex
             if (place == -1)
                 return source;
 
-            string result = source.Remove(place, find.Length).Insert(place, replace);
-            return result;
+            return source.Remove(place, find.Length).Insert(place, replace);
         }
 
         /// <summary>

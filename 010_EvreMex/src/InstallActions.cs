@@ -54,9 +54,7 @@ namespace EvreMex
             //  .NET Ignores the ClickOnce dialog's version! 
             //  .NET Only uses AssemblyInfo.cs
             //  Which means we have to keep the installer version updated in AssemblyInfo.cs
-            var version = Assembly.GetExecutingAssembly().GetName().Version.ToString();
-
-            return version;
+            return Assembly.GetExecutingAssembly().GetName().Version.ToString();
         }        
 
         /// <summary>
