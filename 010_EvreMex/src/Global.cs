@@ -106,16 +106,16 @@ namespace EvreMex
         /// </summary>
         public static string ImportServiceEXE()
         {
-            string myRes = "";
+            string exePath = "";
             if (string.IsNullOrEmpty(ImportServicePath))
             {
-                myRes = ImportServicePathWithSuffix() + @"\" + ImportServiceNamePrefix + ".EXE";
+                exePath = ImportServicePathWithSuffix() + @"\" + ImportServiceNamePrefix + ".EXE";
             }
             else
             {
-                myRes = ImportServicePath + @"\" + ImportServiceNamePrefix + ".EXE";
+                exePath = ImportServicePath + @"\" + ImportServiceNamePrefix + ".EXE";
             }
-            return myRes;
+            return exePath;
         }
 
         public static string LogFilesPath()
@@ -137,7 +137,7 @@ namespace EvreMex
             // callers get nothing to check.
             try
             {
-                string dir1 = LogFilesPath();
+                string logDirectory = LogFilesPath();
 
                 // Month and day are not zero-padded, so month 3, day 7 puts "37" after the year.
                 string datetime = string.Format("{0}{1}{2}", DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day);
@@ -145,7 +145,7 @@ namespace EvreMex
                 // Append mode keeps the earlier lines in that day's file. The LogFiles folder is
                 // not created here, so if it is missing the write throws and the error is caught
                 // below.
-                using (StreamWriter outWrite = new StreamWriter(dir1 + @"\OneGrade-ImportService-" + datetime + ".txt", true))
+                using (StreamWriter outWrite = new StreamWriter(logDirectory + @"\OneGrade-ImportService-" + datetime + ".txt", true))
                 {
                     outWrite.WriteLine(traceMessage);
                 }
