@@ -22,13 +22,13 @@ namespace EvreMex
 
             // The 10 pt font matches the designer's label font. The 16 pt font is used only for
             // the red heading when Finish is disabled.
-            Font Font120 = new Font("Microsoft Sans Serif", 10);
-            Font Font164 = new Font("Microsoft Sans Serif", 16);
+            Font HeadingFont = new Font("Microsoft Sans Serif", 10);
+            Font WarningFont = new Font("Microsoft Sans Serif", 16);
 
             bool FinishEnabled = true;
 
             lblHeading.Text = "Please check the details below, then click 'Finish' to complete the Install:";
-            lblHeading.Font = Font120;
+            lblHeading.Font = HeadingFont;
             lblHeading.ForeColor = Color.Black;
 
             // The designer gives lblInfo7 to lblInfo9 the upgrade notes as their text. They are
@@ -147,7 +147,7 @@ namespace EvreMex
             if (FinishEnabled == false)
             {
                 btnConfirmFinish.Enabled = false;
-                lblHeading.Font = Font164;
+                lblHeading.Font = WarningFont;
                 lblHeading.ForeColor = Color.Red;
             }
         }
