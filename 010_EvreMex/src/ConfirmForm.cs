@@ -206,7 +206,7 @@ namespace EvreMex
         private void btnConfirmFinish_Click(object sender, EventArgs e)
         {
             string Msg = "";
-            string Msg2 = "";
+            string IISMsg = "";
 
             string appWebConfig = System.Configuration.ConfigurationManager.AppSettings["OGP_CONNECTION_STRING"];
 
@@ -273,23 +273,23 @@ namespace EvreMex
                                 if (Global.WindowsAuth)
                                 {
                                     Msg = InstallActions.UpdateAuthenticationModeInConfig("Windows");
-                                    // Msg2 holds the result of the IIS change and never stops the
+                                    // IISMsg holds the result of the IIS change and never stops the
                                     // install. It only decides whether the finish page confirms
                                     // the mode or asks the user to set it by hand. Msg holds the
                                     // result of the config change and does stop the install.
-                                    Msg2 = InstallActions.SetIISWindowsAuth(Global.SiteName, Global.WebsiteName);
+                                    IISMsg = InstallActions.SetIISWindowsAuth(Global.SiteName, Global.WebsiteName);
                                 }
                                 else if (Global.FormsAuth)
                                 {
                                     Msg = InstallActions.UpdateAuthenticationModeInConfig("Forms");
-                                    Msg2 = InstallActions.SetIISFormsAuth(Global.SiteName, Global.WebsiteName);
+                                    IISMsg = InstallActions.SetIISFormsAuth(Global.SiteName, Global.WebsiteName);
                                 }
                                 else if (Global.OAuth)
                                 {
                                     // For OAuth the config's authentication mode is "None", and
                                     // IIS is set to anonymous, as the finish messages state.
                                     Msg = InstallActions.UpdateAuthenticationModeInConfig("None");
-                                    Msg2 = InstallActions.SetIISOAuth(Global.SiteName, Global.WebsiteName);
+                                    IISMsg = InstallActions.SetIISOAuth(Global.SiteName, Global.WebsiteName);
                                 }
 
 
@@ -344,7 +344,7 @@ namespace EvreMex
                 }
 
 
-                // Msg decides success or failure. On success, Msg2 decides whether the finish page
+                // Msg decides success or failure. On success, IISMsg decides whether the finish page
                 // confirms the IIS authentication or gives instructions for setting it by hand.
                 if (string.IsNullOrEmpty(Msg))
                 {
@@ -352,7 +352,7 @@ namespace EvreMex
                     Global.FinishMessage1 = "";
                     Global.FinishMessage2 = "";
 
-                    if (string.IsNullOrEmpty(Msg2))
+                    if (string.IsNullOrEmpty(IISMsg))
                     {
                         if (Global.WindowsAuth)
                         {
@@ -486,17 +486,17 @@ namespace EvreMex
                                                 if (Global.WindowsAuth)
                                                 {
                                                     Msg = InstallActions.UpdateAuthenticationModeInConfig("Windows");
-                                                    Msg2 = InstallActions.SetIISWindowsAuth(Global.SiteName, Global.WebsiteName);
+                                                    IISMsg = InstallActions.SetIISWindowsAuth(Global.SiteName, Global.WebsiteName);
                                                 }
                                                 else if (Global.FormsAuth)
                                                 {
                                                     Msg = InstallActions.UpdateAuthenticationModeInConfig("Forms");
-                                                    Msg2 = InstallActions.SetIISFormsAuth(Global.SiteName, Global.WebsiteName);
+                                                    IISMsg = InstallActions.SetIISFormsAuth(Global.SiteName, Global.WebsiteName);
                                                 }
                                                 else if (Global.OAuth)
                                                 {
                                                     Msg = InstallActions.UpdateAuthenticationModeInConfig("None");
-                                                    Msg2 = InstallActions.SetIISOAuth(Global.SiteName, Global.WebsiteName);
+                                                    IISMsg = InstallActions.SetIISOAuth(Global.SiteName, Global.WebsiteName);
                                                 }
                                             }
                                         }
@@ -550,7 +550,7 @@ namespace EvreMex
                     Global.FinishMessage1 = "";
                     Global.FinishMessage2 = "";
 
-                    if (string.IsNullOrEmpty(Msg2))
+                    if (string.IsNullOrEmpty(IISMsg))
                     {
                         if (AuthChanged == true)
                         {
