@@ -283,7 +283,7 @@ namespace EvreMex
                 return "Error: Service not found";
 
             // This returns as soon as the start request is sent; an empty string does not mean the
-            // service is running. StartService2 waits for Running instead.
+            // service is running. StartServiceAndWait waits for Running instead.
             sc.Start();
 
             return rs;
@@ -291,10 +291,10 @@ namespace EvreMex
         }   // StartService
 
         //----------------------------------------------------------------------------
-        // FUNCTION HEADER:   StartService2
+        // FUNCTION HEADER:   StartServiceAndWait
         //
         //----------------------------------------------------------------------------
-        public static string StartService2()
+        public static string StartServiceAndWait()
         {
             string rs = "";
 
@@ -309,7 +309,7 @@ namespace EvreMex
 
             return rs;
 
-        }   // StartService2
+        }   // StartServiceAndWait
 
         //----------------------------------------------------------------------------
         // FUNCTION HEADER:  UninstallService
