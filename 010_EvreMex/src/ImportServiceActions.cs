@@ -31,9 +31,9 @@ namespace EvreMex
 
             // The match ignores case and returns every service whose name begins with the prefix.
             // If none match, the list is empty.
-            foreach (ServiceController x in System.ServiceProcess.ServiceController.GetServices().Where(x => x.ServiceName.ToUpper().StartsWith(serviceName)))
+            foreach (ServiceController service in System.ServiceProcess.ServiceController.GetServices().Where(x => x.ServiceName.ToUpper().StartsWith(serviceName)))
             {
-                hits.Add(x);
+                hits.Add(service);
             }
             return hits;
 
@@ -52,9 +52,9 @@ namespace EvreMex
 
             // Any service whose name begins with the full suffixed name is included, so more than
             // one can be returned.
-            foreach (ServiceController x in System.ServiceProcess.ServiceController.GetServices().Where(x => x.ServiceName.ToUpper().StartsWith(serviceName)))
+            foreach (ServiceController service in System.ServiceProcess.ServiceController.GetServices().Where(x => x.ServiceName.ToUpper().StartsWith(serviceName)))
             {
-                hits.Add(x);
+                hits.Add(service);
             }
             return hits;
 
@@ -166,7 +166,7 @@ namespace EvreMex
         //----------------------------------------------------------------------------
         public static string GetServiceStatusMsg()
         {
-            string ss = "Unknown";
+            string statusMsg = "Unknown";
 
             ServiceControllerStatus status;
             uint count = 0;
@@ -188,23 +188,23 @@ namespace EvreMex
                 && ++count < 30);
 
             if (status == ServiceControllerStatus.Running)
-                ss = "Service is Running";
+                statusMsg = "Service is Running";
             else if (status == ServiceControllerStatus.Stopped)
-                ss = "Service is Stopped";
+                statusMsg = "Service is Stopped";
             else if (status == ServiceControllerStatus.Paused)
-                ss = "Service is Paused";
+                statusMsg = "Service is Paused";
             else if (status == ServiceControllerStatus.StartPending)
-                ss = "Service is StartPending";
+                statusMsg = "Service is StartPending";
             else if (status == ServiceControllerStatus.ContinuePending)
-                ss = "Service is ContinuePending";
+                statusMsg = "Service is ContinuePending";
             else if (status == ServiceControllerStatus.StopPending)
-                ss = "Service is StopPending";
+                statusMsg = "Service is StopPending";
             else if (status == ServiceControllerStatus.PausePending)
-                ss = "Service is PausePending";
+                statusMsg = "Service is PausePending";
             else
-                ss = "Service Status is Unknown";
+                statusMsg = "Service Status is Unknown";
 
-            return ss;
+            return statusMsg;
 
         }     // GetServiceStatusMsg
 
