@@ -56,38 +56,38 @@ Public Class Step3_Database
             Dim TestPassed As Boolean = False
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            Dim st As String = ""
+            Dim ErrMsg As String = ""
 
             ' The folder is needed only when the installer creates the database itself.
             If chkEmptyDBalreadyexists.Checked = False Then
                 If String.IsNullOrWhiteSpace(txtDBFolderLocation.Text) Then
-                    st = st & "Please complete the DB folder location" & vbNewLine
+                    ErrMsg = ErrMsg & "Please complete the DB folder location" & vbNewLine
                 End If
             End If
 
             If String.IsNullOrWhiteSpace(txtServer.Text) Then
-                st = st & "Please complete the Server Name." & vbNewLine
+                ErrMsg = ErrMsg & "Please complete the Server Name." & vbNewLine
             End If
             If String.IsNullOrWhiteSpace(txtDatabase.Text) Then
-                st = st & "Please complete the Database Name." & vbNewLine
+                ErrMsg = ErrMsg & "Please complete the Database Name." & vbNewLine
             End If
             If txtDatabase.Text.Contains(" ") Then
-                st = st & "The Database Name must not contain blank spaces." & vbNewLine
+                ErrMsg = ErrMsg & "The Database Name must not contain blank spaces." & vbNewLine
             End If
             If chkWinAuth.Checked = False Then
                 If String.IsNullOrWhiteSpace(txtUserName.Text) Then
-                    st = st & "Please complete the UserName." & vbNewLine
+                    ErrMsg = ErrMsg & "Please complete the UserName." & vbNewLine
                 End If
                 If String.IsNullOrWhiteSpace(txtPassword.Text) Then
-                    st = st & "Please complete the Password." & vbNewLine
+                    ErrMsg = ErrMsg & "Please complete the Password." & vbNewLine
                 End If
             End If
             If String.IsNullOrWhiteSpace(txttimeout.Text) Then
-                st = st & "Please complete the Timeout value in seconds (default is 10)." & vbNewLine
+                ErrMsg = ErrMsg & "Please complete the Timeout value in seconds (default is 10)." & vbNewLine
             ElseIf IsNumeric(txttimeout.Text) = False Then
-                st = st & "Please enter a number for the Timeout value in seconds (default is 10)." & vbNewLine
+                ErrMsg = ErrMsg & "Please enter a number for the Timeout value in seconds (default is 10)." & vbNewLine
             ElseIf txttimeout.Text < 10 Then
-                st = st & "Please enter a numeric Timeout value of 10 or more (default is 10) seconds." & vbNewLine
+                ErrMsg = ErrMsg & "Please enter a numeric Timeout value of 10 or more (default is 10) seconds." & vbNewLine
 
             End If
 
@@ -97,9 +97,9 @@ Public Class Step3_Database
             Dim returnValue As String = ""
             ' All validation messages are gathered and shown together, and no connection is
             ' attempted while any are present.
-            If Len(st) > 0 Then
+            If Len(ErrMsg) > 0 Then
 
-                MsgBox(st, vbInformation, "SQL Connection")
+                MsgBox(ErrMsg, vbInformation, "SQL Connection")
             ElseIf chkEmptyDBalreadyexists.Checked = False Then
                 Dim Connection As New System.Data.SqlClient.SqlConnection
 
@@ -234,7 +234,7 @@ Public Class Step3_Database
     ''' </summary>
     Private Function SQLConnectionString() As String
         Dim GotOnline As Boolean = True
-        Dim st As String = ""
+        Dim ConnString As String = ""
 
         Dim netInstance As String = txtServer.Text
         ' The catalog is always master, so the login works before the target database exists. The
@@ -252,9 +252,9 @@ Public Class Step3_Database
                 If GotOnline = True Then
 
                     If netInstance.Split("."c).Length - 1 >= 3 Then
-                        st = "Data Source = " & netInstance & ";Network Library=DBMSSOCN;Initial Catalog = " & ODA_Databasename & ";Trusted_Connection=True;Connect Timeout=" & SQL_Timeout & ""
+                        ConnString = "Data Source = " & netInstance & ";Network Library=DBMSSOCN;Initial Catalog = " & ODA_Databasename & ";Trusted_Connection=True;Connect Timeout=" & SQL_Timeout & ""
                     Else
-                        st = "Server=" & netInstance & ";Database=" & ODA_Databasename & ";Trusted_Connection=True;Connect Timeout=" & SQL_Timeout & ""
+                        ConnString = "Server=" & netInstance & ";Database=" & ODA_Databasename & ";Trusted_Connection=True;Connect Timeout=" & SQL_Timeout & ""
                     End If
 
                 End If
@@ -264,15 +264,15 @@ Public Class Step3_Database
 
                 If netInstance.Split("."c).Length - 1 >= 3 Then
                     ' IP address so use this format
-                    st = "Data Source = " & netInstance & ";Network Library=DBMSSOCN;Initial Catalog = " & ODA_Databasename & ";User ID=" & SQLNetworkLoginName & ";Password=""" & SQLNetworkPassword.Replace("""", """""") & """;Connect Timeout=" & SQL_Timeout & ""
+                    ConnString = "Data Source = " & netInstance & ";Network Library=DBMSSOCN;Initial Catalog = " & ODA_Databasename & ";User ID=" & SQLNetworkLoginName & ";Password=""" & SQLNetworkPassword.Replace("""", """""") & """;Connect Timeout=" & SQL_Timeout & ""
 
                 Else
-                    st = "Server=" & netInstance & ";Database=" & ODA_Databasename & ";User Id=" & SQLNetworkLoginName & ";Password=""" & SQLNetworkPassword.Replace("""", """""") & """;Connect Timeout=" & SQL_Timeout & ""
+                    ConnString = "Server=" & netInstance & ";Database=" & ODA_Databasename & ";User Id=" & SQLNetworkLoginName & ";Password=""" & SQLNetworkPassword.Replace("""", """""") & """;Connect Timeout=" & SQL_Timeout & ""
 
                 End If
 
         End Select
-        SQLConnectionString = st
+        SQLConnectionString = ConnString
 
     End Function
 
