@@ -66,7 +66,7 @@ namespace TC.DAL.DataMGT
             }
 
             // Get DataSet from DB
-            // 2022RC5UPRT-87 28Nov2022 removed BasePageTypeId
+            // 2022RC5 28Nov2022 removed BasePageTypeId
             string strSPName = _SelectMaintDataSP;
 
             try
@@ -82,7 +82,7 @@ namespace TC.DAL.DataMGT
                     // The page control id is sent as @SelectID. The same procedure serves every
                     // loader, and @DataType picks the query it runs.
                     var sqlParam02 = new SqlParameter("@SelectID", pageControlID);
-                    //  2022RC5UPRT-87 28Nov2022 bypass DraftVersionID in SP and use SelectID to pass PageContolId
+                    //  2022RC5 28Nov2022 bypass DraftVersionID in SP and use SelectID to pass PageContolId
 
                     // Strored Procedure Name (i.e. The Command)
                     using (SqlCommand sqlCmd = new SqlCommand(strSPName, sqlConn))
@@ -175,7 +175,7 @@ namespace TC.DAL.DataMGT
                                 // OGP DataSourceId | 2022RC4 updated to also get OGP DataSourceId
                                 pageControl.OGPDataSourceId = Convert.ToInt32((sqlRow["OGP_DataSourceId"]));
 
-                                // 2022RC5UPRT-87 28Nov2022 following need to be set
+                                // 2022RC5 28Nov2022 following need to be set
                                 pageControl.ControlDataSourceId = Convert.ToInt32((sqlRow["ILP_ControlDataSourceId"]));
                                 // The data source fields are read without DBNull checks. A null
                                 // OGP_DataSourceId makes Convert.ToInt32 throw, and the call then
@@ -438,7 +438,7 @@ namespace TC.DAL.DataMGT
                         // Import Data
                         foreach (DataRow sqlRow in sqlDataSet.Tables[0].Rows)
                         {
-                            // 2022RC5UPRT-87 28Nov2022 added the OGP_DataSourceId
+                            // 2022RC5 28Nov2022 added the OGP_DataSourceId
                             // changed to add columns, order and filters
                             var dataSource = new ILPMaintPageControlDataSourceDTO
                             {
@@ -463,7 +463,7 @@ namespace TC.DAL.DataMGT
                                 dataSource.TableViewName = Convert.ToString((sqlRow["DatasourceName"]));
                             }
 
-                            // 2022RC5UPRT-87 28Nov2022 previously ILP_DataSourceId was used but still there is some artifact causing it now named as OGP_DataSourceId
+                            // 2022RC5 28Nov2022 previously ILP_DataSourceId was used but still there is some artifact causing it now named as OGP_DataSourceId
                             dataSource.DataSourceId = -1;
                             // OGP_DataSourceId is read only when the procedure returns that
                             // column, so older result shapes leave DataSourceId at -1.

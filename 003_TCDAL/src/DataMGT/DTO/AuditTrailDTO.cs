@@ -74,7 +74,7 @@ namespace TC.DAL.DataMGT.DTO
     }
 
     /// <summary>
-    /// WebMarks, Issue 15: This class corresponds to a page of results (a list of audit trail entries)
+    /// This class corresponds to a page of results (a list of audit trail entries)
     /// </summary>
     public class AuditTrailPageDTO
     {
