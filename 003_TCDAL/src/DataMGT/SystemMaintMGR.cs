@@ -49,7 +49,7 @@ namespace TC.DAL.DataMGT
             string fullMethodName = _ClassName + "." + methodName;
             // Ticks are 100-nanosecond units. The start and end values are both handed to the
             // timing trace, which works out the elapsed time.
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             SystemMaintInYearGradeListDTO returnValue = new SystemMaintInYearGradeListDTO();
 
@@ -143,7 +143,7 @@ namespace TC.DAL.DataMGT
             }
 
             // The timing trace runs on both the success path and the caught-error path.
-            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
             return (returnValue);
         }
 
@@ -151,7 +151,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             SystemMaintInYearGradeListDTO returnValue = new SystemMaintInYearGradeListDTO();
 
@@ -221,7 +221,7 @@ namespace TC.DAL.DataMGT
                 returnValue.Success = false;
             }
 
-            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
             return (returnValue);
         }
 
@@ -229,7 +229,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             SystemMaintGradeListDTO returnValue = new SystemMaintGradeListDTO();
 
@@ -309,7 +309,7 @@ namespace TC.DAL.DataMGT
                 returnValue.Success = false;
             }
 
-            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
             return (returnValue);
         }
 
@@ -317,7 +317,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             SystemMaintGradeListDTO returnValue = new SystemMaintGradeListDTO();
 
@@ -394,7 +394,7 @@ namespace TC.DAL.DataMGT
                 returnValue.Success = false;
             }
 
-            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
             return (returnValue);
         }
 
@@ -402,7 +402,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             SystemSettingValueListDTO returnValue = new SystemSettingValueListDTO();
 
@@ -475,7 +475,7 @@ namespace TC.DAL.DataMGT
                 returnValue.Success = false;
             }
 
-            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
             return (returnValue);
         }
 
@@ -483,7 +483,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             SystemSettingValueListDTO returnValue = new SystemSettingValueListDTO();
 
@@ -553,7 +553,7 @@ namespace TC.DAL.DataMGT
                 returnValue.Success = false;
             }
 
-            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
             return (returnValue);
         }
 
@@ -561,7 +561,7 @@ namespace TC.DAL.DataMGT
         {
 			string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
 			string fullMethodName = _ClassName + "." + methodName;
-			long subjsTicks1 = DateTime.Now.Ticks;
+			long startTicks = DateTime.Now.Ticks;
 
 			UserDefinedFieldsListDTO returnValue = new UserDefinedFieldsListDTO();
 
@@ -629,7 +629,7 @@ namespace TC.DAL.DataMGT
 				returnValue.Success = false;
 			}
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
         }
 
@@ -637,7 +637,7 @@ namespace TC.DAL.DataMGT
         {
 			string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
 			string fullMethodName = _ClassName + "." + methodName;
-			long subjsTicks1 = DateTime.Now.Ticks;
+			long startTicks = DateTime.Now.Ticks;
 
             SystemMaintImageListDTO returnValue = new SystemMaintImageListDTO();
 
@@ -710,7 +710,7 @@ namespace TC.DAL.DataMGT
 				returnValue.Success = false;
 			}
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
         }
 
@@ -718,7 +718,7 @@ namespace TC.DAL.DataMGT
         {
 			string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
 			string fullMethodName = _ClassName + "." + methodName;
-			long subjsTicks1 = DateTime.Now.Ticks;
+			long startTicks = DateTime.Now.Ticks;
 
             DataSourceListDTO returnValue = new DataSourceListDTO();
 
@@ -790,7 +790,7 @@ namespace TC.DAL.DataMGT
 				returnValue.Success = false;
 			}
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
         }
 
@@ -798,7 +798,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             EmailTemplateListDTO returnValue = new EmailTemplateListDTO();
 
@@ -882,7 +882,7 @@ namespace TC.DAL.DataMGT
                 returnValue.Success = false;
             }
 
-            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
             return (returnValue);
         }
 
@@ -890,7 +890,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             ListItemListDTO returnValue = new ListItemListDTO();
 
@@ -974,7 +974,7 @@ namespace TC.DAL.DataMGT
                 returnValue.Success = false;
             }
 
-            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+            Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
             return (returnValue);
         }
 
@@ -986,7 +986,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             BaseDTO returnValue = new BaseDTO();
 
@@ -1092,7 +1092,7 @@ namespace TC.DAL.DataMGT
 				returnValue.Success = false;
 			}
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
         }
 
@@ -1100,7 +1100,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             BaseDTO returnValue = new BaseDTO();
 
@@ -1191,7 +1191,7 @@ namespace TC.DAL.DataMGT
 				returnValue.Success = false;
 			}
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
         }
 
@@ -1200,7 +1200,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             BaseDTO returnValue = new BaseDTO();
 
@@ -1301,7 +1301,7 @@ namespace TC.DAL.DataMGT
 				returnValue.Success = false;
 			}
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
         }
 
@@ -1310,7 +1310,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             BaseDTO returnValue = new BaseDTO();
 
@@ -1405,7 +1405,7 @@ namespace TC.DAL.DataMGT
 				returnValue.Success = false;
 			}
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
         }
 
@@ -1413,7 +1413,7 @@ namespace TC.DAL.DataMGT
 		{
 			string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
 			string fullMethodName = _ClassName + "." + methodName;
-			long subjsTicks1 = DateTime.Now.Ticks;
+			long startTicks = DateTime.Now.Ticks;
 
 			BaseDTO returnValue = new BaseDTO();
 
@@ -1498,7 +1498,7 @@ namespace TC.DAL.DataMGT
 				returnValue.Success = false;
 			}
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
 		}
 
@@ -1506,7 +1506,7 @@ namespace TC.DAL.DataMGT
 		{
 			string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
 			string fullMethodName = _ClassName + "." + methodName;
-			long subjsTicks1 = DateTime.Now.Ticks;
+			long startTicks = DateTime.Now.Ticks;
 
 			BaseDTO returnValue = new BaseDTO();
 
@@ -1620,7 +1620,7 @@ namespace TC.DAL.DataMGT
 			}
 
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
 		}
 
@@ -1628,7 +1628,7 @@ namespace TC.DAL.DataMGT
 		{
 			string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
 			string fullMethodName = _ClassName + "." + methodName;
-			long subjsTicks1 = DateTime.Now.Ticks;
+			long startTicks = DateTime.Now.Ticks;
 
 			BaseDTO returnValue = new BaseDTO();
 
@@ -1731,7 +1731,7 @@ namespace TC.DAL.DataMGT
 			}
 
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
 		}
 
@@ -1739,7 +1739,7 @@ namespace TC.DAL.DataMGT
 		{
 			string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
 			string fullMethodName = _ClassName + "." + methodName;
-			long subjsTicks1 = DateTime.Now.Ticks;
+			long startTicks = DateTime.Now.Ticks;
 
 			BaseDTO returnValue = new BaseDTO();
 
@@ -1813,7 +1813,7 @@ namespace TC.DAL.DataMGT
 			}
 
 
-			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+			Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
 			return (returnValue);
 		}
 
@@ -1822,7 +1822,7 @@ namespace TC.DAL.DataMGT
         {
             string methodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             string fullMethodName = _ClassName + "." + methodName;
-            long subjsTicks1 = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             BaseDTO returnValue = new BaseDTO();
 
@@ -1945,7 +1945,7 @@ namespace TC.DAL.DataMGT
 
                 // The timing trace runs on the success path and the caught-error path, but not
                 // after the missing connection string return.
-                Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, subjsTicks1, DateTime.Now.Ticks, "");
+                Trace.TraceTimeDifference(_SessionId, fullMethodName, returnValue, startTicks, DateTime.Now.Ticks, "");
                 return (returnValue);
             }
         }
