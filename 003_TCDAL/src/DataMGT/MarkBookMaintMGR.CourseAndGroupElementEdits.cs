@@ -345,7 +345,7 @@ namespace TC.DAL.DataMGT
 				return oReturn;
 			}
 
-			string sSql = _UpdateGroupSelectedSQL;
+			string sSql = _UpdateGroupSelectedSP;
 			try
 			{
 				using (SqlConnection cn = new SqlConnection(_ConnectionString))

@@ -33,7 +33,7 @@ namespace TC.DAL.DataMGT
         private static string _UpdateCategorySP = @"sp_WebPlus_MarkBookMaintCategory_Update";
         private static string _UpdateCourseElementSP = @"sp_WebPlus_MarkBookMaintCourseElement_Update";
         private static string _CreateMultipleCourseElementSP = @"sp_WebPlus_MarkBookMaintCourseElement_Create";
-        private static string _UpdateGroupSelectedSQL = @"sp_WebPlus_MarkBookMaintGroupSelected_Update";
+        private static string _UpdateGroupSelectedSP = @"sp_WebPlus_MarkBookMaintGroupSelected_Update";
         private static string _UpdateGroupElementSP = @"sp_WebPlus_MarkBookMaintGroupElement_Update";
         private static string _CopyToAllGroupsSP = @"sp_WebPlus_MarkBookMaintCopyToAllgroups_Update";
         private static string _SaveRelatedGroupSP = @"sp_WebPlus_MarkBookMaintRelatedGroup_Update";

@@ -23,7 +23,7 @@ namespace TC.DAL.DataMGT
         private static string _ClassName =
              StringUtils.ShortenFullNamespace(new StackFrame().GetMethod().DeclaringType.FullName);
 
-        private static string _SelectJobScheduleSQL = "sp_JobSchedule_Select";
+        private static string _SelectJobScheduleSP = "sp_JobSchedule_Select";
         private static string _SelectJobPollSQL = "SELECT * FROM JobPoll ORDER BY Name";
 
         private static string _SelectAcademicYearsSP = "sp_WebPlus_AcademicYear_Select";
@@ -1250,7 +1250,7 @@ namespace TC.DAL.DataMGT
             BaseDTO jobScheduleDets = new BaseDTO();
             jobScheduleDets.ds = new DataSet();
 
-            string selectCmd = _SelectJobScheduleSQL;
+            string selectCmd = _SelectJobScheduleSP;
 
             try
             {
