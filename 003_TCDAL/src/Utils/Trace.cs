@@ -269,9 +269,7 @@ namespace TC.DAL.Utils
         // output time taken to service request. sqlToUse is for sqlquerystore which database was used, internal calls are by default
         public static void TraceTimeDifference(string sessionId, string classprocName, BaseDTO dto, long startTime, long endTime, string additionalInfo = "",  string sqlToUse = "")
         {
-            var startTicks = startTime;
-            var endTicks = endTime;
-            double timeDifference = DateTimeUtils.DifferenceInSeconds(startTicks, endTicks);
+            double timeDifference = DateTimeUtils.DifferenceInSeconds(startTime, endTime);
             string timeDifferenceStr = String.Format("Seconds={0}", timeDifference);
 
             if (String.IsNullOrEmpty(sqlToUse) == false)
