@@ -302,12 +302,12 @@ namespace TC.DAL.DataMGT
 
             try
             {
-                using (SqlConnection districtCourseSel = new SqlConnection(connectionString))
+                using (SqlConnection coursesel = new SqlConnection(connectionString))
                 {
                     SqlParameter dataTypeparam = new SqlParameter("@DataType", "GETAUTOCOMPLETETYPE");
                     SqlParameter courseIDparam = new SqlParameter("@SelectID", courseID);
 
-                    using (SqlCommand dataTypesel = new SqlCommand(spToUse, districtCourseSel))
+                    using (SqlCommand dataTypesel = new SqlCommand(spToUse, coursesel))
                     {
                         dataTypesel.CommandTimeout = _TimeoutSeconds;
                         dataTypesel.CommandType = CommandType.StoredProcedure;
@@ -355,13 +355,13 @@ namespace TC.DAL.DataMGT
 
             try
             {
-                using (SqlConnection districtCourseSel = new SqlConnection(connectionString))
+                using (SqlConnection coursesel = new SqlConnection(connectionString))
                 {
                     SqlParameter dataTypeparam = new SqlParameter("@DataType", "GETAUTOCOMPLETESTATUS");
                     SqlParameter courseIDparam = new SqlParameter("@SelectID", courseID);
                     SqlParameter elementIDparam = new SqlParameter("@SelectRef", elementID);
 
-                    using (SqlCommand dataTypesel = new SqlCommand(spToUse, districtCourseSel))
+                    using (SqlCommand dataTypesel = new SqlCommand(spToUse, coursesel))
                     {
                         dataTypesel.CommandTimeout = _TimeoutSeconds;
                         dataTypesel.CommandType = CommandType.StoredProcedure;
