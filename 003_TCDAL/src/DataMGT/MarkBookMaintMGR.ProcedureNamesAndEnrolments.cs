@@ -54,7 +54,7 @@ namespace TC.DAL.DataMGT
         {
             string _MethodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             String logMessage = _ClassName + "." + _MethodName;
-            long elapsedTime = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             TeachingGroupListDTO DataList = new TeachingGroupListDTO();
 
@@ -151,7 +151,7 @@ namespace TC.DAL.DataMGT
 
             // Elapsed time is logged on success, on SQL error and on timeout alike; the
             // missing-connection-string return above skips it.
-            Trace.TraceTimeDifference(_SessionId, logMessage, DataList, elapsedTime, DateTime.Now.Ticks);
+            Trace.TraceTimeDifference(_SessionId, logMessage, DataList, startTicks, DateTime.Now.Ticks);
 
             return DataList;
         }
@@ -165,7 +165,7 @@ namespace TC.DAL.DataMGT
         {
             String _MethodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             String logMessage = _ClassName + "." + _MethodName;
-            long elapsedTime = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             BaseDTO returnStatus = new BaseDTO();
             // The status starts pessimistic, so any path that never sets it reports failure,
@@ -257,7 +257,7 @@ namespace TC.DAL.DataMGT
                 returnStatus.Success = false;
             }
 
-            Trace.TraceTimeDifference(_SessionId, logMessage, returnStatus, elapsedTime, DateTime.Now.Ticks);
+            Trace.TraceTimeDifference(_SessionId, logMessage, returnStatus, startTicks, DateTime.Now.Ticks);
 
             return returnStatus;
         }
@@ -270,7 +270,7 @@ namespace TC.DAL.DataMGT
         {
             string _MethodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             String logMessage = _ClassName + "." + _MethodName;
-            long elapsedTime = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             MarkbookInyearEnrolmentDTO DataList = new MarkbookInyearEnrolmentDTO();
             // The identifying fields are set before any database call, so the caller gets them
@@ -380,7 +380,7 @@ namespace TC.DAL.DataMGT
                 DataList.Success = false;
             }
 
-            Trace.TraceTimeDifference(_SessionId, logMessage, DataList, elapsedTime, DateTime.Now.Ticks);
+            Trace.TraceTimeDifference(_SessionId, logMessage, DataList, startTicks, DateTime.Now.Ticks);
 
             return DataList;
         }
@@ -393,7 +393,7 @@ namespace TC.DAL.DataMGT
         {
             string _MethodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             String logMessage = _ClassName + "." + _MethodName;
-            long elapsedTime = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             MarkbookStudentElementListDTO DataList = new MarkbookStudentElementListDTO();
 
@@ -574,7 +574,7 @@ namespace TC.DAL.DataMGT
                 DataList.Success = false;
             }
 
-            Trace.TraceTimeDifference(_SessionId, logMessage, DataList, elapsedTime, DateTime.Now.Ticks);
+            Trace.TraceTimeDifference(_SessionId, logMessage, DataList, startTicks, DateTime.Now.Ticks);
 
             return DataList;
         }

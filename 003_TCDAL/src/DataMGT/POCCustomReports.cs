@@ -49,7 +49,7 @@ namespace TC.DAL.DataMGT
         {
             string _MethodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             String logMessage = _ClassName + "." + _MethodName;
-            long elapsedTime = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             DataSet resultData = new DataSet();
 
@@ -96,7 +96,7 @@ namespace TC.DAL.DataMGT
         {
             string _MethodName = StringUtils.ShortenFullNamespace(MethodInfo.GetCurrentMethod().Name);
             String logMessage = _ClassName + "." + _MethodName;
-            long elapsedTime = DateTime.Now.Ticks;
+            long startTicks = DateTime.Now.Ticks;
 
             SQLResult result = new SQLResult();
 
