@@ -486,13 +486,13 @@ namespace TC.DAL.DataMGT
                 {
                     // The year is sent as a string parameter, and SqlClient infers a string type
                     // for it. The value is never concatenated into the SQL text.
-                    SqlParameter qtid = new SqlParameter("@AcademicYearID", selectedYear);
+                    SqlParameter yearParam = new SqlParameter("@AcademicYearID", selectedYear);
 
                     using (SqlCommand sqlComm = new SqlCommand(fullSQL, sqlConnection))
                     {
                         sqlComm.CommandTimeout = _TimeoutSeconds;
                         sqlComm.CommandType = CommandType.Text;
-                        sqlComm.Parameters.Add(qtid);
+                        sqlComm.Parameters.Add(yearParam);
 
                         SqlDataAdapter sda = new SqlDataAdapter(sqlComm);
 
