@@ -512,8 +512,8 @@ namespace TC.DAL.DataMGT
                     // only the lookup id matters for a delete.
                     SqlParameter paramFixedPageControlId = new SqlParameter("@FixedPageControlId", -1);
                     SqlParameter paramLookupId = new SqlParameter("@LookupId", lookupId);
-                    SqlParameter paramLookupName = new SqlParameter("@LookupGrade", ""); 
-                    SqlParameter paramLookupLabel = new SqlParameter("@LookupName", "");
+                    SqlParameter paramLookupGrade = new SqlParameter("@LookupGrade", ""); 
+                    SqlParameter paramLookupName = new SqlParameter("@LookupName", "");
                     SqlParameter paramIsVisible = new SqlParameter("@IsVisible", 1); 
                     SqlParameter paramOrderBy = new SqlParameter("@OrderBy", 1);
 
@@ -526,8 +526,8 @@ namespace TC.DAL.DataMGT
                         cmd.Parameters.Add(paramUserId);
                         cmd.Parameters.Add(paramFixedPageControlId);
                         cmd.Parameters.Add(paramLookupId);
+                        cmd.Parameters.Add(paramLookupGrade);
                         cmd.Parameters.Add(paramLookupName);
-                        cmd.Parameters.Add(paramLookupLabel);
                         cmd.Parameters.Add(paramIsVisible);
                         cmd.Parameters.Add(paramOrderBy);
 

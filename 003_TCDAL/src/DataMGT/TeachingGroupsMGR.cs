@@ -72,16 +72,15 @@ namespace TC.DAL.DataMGT
             {
                 using (SqlConnection connection = new SqlConnection(_ConnectionString))
                 {
-                    // The variable is named for the academic year but carries @GroupID.
                     // selectedYear is never sent to the procedure and appears only in the trace
                     // text.
-                    SqlParameter parAcademicYear = new SqlParameter("@GroupID", groupID);
+                    SqlParameter parGroupID = new SqlParameter("@GroupID", groupID);
 
                     using (SqlCommand command = new SqlCommand(thisSP, connection))
                     {
                         command.CommandTimeout = _TimeoutSeconds;
                         command.CommandType = CommandType.StoredProcedure;
-                        command.Parameters.Add(parAcademicYear);
+                        command.Parameters.Add(parGroupID);
 
                         SqlDataAdapter adapter = new SqlDataAdapter(command);
                         DataSet ds = new DataSet();
