@@ -348,7 +348,7 @@ namespace TC.DAL.DataMGT
 
             // The cast selects the BaseDTO overload of the trace call explicitly. The other
             // methods pass their DTO uncast.
-            Trace.TraceTimeDifference(_SessionId, _BaseRef, (BaseDTO)dtoData, _StartTicks, DateTime.Now.Ticks);
+            Trace.TraceTimeDifference(_SessionId, _BaseRef, dtoData, _StartTicks, DateTime.Now.Ticks);
 
             return dtoData;
         }

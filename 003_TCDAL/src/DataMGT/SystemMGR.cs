@@ -647,7 +647,7 @@ namespace TC.DAL.DataMGT
             {
                 // Timing is traced in finally, so it is logged on success, on failure and on an
                 // empty result alike.
-                Trace.TraceTimeDifference(_SessionId, trace_s, (BaseDTO)workingList,
+                Trace.TraceTimeDifference(_SessionId, trace_s, workingList,
                     trace_StartTicks, DateTime.Now.Ticks, "");
             }
 
@@ -770,7 +770,7 @@ namespace TC.DAL.DataMGT
             }
             finally
             {
-                Trace.TraceTimeDifference(_SessionId, trace_s, (BaseDTO)workingList,
+                Trace.TraceTimeDifference(_SessionId, trace_s, workingList,
                     trace_StartTicks, DateTime.Now.Ticks, "");
             }
 
@@ -869,7 +869,7 @@ namespace TC.DAL.DataMGT
             }
             finally
             {
-                Trace.TraceTimeDifference(_SessionId, trace_s, (BaseDTO)workingList,
+                Trace.TraceTimeDifference(_SessionId, trace_s, workingList,
                     trace_StartTicks, DateTime.Now.Ticks, "");
             }
 
@@ -1228,7 +1228,7 @@ namespace TC.DAL.DataMGT
             }
             finally
             {
-                Trace.TraceTimeDifference(_SessionId, trace_s, (BaseDTO)jobPollDets,
+                Trace.TraceTimeDifference(_SessionId, trace_s, jobPollDets,
                                           trace_StartTicks, DateTime.Now.Ticks, "");
             }
 
@@ -1289,7 +1289,7 @@ namespace TC.DAL.DataMGT
             }
             finally
             {
-                Trace.TraceTimeDifference(_SessionId, trace_s, (BaseDTO)jobScheduleDets,
+                Trace.TraceTimeDifference(_SessionId, trace_s, jobScheduleDets,
                                           trace_StartTicks, DateTime.Now.Ticks, "");
             }
 
@@ -1390,7 +1390,7 @@ namespace TC.DAL.DataMGT
 
             // Timing is traced after try/catch rather than in finally. The early return for a
             // missing connection string therefore skips it.
-            Trace.TraceTimeDifference(_SessionId, trace_s, (BaseDTO)workingList,
+            Trace.TraceTimeDifference(_SessionId, trace_s, workingList,
                 trace_StartTicks, DateTime.Now.Ticks, "");
 
             return workingList;
@@ -1573,7 +1573,7 @@ namespace TC.DAL.DataMGT
 
             // Timing is traced outside a finally block, so the early return for a missing
             // connection string is not timed.
-            Trace.TraceTimeDifference(_SessionId, trace_s, (BaseDTO)workingDTO,
+            Trace.TraceTimeDifference(_SessionId, trace_s, workingDTO,
                 trace_StartTicks, DateTime.Now.Ticks, "");
 
             return workingDTO;
@@ -1690,7 +1690,7 @@ namespace TC.DAL.DataMGT
 
             // Timing is recorded after both the success and catch paths, but not after the early
             // connection-string return.
-            Trace.TraceTimeDifference(_SessionId, trace_s, (BaseDTO)workingDTO,
+            Trace.TraceTimeDifference(_SessionId, trace_s, workingDTO,
                 trace_StartTicks, DateTime.Now.Ticks, "");
 
             return workingDTO;
@@ -1799,7 +1799,7 @@ namespace TC.DAL.DataMGT
             }
 
             // The trace is written whether the insert succeeded or not.
-            Trace.TraceTimeDifference(_SessionId, trace_s, (BaseDTO)workingDTO,
+            Trace.TraceTimeDifference(_SessionId, trace_s, workingDTO,
                 trace_StartTicks, DateTime.Now.Ticks, "");
 
             return workingDTO;
