@@ -377,9 +377,9 @@ Partial Public Class DeltaImportData
             ' Columns are first given placeholder names so the next loop cannot collide with an
             ' existing name. For example, with columns A, B and spec names B, A, renaming column 0
             ' straight to B would clash with column 1.
-            For O = 0 To cols - 1
-                dt.Columns(O).ColumnName = "kwnclpag" & O.ToString
-                dt.Columns(O).Caption = "kwnclpag" & O.ToString
+            For I = 0 To cols - 1
+                dt.Columns(I).ColumnName = "kwnclpag" & I.ToString
+                dt.Columns(I).Caption = "kwnclpag" & I.ToString
             Next
             For I = 0 To cols - 1
                 dt.Columns(I).ColumnName = ImportSpec(I)(0)
@@ -458,9 +458,9 @@ Partial Public Class DeltaImportData
         Dim cols As Integer = ImportSpec.Count
         ' Placeholder names come first so that renaming to ImportSpec names cannot collide with a
         ' name still held by a later column.
-        For O = 0 To cols - 1
-            mdt.Columns(O).ColumnName = "kwnclpag" & O.ToString
-            mdt.Columns(O).Caption = "kwnclpag" & O.ToString
+        For I = 0 To cols - 1
+            mdt.Columns(I).ColumnName = "kwnclpag" & I.ToString
+            mdt.Columns(I).Caption = "kwnclpag" & I.ToString
         Next
         For I = 0 To cols - 1
             mdt.Columns(I).ColumnName = ImportSpec(I)(0)
