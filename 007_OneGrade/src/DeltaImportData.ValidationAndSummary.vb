@@ -116,11 +116,11 @@ Partial Public Class DeltaImportData
         Dim ctmax As Integer = 20
         Dim current As Integer = 0
         Dim currentcount As Integer = 0
-        Dim z As Integer
+        Dim RowCount As Integer
         Try
-            z = dt.Rows.Count
+            RowCount = dt.Rows.Count
         Catch ex As Exception
-            z = 20000
+            RowCount = 20000
         End Try
 
         '---Check that each field has valid data.
@@ -249,7 +249,7 @@ Partial Public Class DeltaImportData
             ' A Value outside the bar's Minimum..Maximum throws. The Catch stops a progress
             ' failure from aborting the field checks.
             Try
-                current = CInt(40 + ((ctmax / z) * currentcount))
+                current = CInt(40 + ((ctmax / RowCount) * currentcount))
                 ProgressBar1.Value = current
             Catch ex As Exception
 
@@ -327,13 +327,13 @@ Partial Public Class DeltaImportData
         'and surround with a Try...Catch Exception as ex so any error doesn't step the progress bar
         Dim ctmax As Integer = 20
         Dim current As Integer = 0
-        Dim z As Integer
+        Dim RowCount As Integer
         Try
             ' The line count includes the header and is only used to scale the progress bar. 20000
             ' stands in when the file cannot be read for counting.
-            z = File.ReadAllLines(strFilePathandName).Length
+            RowCount = File.ReadAllLines(strFilePathandName).Length
         Catch ex As Exception
-            z = 20000
+            RowCount = 20000
         End Try
 
         '---Actually Reading File.
@@ -446,7 +446,7 @@ Partial Public Class DeltaImportData
                     Try
                         ' Progress runs from 20 to 40 across the file, e.g. with 100 lines and 50
                         ' rows read, 20 + 20/100 * 50 = 30.
-                        current = CInt(20 + ((ctmax / z) * curRowCount))
+                        current = CInt(20 + ((ctmax / RowCount) * curRowCount))
                         ProgressBar1.Value = current
                     Catch ex As Exception
 
