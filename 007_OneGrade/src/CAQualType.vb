@@ -4,10 +4,10 @@ Public Class CAQualType
     Public Sub New()
         InitializeComponent()
         Try
-            Dim setds As New DataSourceColumnSpecification
+            Dim dscs As New DataSourceColumnSpecification
 
             ExtendedDataGridView1.DataSource = "CA_QualType"
-            ExtendedDataGridView1.ColumnArrayList = setds.CA_QualTypeColumnList
+            ExtendedDataGridView1.ColumnArrayList = dscs.CA_QualTypeColumnList
             ' Qualification types are listed by code, ascending.
             ExtendedDataGridView1.DefaultSortOrder = "QualTypeCode ASC"
             ExtendedDataGridView1.DetailsForm = "CAQualType_Details"

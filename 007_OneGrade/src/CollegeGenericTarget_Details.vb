@@ -82,10 +82,10 @@ Public Class CollegeGenericTarget_Details
             'In case the grid that called this form is filtered 
             'And has few records in it.
             SelectedRowIndex = CollegeGenericTarget.ExtendedDataGridView1.SelectedRowIndex
-            Dim bah As String
+            Dim strAcademicYearID As String
             ' The academic year is taken from the grid row, not from the queried record.
-            bah = CollegeGenericTarget.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "AcademicYearID")
-            txtAcademicYearID.Text = bah
+            strAcademicYearID = CollegeGenericTarget.ExtendedDataGridView1.SelectedCellValue(SelectedRowIndex, "AcademicYearID")
+            txtAcademicYearID.Text = strAcademicYearID
         End If
 
     End Sub

@@ -221,11 +221,11 @@ Partial Public Class CombinedImportData
             ' trailing spaces. QOE is renamed to 'Quals On Entry' to match the history name. FOR
             ' XML PATH('') joins the lines and escapes characters such as & and <. STUFF then
             ' drops the leading CHAR(10).
-            Dim Q As String = ""
+            Dim strLatestImports As String = ""
             ' Only the newest ImportHistory row per ImportName is kept (ROW_NUMBER = 1). The RIGHT
             ' JOIN to Import still gives each of the three imports a line when it has no history,
             ' with the date and source parts left blank.
-            Q = SQLData.GetSingleSQLStringValue("SELECT
+            strLatestImports = SQLData.GetSingleSQLStringValue("SELECT
 			STUFF(
 			(SELECT DISTINCT
 				CHAR(10) + 
@@ -256,7 +256,7 @@ Partial Public Class CombinedImportData
 			,1,1,'')
 		AS ImportInformation")
 
-            lblImportDetails.Text = Q
+            lblImportDetails.Text = strLatestImports
 
             ' This is reached only if the history query succeeded. On any failure the empty Catch
             ' leaves lblImportDetails unchanged and skips both summary loads.

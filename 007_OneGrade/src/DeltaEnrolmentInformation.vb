@@ -28,10 +28,10 @@ Public Class DeltaEnrolmentInformation
         End If
 
         Try
-            Dim D As New DataSourceColumnSpecification
+            Dim dscs As New DataSourceColumnSpecification
 
             Me.ExtendedDataGridView1.DataSource = "vDelta_Enrolment_Information"
-            Me.ExtendedDataGridView1.ColumnArrayList = D.vDelta_Enrolment_InformationColumnList
+            Me.ExtendedDataGridView1.ColumnArrayList = dscs.vDelta_Enrolment_InformationColumnList
             Me.ExtendedDataGridView1.DefaultSortOrder = "ID ASC"
             If Len(sWhereClause) = 0 Then
                 Me.ExtendedDataGridView1.WhereClause = ""

@@ -28,10 +28,10 @@ Public Class DeltaStudentIntervention
         End If
 
         Try
-            Dim D As New DataSourceColumnSpecification
+            Dim dscs As New DataSourceColumnSpecification
 
             Me.ExtendedDataGridView1.DataSource = "vDelta_Student_Intervention"
-            Me.ExtendedDataGridView1.ColumnArrayList = D.vDelta_StudentInterventionColumnList
+            Me.ExtendedDataGridView1.ColumnArrayList = dscs.vDelta_StudentInterventionColumnList
             Me.ExtendedDataGridView1.DefaultSortOrder = "ID ASC"
             If Len(sWhereClause) = 0 Then
                 Me.ExtendedDataGridView1.WhereClause = ""
