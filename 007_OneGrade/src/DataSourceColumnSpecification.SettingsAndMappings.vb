@@ -115,9 +115,7 @@ Partial Public Class DataSourceColumnSpecification
     ''' </summary>
     ReadOnly Property UserDefinedFieldsColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = UserDefinedFieldsColumnArrayList()
-            Return returnList
+            Return UserDefinedFieldsColumnArrayList()
         End Get
     End Property
 
@@ -155,9 +153,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property SystemSettingFlagColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = SystemSettingFlagColumnArrayList()
-            Return returnList
+            Return SystemSettingFlagColumnArrayList()
         End Get
     End Property
 
@@ -197,9 +193,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property vSystemSettingValue_WinGUIColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vSystemSettingValue_WinGUIColumnArrayList()
-            Return returnList
+            Return vSystemSettingValue_WinGUIColumnArrayList()
         End Get
     End Property
 
@@ -300,9 +294,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property AcademicYearColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = AcademicYearColumnArrayList()
-            Return returnList
+            Return AcademicYearColumnArrayList()
         End Get
     End Property
 
@@ -354,9 +346,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property vStudentQOE_ByQualDetailsColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vStudentQOE_ByQualDetailsColumnArrayList()
-            Return returnList
+            Return vStudentQOE_ByQualDetailsColumnArrayList()
         End Get
     End Property
 
@@ -440,9 +430,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property AuditTrailColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = AuditTrailColumnArrayList()
-            Return returnList
+            Return AuditTrailColumnArrayList()
         End Get
     End Property
 
@@ -538,9 +526,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property vQualificationGradeColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vQualificationGradeColumnArrayList()
-            Return returnList
+            Return vQualificationGradeColumnArrayList()
         End Get
     End Property
 
@@ -573,9 +559,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property vQualificationGradePointsColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vQualificationGradePointsColumnArrayList()
-            Return returnList
+            Return vQualificationGradePointsColumnArrayList()
         End Get
     End Property
 
@@ -614,9 +598,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property vQualificationLearningAimMappingColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vQualificationLearningAimMappingColumnArrayList()
-            Return returnList
+            Return vQualificationLearningAimMappingColumnArrayList()
         End Get
     End Property
 
@@ -726,9 +708,7 @@ Partial Public Class DataSourceColumnSpecification
     ''' </summary>
     ReadOnly Property vCA_LearningAimMappingColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vCA_LearningAimMappingMappingColumnArrayList()
-            Return returnList
+            Return vCA_LearningAimMappingMappingColumnArrayList()
         End Get
     End Property
 
@@ -815,9 +795,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property vQualificationEnrolmentGradeMappingColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vQualificationEnrolmentGradeMappingColumnArrayList()
-            Return returnList
+            Return vQualificationEnrolmentGradeMappingColumnArrayList()
         End Get
     End Property
 
@@ -863,9 +841,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property vCA_LearningAimEnrolmentGradeMappingColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vCA_LearningAimEnrolmentGradeMappingColumnArrayList()
-            Return returnList
+            Return vCA_LearningAimEnrolmentGradeMappingColumnArrayList()
         End Get
     End Property
 
@@ -911,9 +887,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property vLearningAim_CA_NationalColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vLearningAim_CA_NationalColumnArrayList()
-            Return returnList
+            Return vLearningAim_CA_NationalColumnArrayList()
         End Get
     End Property
 
@@ -1032,9 +1006,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property vLearningAim_CA_National_EnrolMappingColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vLearningAim_CA_National_EnrolMappingColumnArrayList()
-            Return returnList
+            Return vLearningAim_CA_National_EnrolMappingColumnArrayList()
         End Get
     End Property
 
@@ -1136,9 +1108,7 @@ Partial Public Class DataSourceColumnSpecification
 
     ReadOnly Property vLearningAim_CA_National_EstActColumnList As List(Of List(Of String))
         Get
-            Dim returnList As New List(Of List(Of String))
-            returnList = vLearningAim_CA_National_EstActColumnArrayList()
-            Return returnList
+            Return vLearningAim_CA_National_EstActColumnArrayList()
         End Get
     End Property
 
