@@ -10,7 +10,7 @@ Public Class AcademicYear_Details
     Private intID As Integer = 0
     Private m_DataSaved As Boolean = False
 
-    Private Sub UserDefinedFields_Details_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub AcademicYear_Details_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             ' Row index and record ID come from whatever is selected on the main grid when the
             ' dialog opens.

@@ -28,7 +28,7 @@ Public Class DeltaCategoryBanding_Details
     ''' <summary>
     ''' Used to setup the form by loading combo boxes and grids etc. 
     ''' </summary>
-    Private Sub DeltaCategory_Details_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub DeltaCategoryBanding_Details_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' The form is made visible before the combo is loaded and focus is set, because Focus has
         ' no effect on a control whose form is not yet shown.
         Try

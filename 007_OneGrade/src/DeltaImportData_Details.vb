@@ -27,7 +27,7 @@ Public Class DeltaImportData_Details
     ''' Runs on every close path, including Escape and the title bar, so the parent is always
     ''' re-enabled.
     ''' </summary>
-    Private Sub ImportData_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+    Private Sub DeltaImportData_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Try
             DeltaImportData.Enabled = True
         Catch ex As Exception

@@ -20,7 +20,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
     Dim m_DataSaved As Boolean = False
     Private m_UpdateFailed As Boolean = False
 
-    Private Sub DeltaCategory_Details_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub DeltaStudentInformationFlagDefinition_Details_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Try
             ' The form is shown first because Focus has no effect on a control that is not yet

@@ -81,7 +81,7 @@ Public Class DetailsDataGrid
         End Set
     End Property
 
-    Private Sub ExtendedDataGridView_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub DetailsDataGrid_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim g As New GridViewDoubleBuffer
         g.MakeGridViewDoubleBuffered(Me.DataGridView1)
     End Sub
