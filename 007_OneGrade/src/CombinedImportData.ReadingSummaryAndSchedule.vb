@@ -391,7 +391,7 @@ Partial Public Class CombinedImportData
                 Cursor.Current = Cursors.WaitCursor
                 'Azure facility 
                 Using cmd As New SqlClient.SqlCommand("EXEC sp_populate_EstActVA @AcYrID", SQLconn)
-                    cmd.Parameters.AddWithValue("@AcYrID", CStr("" & strAcYrID))
+                    cmd.Parameters.AddWithValue("@AcYrID", "" & strAcYrID)
                     cmd.CommandTimeout = conStr.Timeout
                     cmd.CommandType = CommandType.Text
                     ' The procedure's scalar result is treated as error text, and anything longer

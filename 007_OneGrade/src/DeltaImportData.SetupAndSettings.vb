@@ -646,16 +646,16 @@ Partial Public Class DeltaImportData
                                 ' and switching the source back reloads them.
                                 Using sqlCsvComm As New SqlClient.SqlCommand("UPDATE Import SET ImportSource = @ImportSource, CSVFilePath = @CSVFilePath, AcademicYearID = @AcademicYearID WHERE Import.ID = @ID", sqlConn)
                                     sqlCsvComm.Parameters.Add("@ID", SqlDbType.Int)
-                                    sqlCsvComm.Parameters("@ID").Value = CInt(intCurrentlySelectedImportID)
+                                    sqlCsvComm.Parameters("@ID").Value = intCurrentlySelectedImportID
 
                                     sqlCsvComm.Parameters.Add("@ImportSource", SqlDbType.VarChar)
                                     sqlCsvComm.Parameters("@ImportSource").Value = "CSV"
 
                                     sqlCsvComm.Parameters.Add("@CSVFilePath", SqlDbType.VarChar)
-                                    sqlCsvComm.Parameters("@CSVFilePath").Value = CStr(txtFilePathplusFile.Text)
+                                    sqlCsvComm.Parameters("@CSVFilePath").Value = txtFilePathplusFile.Text
 
                                     sqlCsvComm.Parameters.Add("@AcademicYearID", SqlDbType.VarChar)
-                                    sqlCsvComm.Parameters("@AcademicYearID").Value = CStr(cboAcademicYearIDcsv.SelectedValue.ToString)
+                                    sqlCsvComm.Parameters("@AcademicYearID").Value = cboAcademicYearIDcsv.SelectedValue.ToString
 
                                     sqlCsvComm.CommandType = System.Data.CommandType.Text
                                     sqlConn.Open()
@@ -667,22 +667,22 @@ Partial Public Class DeltaImportData
                             If rbSQLServer.Checked Then
                                 Using sqlServerComm As New SqlClient.SqlCommand("UPDATE Import SET ImportSource = @ImportSource, ServerName = @ServerName, DatabaseName = @DatabaseName, WinAuth = @WinAuth, UserName = @UserName, Password = @Password, Timeout = @Timeout WHERE Import.ID = @ID", sqlConn)
                                     sqlServerComm.Parameters.Add("@ID", SqlDbType.Int)
-                                    sqlServerComm.Parameters("@ID").Value = CInt(intCurrentlySelectedImportID)
+                                    sqlServerComm.Parameters("@ID").Value = intCurrentlySelectedImportID
 
                                     sqlServerComm.Parameters.Add("@ImportSource", SqlDbType.VarChar)
                                     sqlServerComm.Parameters("@ImportSource").Value = "SQL"
 
                                     sqlServerComm.Parameters.Add("@ServerName", SqlDbType.VarChar)
-                                    sqlServerComm.Parameters("@ServerName").Value = CStr(txtServer.Text)
+                                    sqlServerComm.Parameters("@ServerName").Value = txtServer.Text
 
                                     sqlServerComm.Parameters.Add("@DatabaseName", SqlDbType.VarChar)
-                                    sqlServerComm.Parameters("@DatabaseName").Value = CStr(txtDatabase.Text)
+                                    sqlServerComm.Parameters("@DatabaseName").Value = txtDatabase.Text
 
                                     sqlServerComm.Parameters.Add("@WinAuth", SqlDbType.Bit)
-                                    sqlServerComm.Parameters("@WinAuth").Value = CBool(chkWinAuth.Checked)
+                                    sqlServerComm.Parameters("@WinAuth").Value = chkWinAuth.Checked
 
                                     sqlServerComm.Parameters.Add("@UserName", SqlDbType.VarChar)
-                                    sqlServerComm.Parameters("@UserName").Value = CStr(txtUserName.Text)
+                                    sqlServerComm.Parameters("@UserName").Value = txtUserName.Text
 
                                     sqlServerComm.Parameters.Add("@Password", SqlDbType.VarChar)
                                     Try
@@ -700,7 +700,7 @@ Partial Public Class DeltaImportData
                                     sqlServerComm.Parameters.Add("@Timeout", SqlDbType.VarChar)
                                     ' Stored as the text typed. Validation has already ensured it
                                     ' is numeric and at least 10.
-                                    sqlServerComm.Parameters("@Timeout").Value = CStr(txttimeout.Text)
+                                    sqlServerComm.Parameters("@Timeout").Value = txttimeout.Text
 
                                     sqlServerComm.CommandType = System.Data.CommandType.Text
                                     sqlConn.Open()

@@ -557,7 +557,7 @@ Partial Public Class DeltaImportData
         ' When dt comes from ReadCSVFile_KS5Pup, unknown columns are already removed, so a
         ' difference means spec fields are missing from the file. An empty returned table means
         ' the counts match.
-        If ActualColCount <> CInt(ExpectedColCount) Then
+        If ActualColCount <> ExpectedColCount Then
             Dim row = CheckNumColumnsCSV_KS5Pup.NewRow
             '---assign values to the row based on the corresponding
             '---Column in the dt_ColCount DataTable.
