@@ -15,7 +15,7 @@ Partial Public Class DeltaImportData
     Public Function DeDuplicateImportData(ByVal dupdt As DataTable, ByVal ImportID As Integer) As Boolean
         Dim bln As Boolean = False
         Try
-            If ImportID = 27 Or ImportID = 28 Or ImportID = 29 Or ImportID = 30 Then
+            If ImportID = ImportFiles.ImportTypes.ImportCurriculumDelta Or ImportID = ImportFiles.ImportTypes.ImportCurriculumDeltaCourses Or ImportID = ImportFiles.ImportTypes.ImportCurriculumDeltaInterventions Or ImportID = ImportFiles.ImportTypes.ImportCurriculumDeltaLearning Then
                 If dupdt.Rows.Count > 0 Then
                     DataGridView1.DataSource = dupdt
                     DataGridView1.Visible = True
@@ -33,7 +33,7 @@ Partial Public Class DeltaImportData
                         ' mdt.
                         While complete = False
                             Select Case ImportID
-                                Case 27
+                                Case ImportFiles.ImportTypes.ImportCurriculumDelta
                                     Dim flag As String = ""
                                     Dim SchoolYear As String = ""
                                     Dim InstitutionNumber As String = ""
@@ -77,7 +77,7 @@ Partial Public Class DeltaImportData
                                     Next
                                     bln = True
 
-                                Case 28
+                                Case ImportFiles.ImportTypes.ImportCurriculumDeltaCourses
                                     Dim flag As String = ""
                                     Dim SchoolYear As String = ""
                                     Dim InstitutionNumber As String = ""
@@ -109,7 +109,7 @@ Partial Public Class DeltaImportData
                                     Next
                                     bln = True
 
-                                Case 29
+                                Case ImportFiles.ImportTypes.ImportCurriculumDeltaInterventions
                                     Dim flag As String = ""
                                     Dim SchoolYear As String = ""
                                     Dim InstitutionNumber As String = ""
@@ -147,7 +147,7 @@ Partial Public Class DeltaImportData
                                     Next
                                     bln = True
 
-                                Case 30
+                                Case ImportFiles.ImportTypes.ImportCurriculumDeltaLearning
                                     Dim flag As String = ""
                                     Dim SchoolYear As String = ""
                                     Dim mdtRow As Integer = 0

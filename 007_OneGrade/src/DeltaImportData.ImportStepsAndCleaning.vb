@@ -23,13 +23,13 @@ Partial Public Class DeltaImportData
 
             'Get the appropriate Import Spec
             Select Case ImportID
-                Case Is = 27
+                Case Is = ImportFiles.ImportTypes.ImportCurriculumDelta
                     ImportSpec = objSpec.DeltaStudentValueImportColumnList
-                Case Is = 28
+                Case Is = ImportFiles.ImportTypes.ImportCurriculumDeltaCourses
                     ImportSpec = objSpec.DeltaEnrolmentInformationImportColumnList
-                Case Is = 29
+                Case Is = ImportFiles.ImportTypes.ImportCurriculumDeltaInterventions
                     ImportSpec = objSpec.DeltaStudentInterventionImportColumnList
-                Case Is = 30
+                Case Is = ImportFiles.ImportTypes.ImportCurriculumDeltaLearning
                     ImportSpec = objSpec.DeltaStudentInformationFlagImportColumnList
             End Select
 
@@ -38,7 +38,7 @@ Partial Public Class DeltaImportData
                 'Student Value Import : The import date must now be entered.
                 Select Case ImportID
 
-                    Case Is = 27
+                    Case Is = ImportFiles.ImportTypes.ImportCurriculumDelta
 
                         ' Checked reflects the picker's own check box; an unticked box means no
                         ' date was chosen, even though Value always holds a date. Exit Sub still
@@ -200,7 +200,7 @@ Partial Public Class DeltaImportData
                         TrimStrings(ImportSpec)
 
                         'EnrolmentRecord Import : ReplaceNullCourseCodeWithna
-                        If ImportID = 28 Or ImportID = 29 Then
+                        If ImportID = ImportFiles.ImportTypes.ImportCurriculumDeltaCourses Or ImportID = ImportFiles.ImportTypes.ImportCurriculumDeltaInterventions Then
                             ' These two steps run only for ImportIDs 28 and 29. They come after
                             ' the null and trim steps, so blanks already turned into DBNull or ""
                             ' are still caught.
@@ -213,7 +213,7 @@ Partial Public Class DeltaImportData
                         '   If the AY in the imported data is different to the selected AY in the Form, then throw an error message
 
                         Dim blnContinue As Boolean = True
-                        If ImportID = 27 Then
+                        If ImportID = ImportFiles.ImportTypes.ImportCurriculumDelta Then
                             ' The years are read from mdt after cleaning, so values are trimmed
                             ' before they are compared with txtImportDateAcYr.
                             Dim ayList As List(Of String) = GetEnrolmentAcademicYears()
@@ -445,16 +445,16 @@ Partial Public Class DeltaImportData
         Dim spName As String = ""
         Dim strImportName As String = ""
         Select Case ImportID
-            Case Is = 27
+            Case Is = ImportFiles.ImportTypes.ImportCurriculumDelta
                 spName = "ImportHoldingTable_DeltaStudentValue"
                 strImportName = "Delta St Value"
-            Case Is = 28
+            Case Is = ImportFiles.ImportTypes.ImportCurriculumDeltaCourses
                 spName = "ImportHoldingTable_DeltaEnrolmentInformation"
                 strImportName = "Delta Enrol Info"
-            Case Is = 29
+            Case Is = ImportFiles.ImportTypes.ImportCurriculumDeltaInterventions
                 spName = "ImportHoldingTable_DeltaStudentIntervention"
                 strImportName = "Delta St Interventn"
-            Case Is = 30
+            Case Is = ImportFiles.ImportTypes.ImportCurriculumDeltaLearning
                 spName = "ImportHoldingTable_DeltaStudentInformationFlag"
                 strImportName = "Delta St Info Flag"
         End Select
@@ -556,7 +556,7 @@ Partial Public Class DeltaImportData
 
                     ' Only the Student Value import records its academic years and builds
                     ' summaries. Other imports finish after the make-live procedure.
-                    If ImportID = 27 Then
+                    If ImportID = ImportFiles.ImportTypes.ImportCurriculumDelta Then
                         'update Import table with the Import AY IDs
                         Dim ImportAcYrIDs As List(Of String) = GetAcademicYears()
                         ' The distinct years from mdt_StronglyTyped are joined with commas; for

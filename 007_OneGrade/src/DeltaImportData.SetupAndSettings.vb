@@ -207,13 +207,13 @@ Partial Public Class DeltaImportData
         strRBName = gbImport.Controls.OfType(Of RadioButton)().FirstOrDefault(Function(r) r.Checked).Name
         Select Case strRBName
             Case "rbStudentValues"
-                intImportTypeId = 27
+                intImportTypeId = ImportFiles.ImportTypes.ImportCurriculumDelta
             Case "rbEnrolmentInformation"
-                intImportTypeId = 28
+                intImportTypeId = ImportFiles.ImportTypes.ImportCurriculumDeltaCourses
             Case "rbStudentInterventions"
-                intImportTypeId = 29
+                intImportTypeId = ImportFiles.ImportTypes.ImportCurriculumDeltaInterventions
             Case "rbStudentInformationFlags"
-                intImportTypeId = 30
+                intImportTypeId = ImportFiles.ImportTypes.ImportCurriculumDeltaLearning
         End Select
 
         Return intImportTypeId
