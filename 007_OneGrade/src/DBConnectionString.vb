@@ -61,13 +61,13 @@ Public Class DBConnectionString
             ' CommonApplicationData\ZalreRex\<ApplicationName>\DataBaseConnection.xml.
             ' Descendants matches elements at any depth, and only the first match of each name
             ' is used below.
-            Dim mDatabaseConnectionString As XDocument = XDocument.Load(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\ZalreRex\" & GlobalVariables.ApplicationName & "\DataBaseConnection.xml")
-            collServerName = From t In mDatabaseConnectionString.Descendants("servername") Select t.Value
-            collDataBaseName = From t In mDatabaseConnectionString.Descendants("databasename") Select t.Value
-            collTrustedConnection = From t In mDatabaseConnectionString.Descendants("trustedconnection") Select t.Value
-            collUserName = From t In mDatabaseConnectionString.Descendants("username") Select t.Value
-            collPassword = From t In mDatabaseConnectionString.Descendants("password") Select t.Value
-            collTimeOut = From t In mDatabaseConnectionString.Descendants("timeout") Select t.Value
+            Dim xDoc As XDocument = XDocument.Load(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\ZalreRex\" & GlobalVariables.ApplicationName & "\DataBaseConnection.xml")
+            collServerName = From t In xDoc.Descendants("servername") Select t.Value
+            collDataBaseName = From t In xDoc.Descendants("databasename") Select t.Value
+            collTrustedConnection = From t In xDoc.Descendants("trustedconnection") Select t.Value
+            collUserName = From t In xDoc.Descendants("username") Select t.Value
+            collPassword = From t In xDoc.Descendants("password") Select t.Value
+            collTimeOut = From t In xDoc.Descendants("timeout") Select t.Value
 
             If intTimeoutOverride > 0 Then
                 strTimeout = intTimeoutOverride

@@ -50,7 +50,7 @@ Public Class DatabaseConnectionSettings
 
     Private Sub btnTestConnection_Click(sender As Object, e As EventArgs) Handles btnTestConnection.Click
         Try
-            Dim ProblemWithSQLDatabase As Boolean = False
+            Dim ConnectedToSQLDatabase As Boolean = False
             ' Error if any of these are not completed
             ' txtServer
             ' txtDatabase
@@ -106,7 +106,7 @@ Public Class DatabaseConnectionSettings
                             .Open()
                             ' Set only when Open did not throw, so a True value means the
                             ' connection succeeded.
-                            ProblemWithSQLDatabase = True
+                            ConnectedToSQLDatabase = True
                         Catch ex As Exception
                             ErrMsgbox.Show("There was a problem connecting To the SQL Server." & vbNewLine & ex.Message, ex.StackTrace)
                         Finally
@@ -119,7 +119,7 @@ Public Class DatabaseConnectionSettings
                     End If
                 End With
 
-                If ProblemWithSQLDatabase Then
+                If ConnectedToSQLDatabase Then
                     ' The settings are written before the database, version and licence checks, so
                     ' they stay saved even when a check fails. Each check runs only if the one
                     ' before returned an empty string.
@@ -302,11 +302,11 @@ Public Class DatabaseConnectionSettings
             End If
 
             Dim strEpassword As String = xDoc.SelectSingleNode("databaseconnectioninfo/password").InnerText
-            Dim strEnteredPastword As String = EncryptDecrypt.Encrypt(Trim(txtPassword.Text).ToString)
+            Dim strEnteredPassword As String = EncryptDecrypt.Encrypt(Trim(txtPassword.Text).ToString)
 
-            If strEpassword <> strEnteredPastword Or EncryptDecrypt.Encrypt(strEpassword) <> strEnteredPastword Then
+            If strEpassword <> strEnteredPassword Or EncryptDecrypt.Encrypt(strEpassword) <> strEnteredPassword Then
                 ' Stored as "ENCRYPTED:" followed by the Encrypt output.
-                xDoc.SelectSingleNode("databaseconnectioninfo/password").InnerText = "ENCRYPTED:" & strEnteredPastword
+                xDoc.SelectSingleNode("databaseconnectioninfo/password").InnerText = "ENCRYPTED:" & strEnteredPassword
                 xmlChanged = True
             End If
 
