@@ -173,7 +173,7 @@ Public Class CAQualTypeGrade_Details
     Private Sub btnBack_Click(sender As Object, e As EventArgs) Handles btnBack.Click
         Try
             'Save changes and move back one record
-            Dim intSelectedID As Integer = CAQualTypeGrade.ExtendedDataGridView1.GetRowIndex(ID)
+            Dim iRow As Integer = CAQualTypeGrade.ExtendedDataGridView1.GetRowIndex(ID)
 
             Select Case DataAction_Update()
                 ' The form stays on the current record so the invalid text can be corrected.
@@ -188,10 +188,10 @@ Public Class CAQualTypeGrade_Details
                     TimerDisplay.Enabled = True
 
                     'Refresh the data after an update so any replacement strings take affect then select the current record
-                    CAQualTypeGrade.ExtendedDataGridView1.RefreshRow(intSelectedID)
+                    CAQualTypeGrade.ExtendedDataGridView1.RefreshRow(iRow)
 
                     'Set the active record then set the previous record
-                    If CAQualTypeGrade.ExtendedDataGridView1.GetRowIndex(ID) < intSelectedID Then
+                    If CAQualTypeGrade.ExtendedDataGridView1.GetRowIndex(ID) < iRow Then
                         CAQualTypeGrade.ExtendedDataGridView1.MoveBackRecord(False)
                     Else
                         CAQualTypeGrade.ExtendedDataGridView1.MoveBackRecord(True)
@@ -215,7 +215,7 @@ Public Class CAQualTypeGrade_Details
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
         Try
             'Save changes and move to the next record
-            Dim intSelectedID As Integer = CAQualTypeGrade.ExtendedDataGridView1.GetRowIndex(ID)
+            Dim iRow As Integer = CAQualTypeGrade.ExtendedDataGridView1.GetRowIndex(ID)
 
             Select Case DataAction_Update()
                 ' The form stays on the current record so the invalid text can be corrected.
@@ -230,10 +230,10 @@ Public Class CAQualTypeGrade_Details
                     TimerDisplay.Enabled = True
 
                     'Refresh the data after an update so any replacement strings take affect then select the current record
-                    CAQualTypeGrade.ExtendedDataGridView1.RefreshRow(intSelectedID)
+                    CAQualTypeGrade.ExtendedDataGridView1.RefreshRow(iRow)
 
                     'Set the active record then set the next record
-                    If CAQualTypeGrade.ExtendedDataGridView1.GetRowIndex(ID) > intSelectedID Then
+                    If CAQualTypeGrade.ExtendedDataGridView1.GetRowIndex(ID) > iRow Then
                         CAQualTypeGrade.ExtendedDataGridView1.MoveNextRecord(False)
                     Else
                         CAQualTypeGrade.ExtendedDataGridView1.MoveNextRecord(True)

@@ -182,7 +182,7 @@ Public Class CollegeGenericTarget_Details
     Private Sub btnBack_Click(sender As System.Object, e As System.EventArgs) Handles btnBack.Click
         Try
             SelectedRowIndex = CollegeGenericTarget.ExtendedDataGridView1.SelectedRowIndex
-            Dim CurrentID As Integer = CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID)
+            Dim iRow As Integer = CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID)
 
             Dim resultNumber As Integer
             ' Saves any valid changes before stepping, so moving never loses an accepted edit.
@@ -196,11 +196,11 @@ Public Class CollegeGenericTarget_Details
                 lblSaveInfo.Visible = True
                 TimerDisplay.Enabled = True
 
-                CollegeGenericTarget.ExtendedDataGridView1.RefreshRow(CurrentID)
+                CollegeGenericTarget.ExtendedDataGridView1.RefreshRow(iRow)
 
                 ' After the refresh the record may stand on another row. The flag passed to
                 ' MoveBackRecord depends on whether its row is now above the old one.
-                If CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID) < CurrentID Then
+                If CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID) < iRow Then
                     CollegeGenericTarget.ExtendedDataGridView1.MoveBackRecord(False)
                 Else
                     CollegeGenericTarget.ExtendedDataGridView1.MoveBackRecord(True)
@@ -221,7 +221,7 @@ Public Class CollegeGenericTarget_Details
     Private Sub btnNext_Click(sender As System.Object, e As System.EventArgs) Handles btnNext.Click
         Try
             SelectedRowIndex = CollegeGenericTarget.ExtendedDataGridView1.SelectedRowIndex
-            Dim CurrentID As Integer = CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID)
+            Dim iRow As Integer = CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID)
             Dim resultNumber As Integer
             resultNumber = DataAction_Update()
 
@@ -234,11 +234,11 @@ Public Class CollegeGenericTarget_Details
                 lblSaveInfo.Visible = True
                 TimerDisplay.Enabled = True
 
-                CollegeGenericTarget.ExtendedDataGridView1.RefreshRow(CurrentID)
+                CollegeGenericTarget.ExtendedDataGridView1.RefreshRow(iRow)
 
                 ' Same check as in btnBack_Click, reversed. The flag for MoveNextRecord depends on
                 ' whether the record's row is now below the old one.
-                If CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID) > CurrentID Then
+                If CollegeGenericTarget.ExtendedDataGridView1.GetRowIndex(ID) > iRow Then
                     CollegeGenericTarget.ExtendedDataGridView1.MoveNextRecord(False)
                 Else
                     CollegeGenericTarget.ExtendedDataGridView1.MoveNextRecord(True)

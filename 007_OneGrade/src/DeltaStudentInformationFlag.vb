@@ -40,16 +40,16 @@ Public Class DeltaStudentInformationFlag
     End Sub
 
     Private Sub LoadGrid()
-        Dim ParmSRC As String = ""
+        Dim sWhereClause As String = ""
 
         ' With no selected year (empty list or failed connection) the grid loads with no filter,
         ' showing every year.
         If IsNothing(cboAcademicYearID.SelectedValue) Then
-            ParmSRC = ""
+            sWhereClause = ""
         Else
             ' Doubling quotes keeps the value inside one SQL literal, so a value O'X becomes
             ' 'O''X'.
-            ParmSRC = "'" & cboAcademicYearID.SelectedValue.ToString.Replace("'", "''") & "'"
+            sWhereClause = "'" & cboAcademicYearID.SelectedValue.ToString.Replace("'", "''") & "'"
         End If
 
         Try
@@ -59,11 +59,11 @@ Public Class DeltaStudentInformationFlag
             ExtendedDataGridView1.DefaultSortOrder = "ID ASC"
             ExtendedDataGridView1.ReplacementHeaderTextColumnArrayList = ColumnHeaderReplacementTextArrayList()
 
-            If Len(ParmSRC) = 0 Then
+            If Len(sWhereClause) = 0 Then
                 ExtendedDataGridView1.WhereClause = ""
             Else
                 ' Example: a selected value ABC gives the clause " AcademicYearID = 'ABC'".
-                ExtendedDataGridView1.WhereClause = " AcademicYearID = " & ParmSRC
+                ExtendedDataGridView1.WhereClause = " AcademicYearID = " & sWhereClause
             End If
 
             ' Recomputed on every load, but from the same fields, so the hidden set never changes
