@@ -262,17 +262,17 @@ Partial Public Class CombinedImportData
                                 If Len(P_TidyUpData(Me.ImportID)) = 0 Then
 
                                     'Identify Groups in Combined Import which are related to more than one Course code
-                                    Dim din_GroupsWithMultipleCourses As DataTable
-                                    din_GroupsWithMultipleCourses = P_IdentifyTGDoesNotBelongtoMoreThanOneCourse(dt_DataSource, Me.ImportID)
+                                    Dim dt_GroupsWithMultipleCourses As DataTable
+                                    dt_GroupsWithMultipleCourses = P_IdentifyTGDoesNotBelongtoMoreThanOneCourse(dt_DataSource, Me.ImportID)
                                     ProgressBar1.Value = 17
                                     lblProgressBar.Text = "Checking Courses and Groups."
-                                    If din_GroupsWithMultipleCourses.Rows.Count = 0 Then
+                                    If dt_GroupsWithMultipleCourses.Rows.Count = 0 Then
                                         Call ContinueAfterMultiCourseCheck(Me.ImportID)
                                     Else
                                         ' The import pauses here. btnNextAfterMultiCourse asks for
                                         ' confirmation and then resumes through
                                         ' ContinueAfterMultiCourseCheck.
-                                        Call ShowGridView_GroupsWithMultipleCourses(din_GroupsWithMultipleCourses)
+                                        Call ShowGridView_GroupsWithMultipleCourses(dt_GroupsWithMultipleCourses)
                                     End If
                                 Else
                                     MsgBox("Problem tidying up data.")
