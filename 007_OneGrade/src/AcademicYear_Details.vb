@@ -143,9 +143,9 @@ Public Class AcademicYear_Details
             ' the record to another row.
             Dim iRow As Integer = AcademicYear.ExtendedDataGridView1.GetRowIndex(ID)
             Dim IntDataAction As Integer = DataAction_Update()
-            If IntDataAction = 1 Then
+            If IntDataAction = Enums.DataAction_Update.NoUpdate_NoContinue Then
                 Exit Sub
-            ElseIf IntDataAction = 3 Then
+            ElseIf IntDataAction = Enums.DataAction_Update.Update_Continue Then
                 ' One-shot: the Tick handler disables the timer and hides the label after 4000 ms,
                 ' i.e. 4 seconds.
                 TimerDisplay.Interval = 4000
@@ -162,7 +162,7 @@ Public Class AcademicYear_Details
                     AcademicYear.ExtendedDataGridView1.MoveBackRecord(True)
                 End If
                 SelectedRowIndex = AcademicYear.ExtendedDataGridView1.SelectedRowIndex
-            ElseIf IntDataAction = 4 Then
+            ElseIf IntDataAction = Enums.DataAction_Update.NoUpdate_Continue Then
                 AcademicYear.ExtendedDataGridView1.MoveBackRecord(True)
             End If
 
@@ -177,9 +177,9 @@ Public Class AcademicYear_Details
         Try
             Dim iRow As Integer = AcademicYear.ExtendedDataGridView1.GetRowIndex(ID)
             Dim IntDataAction As Integer = DataAction_Update()
-            If IntDataAction = 1 Then
+            If IntDataAction = Enums.DataAction_Update.NoUpdate_NoContinue Then
                 Exit Sub
-            ElseIf IntDataAction = 3 Then
+            ElseIf IntDataAction = Enums.DataAction_Update.Update_Continue Then
                 TimerDisplay.Interval = 4000
                 lblSaveInfo.Text = "The record was saved successfully"
                 lblSaveInfo.Visible = True
@@ -193,7 +193,7 @@ Public Class AcademicYear_Details
                     AcademicYear.ExtendedDataGridView1.MoveNextRecord(True)
                 End If
                 SelectedRowIndex = AcademicYear.ExtendedDataGridView1.SelectedRowIndex
-            ElseIf IntDataAction = 4 Then
+            ElseIf IntDataAction = Enums.DataAction_Update.NoUpdate_Continue Then
                 AcademicYear.ExtendedDataGridView1.MoveNextRecord(True)
             End If
 
@@ -264,9 +264,9 @@ Public Class AcademicYear_Details
 
         ' No change (4) still counts as success so Save & Close closes; the message goes to the
         ' main screen's label because this dialog is about to close.
-        If IntDataAction = 3 Or IntDataAction = 4 Then
+        If IntDataAction = Enums.DataAction_Update.Update_Continue Or IntDataAction = Enums.DataAction_Update.NoUpdate_Continue Then
             SaveData = True
-            If IntDataAction = 3 Then
+            If IntDataAction = Enums.DataAction_Update.Update_Continue Then
                 MainFormTimerDisplay.Interval = 4000
                 AcademicYear.lblSaveInfo.Text = "The record was saved successfully"
                 AcademicYear.lblSaveInfo.Visible = True
@@ -287,19 +287,19 @@ Public Class AcademicYear_Details
     ''' written and the grid refreshed, and 4 when nothing had changed.
     ''' </summary>
     Private Function DataAction_Update() As Integer
-        Dim intRowType As Integer = 4
+        Dim intRowType As Integer = Enums.DataAction_Update.NoUpdate_Continue
         Dim msg As String = ValidateData()
         If msg = "" Then
             If HasDataChanged() Then
                 If Not UpdateData(ID) Then
-                    DataAction_Update = 1
+                    DataAction_Update = Enums.DataAction_Update.NoUpdate_NoContinue
                     Exit Function
                 End If
                 AcademicYear.ExtendedDataGridView1.RefreshGrid()
                 AcademicYear.ExtendedDataGridView1.SelectRecord(ID)
                 intRowType = -1
 
-                intRowType = 3
+                intRowType = Enums.DataAction_Update.Update_Continue
                 ' An empty grid after the refresh leaves nothing to move to or save, so navigation
                 ' and Save are turned off.
                 If AcademicYear.ExtendedDataGridView1.RowCount = 0 Then
@@ -310,7 +310,7 @@ Public Class AcademicYear_Details
             End If
         Else
             MsgBox(msg)
-            intRowType = 1
+            intRowType = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
         DataAction_Update = intRowType
     End Function

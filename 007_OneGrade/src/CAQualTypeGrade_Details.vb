@@ -177,10 +177,10 @@ Public Class CAQualTypeGrade_Details
 
             Select Case DataAction_Update()
                 ' The form stays on the current record so the invalid text can be corrected.
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     'Validation error
                     Exit Sub
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
                     'Save
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -198,7 +198,7 @@ Public Class CAQualTypeGrade_Details
                     End If
 
                     SelectedRowIndex = CAQualTypeGrade.ExtendedDataGridView1.SelectedRowIndex
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     'No data to save
                     CAQualTypeGrade.ExtendedDataGridView1.MoveBackRecord(True)
             End Select
@@ -219,10 +219,10 @@ Public Class CAQualTypeGrade_Details
 
             Select Case DataAction_Update()
                 ' The form stays on the current record so the invalid text can be corrected.
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     'Validation error
                     Exit Sub
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
                     'Save
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
@@ -241,7 +241,7 @@ Public Class CAQualTypeGrade_Details
 
                     SelectedRowIndex = CAQualTypeGrade.ExtendedDataGridView1.SelectedRowIndex
 
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     'No data to save
                     CAQualTypeGrade.ExtendedDataGridView1.MoveNextRecord(True)
             End Select
@@ -326,10 +326,10 @@ Public Class CAQualTypeGrade_Details
         Dim intResult As Integer = DataAction_Update()
 
         ' Both 3 and 4 count as success, so closing with no change still succeeds.
-        If intResult = 3 Or intResult = 4 Then
+        If intResult = Enums.DataAction_Update.Update_Continue Or intResult = Enums.DataAction_Update.NoUpdate_Continue Then
             'Saved without errors or there are no records, so flag this as a success
             blnSuccess = True
-            If intResult = 3 Then
+            If intResult = Enums.DataAction_Update.Update_Continue Then
                 ' The message goes on the main form's label because this form is about to close.
                 ' 4000 ms is four seconds.
                 MainFormTimerDisplay.Interval = 4000
@@ -360,14 +360,14 @@ Public Class CAQualTypeGrade_Details
     ''' </summary>
     Private Function DataAction_Update() As Integer
         'Updates the current record
-        Dim intReturn As Integer = 4
+        Dim intReturn As Integer = Enums.DataAction_Update.NoUpdate_Continue
 
         ' An empty string from ValidateData means the input is valid.
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 'Save changes
                 If Not UpdateData(ID) Then
-                    Return 1
+                    Return Enums.DataAction_Update.NoUpdate_NoContinue
                 End If
 
                 'Refresh the current record so any changed data is visible
@@ -377,7 +377,7 @@ Public Class CAQualTypeGrade_Details
                 intReturn = -1
 
                 'Return success code
-                intReturn = 3
+                intReturn = Enums.DataAction_Update.Update_Continue
 
                 'Check if the row count is 0
                 If CAQualTypeGrade.ExtendedDataGridView1.RowCount = 0 Then
@@ -392,7 +392,7 @@ Public Class CAQualTypeGrade_Details
         Else
             'Show validation error
             MsgBox(ValidateData())
-            intReturn = 1
+            intReturn = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
         Return intReturn

@@ -240,14 +240,14 @@ Public Class CAQualType_Details
             Dim intResult As Integer = DataAction_Update()
 
             'Do nothing if the changes could not be saved
-            If intResult <> 1 Then
+            If intResult <> Enums.DataAction_Update.NoUpdate_NoContinue Then
                 ' Result 4 means nothing changed, so the grid just moves. Result 3 also shows the
                 ' saved message on this dialog, which stays open.
                 Select Case intResult
-                    Case 4
+                    Case Enums.DataAction_Update.NoUpdate_Continue
                         'Move to the previous record in the grid
                         CAQualType.ExtendedDataGridView1.MoveBackRecord(True)
-                    Case 3
+                    Case Enums.DataAction_Update.Update_Continue
                         'ID of THIS record may have changed if the qualification type is changed,
                         'so make sure that the record is displayed in the grid and on screen
                         TimerDisplay.Interval = 4000
@@ -287,12 +287,12 @@ Public Class CAQualType_Details
             Dim intResult As Integer = DataAction_Update()
 
             'Do nothing if the changes could not be saved
-            If intResult <> 1 Then
+            If intResult <> Enums.DataAction_Update.NoUpdate_NoContinue Then
                 Select Case intResult
-                    Case 4
+                    Case Enums.DataAction_Update.NoUpdate_Continue
                         'Move to the next record in the grid
                         CAQualType.ExtendedDataGridView1.MoveNextRecord(True)
-                    Case 3
+                    Case Enums.DataAction_Update.Update_Continue
                         'ID of THIS record may have changed if the qualification type is changed,
                         'so make sure that the record is displayed in the grid and on screen
                         TimerDisplay.Interval = 4000
@@ -419,11 +419,11 @@ Public Class CAQualType_Details
 
         ' Both "updated" and "no changes" count as success, so Save & Close also closes an
         ' unchanged record. Result 1 keeps the form open.
-        If intResult = 3 Or intResult = 4 Then
+        If intResult = Enums.DataAction_Update.Update_Continue Or intResult = Enums.DataAction_Update.NoUpdate_Continue Then
             SaveData = True
 
             'Show the save message on the main grid form
-            If intResult = 3 Then
+            If intResult = Enums.DataAction_Update.Update_Continue Then
                 ' The message goes on the parent's label because this dialog closes straight
                 ' after. The parent's timer hides it after 4000 ms.
                 MainFormTimerDisplay.Interval = 4000
@@ -455,7 +455,7 @@ Public Class CAQualType_Details
         '2 = unable to create a new record
         '3 = record updated successfully
         '4 = no changes detected (data not saved)
-        DataAction_Update = 4
+        DataAction_Update = Enums.DataAction_Update.NoUpdate_Continue
 
         'Make sure that the data is valid
         If ValidateData() = "" Then
@@ -463,7 +463,7 @@ Public Class CAQualType_Details
             'Update the record in the database (if necessary)
             If HasDataChanged() Then
                 If Not UpdateData(ID) Then
-                    Return 1
+                    Return Enums.DataAction_Update.NoUpdate_NoContinue
                 End If
                 ' The grid is reselected by record ID after refreshing so SelectedRecordID still
                 ' points at this record when Back or Next read it.
@@ -471,7 +471,7 @@ Public Class CAQualType_Details
                 CAQualType.ExtendedDataGridView1.SelectRecord(ID)
 
                 'Return code
-                DataAction_Update = 3
+                DataAction_Update = Enums.DataAction_Update.Update_Continue
 
                 'Turn off the next and save buttons if the user deleted the last record in the grid
                 If CAQualType.ExtendedDataGridView1.RowCount = 0 Then
@@ -486,7 +486,7 @@ Public Class CAQualType_Details
             ' ValidateData reads only the text box, so this second call returns the same message
             ' that failed the check.
             MsgBox(ValidateData())
-            DataAction_Update = 1
+            DataAction_Update = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
     End Function

@@ -187,9 +187,9 @@ Public Class CollegeGenericTarget_Details
             Dim resultNumber As Integer
             ' Saves any valid changes before stepping, so moving never loses an accepted edit.
             resultNumber = DataAction_Update()
-            If resultNumber = 1 Then
+            If resultNumber = Enums.DataAction_Update.NoUpdate_NoContinue Then
                 Exit Sub
-            ElseIf resultNumber = 3 Then 'Data saved successfully
+            ElseIf resultNumber = Enums.DataAction_Update.Update_Continue Then 'Data saved successfully
                 'start the TimerDisplay to control how long the message shows for
                 TimerDisplay.Interval = 4000
                 lblSaveInfo.Text = "The record was saved successfully"
@@ -206,7 +206,7 @@ Public Class CollegeGenericTarget_Details
                     CollegeGenericTarget.ExtendedDataGridView1.MoveBackRecord(True)
                 End If
                 SelectedRowIndex = CollegeGenericTarget.ExtendedDataGridView1.SelectedRowIndex
-            ElseIf resultNumber = 4 Then 'Form saved in earlier click, but datagrid updated
+            ElseIf resultNumber = Enums.DataAction_Update.NoUpdate_Continue Then 'Form saved in earlier click, but datagrid updated
                 ' Nothing was saved, so the grid is unchanged and can step straight back.
                 CollegeGenericTarget.ExtendedDataGridView1.MoveBackRecord(True)
             End If 'handling datavalidation checks
@@ -225,9 +225,9 @@ Public Class CollegeGenericTarget_Details
             Dim resultNumber As Integer
             resultNumber = DataAction_Update()
 
-            If resultNumber = 1 Then
+            If resultNumber = Enums.DataAction_Update.NoUpdate_NoContinue Then
                 Exit Sub
-            ElseIf resultNumber = 3 Then 'Data saved successfully
+            ElseIf resultNumber = Enums.DataAction_Update.Update_Continue Then 'Data saved successfully
                 'start the TimerDisplay to control how long the message shows for
                 TimerDisplay.Interval = 4000
                 lblSaveInfo.Text = "The record was saved successfully"
@@ -244,7 +244,7 @@ Public Class CollegeGenericTarget_Details
                     CollegeGenericTarget.ExtendedDataGridView1.MoveNextRecord(True)
                 End If
                 SelectedRowIndex = CollegeGenericTarget.ExtendedDataGridView1.SelectedRowIndex
-            ElseIf resultNumber = 4 Then 'Form saved in earlier click, but datagrid updated
+            ElseIf resultNumber = Enums.DataAction_Update.NoUpdate_Continue Then 'Form saved in earlier click, but datagrid updated
                 CollegeGenericTarget.ExtendedDataGridView1.MoveNextRecord(True)
             End If 'handling datavalidation checks
             ID = CollegeGenericTarget.ExtendedDataGridView1.SelectedRecordID
@@ -328,9 +328,9 @@ Public Class CollegeGenericTarget_Details
     Private Function SaveData() As Boolean
         SaveData = False 'failure is assumed
         Dim intResult As Integer = DataAction_Update()
-        If intResult = 3 Or intResult = 4 Then
+        If intResult = Enums.DataAction_Update.Update_Continue Or intResult = Enums.DataAction_Update.NoUpdate_Continue Then
             SaveData = True
-            If intResult = 3 Then
+            If intResult = Enums.DataAction_Update.Update_Continue Then
                 'start the TimerDisplay to control how long the message shows for
                 MainFormTimerDisplay.Interval = 4000
                 CollegeGenericTarget.lblSaveInfo.Text = "The record was saved successfully"
@@ -355,7 +355,7 @@ Public Class CollegeGenericTarget_Details
     ''' unchanged. The function starts at 4, so "nothing changed" counts as already saved.
     ''' </summary>
     Private Function DataAction_Update() As Integer
-        DataAction_Update = 4 'Already saved in an earlier event
+        DataAction_Update = Enums.DataAction_Update.NoUpdate_Continue 'Already saved in an earlier event
         '1 =  Cancel (Go back to datagrid view), 
         '2 = Save and close, 
         '3 = Save (data was saved successfully)
@@ -365,14 +365,14 @@ Public Class CollegeGenericTarget_Details
             If HasDataChanged() Then
                 ' Mapping and grid refresh run only after the UPDATE, so the procedures and the
                 ' reloaded grid see the new figures.
-                If Not UpdateData(ID) Then Return 1
+                If Not UpdateData(ID) Then Return Enums.DataAction_Update.NoUpdate_NoContinue
                 MapEnrolmentsWithCALearningAims()
                 CollegeGenericTarget.ExtendedDataGridView1.RefreshGrid()
                 ' RefreshGrid reloads the rows, so the edited record is selected again by ID. Its
                 ' row index can now differ from SelectedRowIndex.
                 CollegeGenericTarget.ExtendedDataGridView1.SelectRecord(ID)
                 DataAction_Update = -1
-                DataAction_Update = 3
+                DataAction_Update = Enums.DataAction_Update.Update_Continue
                 'Disable the navigation buttons if there are no records in the
                 'datagrid of the main form
                 If CollegeGenericTarget.ExtendedDataGridView1.RowCount = 0 Then
@@ -383,7 +383,7 @@ Public Class CollegeGenericTarget_Details
             End If
         Else
             MsgBox(ValidateData())
-            DataAction_Update = 1
+            DataAction_Update = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
     End Function

@@ -22,9 +22,9 @@ Public Class DeltaAcYrWeek1StartDate_Details
             Show()
 
             ' Get the action TO be performed - EDIT OR CREATE
-            If DeltaAcYrWeek1StartDate.FormMode = 1 Then
+            If DeltaAcYrWeek1StartDate.FormMode = Enums.FormMode.NewForm Then
                 ' This is a create action
-                DataAction = 1
+                DataAction = Enums.DataAction.INSERT
 
                 ' Disable the move buttons
                 btnBack.Visible = False
@@ -35,7 +35,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
                 txtStartDate.Focus()
             Else
                 ' This is an edit action
-                DataAction = 2
+                DataAction = Enums.DataAction.UPDATE
 
                 '###########################################################################################
                 ' Find the row that is selected on the DataGridView
@@ -166,7 +166,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
                         ' Enable the parent form
                         ' Set the AllowClose variable to True
                         DeltaAcYrWeek1StartDate.Enabled = True
-                        DeltaAcYrWeek1StartDate.FormMode = 2
+                        DeltaAcYrWeek1StartDate.FormMode = Enums.FormMode.EditForm
                     Else
                         ' Save was not actioned and the No button was clicked
                         e.Cancel = True
@@ -179,7 +179,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
                     ' Enable the parent form
                     ' Set the AllowClose variable to True
                     DeltaAcYrWeek1StartDate.Enabled = True
-                    DeltaAcYrWeek1StartDate.FormMode = 2
+                    DeltaAcYrWeek1StartDate.FormMode = Enums.FormMode.EditForm
 
                 End If
             Else
@@ -188,7 +188,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
                 ' Enable the parent form
                 ' Set the AllowClose variable to True
                 DeltaAcYrWeek1StartDate.Enabled = True
-                DeltaAcYrWeek1StartDate.FormMode = 2
+                DeltaAcYrWeek1StartDate.FormMode = Enums.FormMode.EditForm
 
             End If
 
@@ -247,10 +247,10 @@ Public Class DeltaAcYrWeek1StartDate_Details
             Select Case DataAction_Update()
 
                 ' Stay on the current record so the user can correct the validation errors.
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     ' Validation errors - do not continue
                     Exit Sub
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
                     ' Data saved successfully
                     ' Display Save Data Info
                     TimerDisplay.Interval = 4000
@@ -271,7 +271,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
                     ' Grab the slected row INDEX from the parent datagridview control
                     SelectedRowIndex = DeltaAcYrWeek1StartDate.ExtendedDataGridView1.SelectedRowIndex
 
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     ' No action was necessary
                     ' Move to previous row
                     DeltaAcYrWeek1StartDate.ExtendedDataGridView1.MoveBackRecord(True)
@@ -304,10 +304,10 @@ Public Class DeltaAcYrWeek1StartDate_Details
             ' Save the record if it has been changed
             Select Case DataAction_Update()
 
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     ' Validation errors - do not continue
                     Exit Sub
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
                     ' Data saved successfully
                     ' Display Save Data Info
                     TimerDisplay.Interval = 4000
@@ -328,7 +328,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
                     ' Grab the slected row INDEX from the parent datagridview control
                     SelectedRowIndex = DeltaAcYrWeek1StartDate.ExtendedDataGridView1.SelectedRowIndex
 
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     ' No action was necessary
                     ' Move to next row
                     DeltaAcYrWeek1StartDate.ExtendedDataGridView1.MoveNextRecord(True)
@@ -501,11 +501,11 @@ Public Class DeltaAcYrWeek1StartDate_Details
                 ' Enable the parent form
                 ' Set the AllowClose variable to True
                 DeltaAcYrWeek1StartDate.Enabled = True
-                DeltaAcYrWeek1StartDate.FormMode = 2
+                DeltaAcYrWeek1StartDate.FormMode = Enums.FormMode.EditForm
 
                 'Clear the details for quick entry
 
-                If DataAction = 1 Then
+                If DataAction = Enums.DataAction.INSERT Then
                     txtAcademicYearID.Text = ""
                     txtStartDate.Value = Today
                 End If
@@ -538,17 +538,17 @@ Public Class DeltaAcYrWeek1StartDate_Details
 
         Select Case DataAction
 
-            Case 2
+            Case Enums.DataAction.UPDATE
                 ' Details - Save Record Changes
 
                 'Call the function to establish User Action
 
                 Select Case DataAction_Update()
 
-                    Case 1
+                    Case Enums.DataAction_Update.NoUpdate_NoContinue
                         ' The data did not pass the validation checks
                         m_Saved = False
-                    Case 3
+                    Case Enums.DataAction_Update.Update_Continue
                         ' Data Saved Successfully
                         m_Saved = True
 
@@ -557,7 +557,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
                         DeltaAcYrWeek1StartDate.lblSaveInfo.Visible = True
                         MainFormTimerDisplay.Enabled = True
 
-                    Case 4
+                    Case Enums.DataAction_Update.NoUpdate_Continue
                         ' Data did not need to be saved
                         m_Saved = True
 
@@ -582,14 +582,14 @@ Public Class DeltaAcYrWeek1StartDate_Details
     ''' </summary>
     Private Function DataAction_Update() As Integer
         ' Establish What To Do With The Data - UPDATE
-        Dim m_SaveMode As Integer = 4
+        Dim m_SaveMode As Integer = Enums.DataAction_Update.NoUpdate_Continue
 
         'check data is valid
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 ' Data Valid And Has Changed - Save Data
                 UpdateData(ID)
-                If m_UpdateFailed Then Return 1
+                If m_UpdateFailed Then Return Enums.DataAction_Update.NoUpdate_NoContinue
                 'Force DataGridView to update
                 DeltaAcYrWeek1StartDate.ExtendedDataGridView1.RefreshGrid()
 
@@ -599,7 +599,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
                 m_SaveMode = -1
 
                 ' Set Mode - Data Saved
-                m_SaveMode = 3
+                m_SaveMode = Enums.DataAction_Update.Update_Continue
 
                 'Disable Buttons if there are no rows in the table
                 If DeltaAcYrWeek1StartDate.ExtendedDataGridView1.RowCount = 0 Then
@@ -613,7 +613,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
             MsgBox(ValidateData())
 
             ' Set Mode - Validation Errors
-            m_SaveMode = 1
+            m_SaveMode = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
         Return m_SaveMode

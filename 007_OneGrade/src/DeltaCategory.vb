@@ -33,7 +33,7 @@ Public Class DeltaCategory
             Load_cboAcademicYearID()
 
             ' The grid opens in update mode, where 2 means Update.
-            mFormMode = 2
+            mFormMode = Enums.FormMode.EditForm
 
         Catch ex As Exception
 

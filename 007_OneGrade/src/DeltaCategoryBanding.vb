@@ -100,7 +100,7 @@ Public Class DeltaCategoryBanding
         Try
 
             ' 1 is New in the form mode numbering above. It is set before the details form opens.
-            mFormMode = 1
+            mFormMode = Enums.ScreenMode.Insert
             Call FormHandler.OpenForm(Me, "DeltaCategoryBanding_Details")
 
         Catch ex As Exception

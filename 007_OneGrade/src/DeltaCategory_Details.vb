@@ -68,8 +68,8 @@ Public Class DeltaCategory_Details
             Me.Show()
             ' FormMode 1 opens a new record (DataAction 1), and any other value edits the grid's
             ' selected record (DataAction 2).
-            If DeltaCategory.FormMode = 1 Then
-                DataAction = 1
+            If DeltaCategory.FormMode = Enums.FormMode.NewForm Then
+                DataAction = Enums.DataAction.INSERT
                 ' Bandings are filtered by the category ID, and a new record has none yet, so both
                 ' bandings buttons start disabled.
                 btnMaintainBandings.Enabled = False
@@ -84,7 +84,7 @@ Public Class DeltaCategory_Details
                 btnNext.Visible = False
                 txtSystemName.Focus()
             Else
-                DataAction = 2
+                DataAction = Enums.DataAction.UPDATE
                 ' The selection on the DeltaCategory grid decides which record opens.
                 SelectedRowIndex = DeltaCategory.ExtendedDataGridView1.SelectedRowIndex
                 ID = DeltaCategory.ExtendedDataGridView1.SelectedRecordID
@@ -283,17 +283,17 @@ Public Class DeltaCategory_Details
                 If HasDataChanged() Then
                     If MsgBox("Are you sure you wish to close?", (MsgBoxStyle.Question + MsgBoxStyle.YesNo)) = MsgBoxResult.Yes Then
                         DeltaCategory.Enabled = True
-                        DeltaCategory.FormMode = 2
+                        DeltaCategory.FormMode = Enums.FormMode.EditForm
                     Else
                         e.Cancel = True
                     End If
                 Else
                     DeltaCategory.Enabled = True
-                    DeltaCategory.FormMode = 2
+                    DeltaCategory.FormMode = Enums.FormMode.EditForm
                 End If
             Else
                 DeltaCategory.Enabled = True
-                DeltaCategory.FormMode = 2
+                DeltaCategory.FormMode = Enums.FormMode.EditForm
             End If
         Catch ex As Exception
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
@@ -327,9 +327,9 @@ Public Class DeltaCategory_Details
             Dim intGridRowIndex As Integer = DeltaCategory.ExtendedDataGridView1.GetRowIndex(ID)
             Dim retval As Integer = DataAction_Update()
             ' On 1 nothing is moved or reloaded, so the edits stay on the form.
-            If retval = 1 Then
+            If retval = Enums.DataAction_Update.NoUpdate_NoContinue Then
                 Exit Sub
-            ElseIf retval = 3 Then
+            ElseIf retval = Enums.DataAction_Update.Update_Continue Then
                 TimerDisplay.Interval = 4000
                 lblSaveInfo.Text = "The record was saved successfully"
                 lblSaveInfo.Visible = True
@@ -344,7 +344,7 @@ Public Class DeltaCategory_Details
                     DeltaCategory.ExtendedDataGridView1.MoveBackRecord(True)
                 End If
                 SelectedRowIndex = DeltaCategory.ExtendedDataGridView1.SelectedRowIndex
-            ElseIf retval = 4 Then
+            ElseIf retval = Enums.DataAction_Update.NoUpdate_Continue Then
                 DeltaCategory.ExtendedDataGridView1.MoveBackRecord(True)
             End If
             ' The form, its stored comparison values and the editable state are all rebuilt from
@@ -364,9 +364,9 @@ Public Class DeltaCategory_Details
             Dim intGridRowIndex As Integer = DeltaCategory.ExtendedDataGridView1.GetRowIndex(ID)
             Dim retval As Integer = DataAction_Update()
             ' On 1 nothing is moved or reloaded, so the edits stay on the form.
-            If retval = 1 Then
+            If retval = Enums.DataAction_Update.NoUpdate_NoContinue Then
                 Exit Sub
-            ElseIf retval = 3 Then
+            ElseIf retval = Enums.DataAction_Update.Update_Continue Then
                 TimerDisplay.Interval = 4000
                 lblSaveInfo.Text = "The record was saved successfully"
                 lblSaveInfo.Visible = True
@@ -381,7 +381,7 @@ Public Class DeltaCategory_Details
                     DeltaCategory.ExtendedDataGridView1.MoveNextRecord(True)
                 End If
                 SelectedRowIndex = DeltaCategory.ExtendedDataGridView1.SelectedRowIndex
-            ElseIf retval = 4 Then
+            ElseIf retval = Enums.DataAction_Update.NoUpdate_Continue Then
                 DeltaCategory.ExtendedDataGridView1.MoveNextRecord(True)
             End If
             ID = DeltaCategory.ExtendedDataGridView1.SelectedRecordID
@@ -586,8 +586,8 @@ Public Class DeltaCategory_Details
 
             If SaveData() Then
                 DeltaCategory.Enabled = True
-                DeltaCategory.FormMode = 2
-                If DataAction = 1 Then
+                DeltaCategory.FormMode = Enums.FormMode.EditForm
+                If DataAction = Enums.DataAction.INSERT Then
                     ' In insert mode the boxes are reset to the same defaults the stored fields
                     ' declare.
                     txtSystemName.Text = ""
@@ -620,7 +620,7 @@ Public Class DeltaCategory_Details
     Private Function SaveData() As Boolean
         Dim bolDataSaved As Boolean = False
         Select Case DataAction
-            Case 1
+            Case Enums.DataAction.INSERT
                 If ValidateData() = "" Then
                     ID = InsertData()
                     If ID > 0 Then
@@ -639,11 +639,11 @@ Public Class DeltaCategory_Details
                 Else
                     MsgBox(ValidateData)
                 End If
-            Case 2
+            Case Enums.DataAction.UPDATE
                 Dim retval As Integer = DataAction_Update()
-                If retval = 3 Or retval = 4 Then
+                If retval = Enums.DataAction_Update.Update_Continue Or retval = Enums.DataAction_Update.NoUpdate_Continue Then
                     bolDataSaved = True
-                    If retval = 3 Then
+                    If retval = Enums.DataAction_Update.Update_Continue Then
                         MainFormTimerDisplay.Interval = 4000
                         DeltaCategory.lblSaveInfo.Text = "The record was saved successfully"
                         DeltaCategory.lblSaveInfo.Visible = True
@@ -672,18 +672,18 @@ Public Class DeltaCategory_Details
         '3 - saved and moved back or forward
         '4 - moved back or forward but no changes to save
 
-        Dim retval As Integer = 4
+        Dim retval As Integer = Enums.DataAction_Update.NoUpdate_Continue
 
         ' An empty string from ValidateData means valid. On failure it is called again to build
         ' the message box text.
         If ValidateData() = "" Then
             If HasDataChanged() Then
                 UpdateData(ID)
-                If m_UpdateFailed Then Return 1
+                If m_UpdateFailed Then Return Enums.DataAction_Update.NoUpdate_NoContinue
                 DeltaCategory.ExtendedDataGridView1.RefreshGrid()
                 DeltaCategory.ExtendedDataGridView1.SelectRecord(ID)
                 retval = -1
-                retval = 3
+                retval = Enums.DataAction_Update.Update_Continue
                 If DeltaCategory.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False
                     btnNext.Enabled = False
@@ -692,7 +692,7 @@ Public Class DeltaCategory_Details
             End If
         Else
             MsgBox(ValidateData)
-            retval = 1
+            retval = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
         Return retval

@@ -30,13 +30,13 @@ Public Class DeltaStudentInformationFlagDefinition_Details
             ' DataAction 1 is create and 2 is edit. SaveData acts only on 2.
             If DeltaStudentInformationFlagDefinition.FormMode = FormModes.Create Then
 
-                DataAction = 1
+                DataAction = Enums.DataAction.INSERT
 
                 btnBack.Visible = False
                 btnNext.Visible = False
                 txtDisplayName.Focus()
             Else
-                DataAction = 2
+                DataAction = Enums.DataAction.UPDATE
 
                 ' ID is the record key used by LoadData and UpdateData. It is not the grid row
                 ' index.
@@ -196,11 +196,11 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
                 ' Validation failed. Returning here skips LoadData, so the operator's edits stay
                 ' on screen.
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     ' The record was not saved; stay on the current record.
                     Exit Sub
 
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
 
                     ' The record data was saved successfully.
 
@@ -222,7 +222,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
                     SelectedRowIndex = DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.SelectedRowIndex
 
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.MoveBackRecord(True)
 
             End Select
@@ -251,11 +251,11 @@ Public Class DeltaStudentInformationFlagDefinition_Details
             Select Case intAction
 
 
-                Case 1
+                Case Enums.DataAction_Update.NoUpdate_NoContinue
                     ' The record was not saved; stay on the current record.
                     Exit Sub
 
-                Case 3
+                Case Enums.DataAction_Update.Update_Continue
 
                     ' The record data was saved successfully.
 
@@ -277,7 +277,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
                     SelectedRowIndex = DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.SelectedRowIndex
 
-                Case 4
+                Case Enums.DataAction_Update.NoUpdate_Continue
                     DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.MoveNextRecord(True)
 
             End Select
@@ -404,7 +404,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
                 DeltaStudentInformationFlagDefinition.Enabled = True
                 DeltaStudentInformationFlagDefinition.FormMode = FormModes.Browse
-                If DataAction = 1 Then
+                If DataAction = Enums.DataAction.INSERT Then
                     txtSystemName.Text = ""
                     txtDisplayName.Text = ""
                     txtShortDisplayName.Text = ""
@@ -436,15 +436,15 @@ Public Class DeltaStudentInformationFlagDefinition_Details
         Select Case DataAction
 
 
-            Case 2
+            Case Enums.DataAction.UPDATE
 
                 Dim intAction As Integer = DataAction_Update()
 
-                If intAction = 3 Or intAction = 4 Then
+                If intAction = Enums.DataAction_Update.Update_Continue Or intAction = Enums.DataAction_Update.NoUpdate_Continue Then
                     blnReturn = True
 
                     ' The record data was saved successfully.
-                    If intAction = 3 Then
+                    If intAction = Enums.DataAction_Update.Update_Continue Then
                         MainFormTimerDisplay.Interval = 4000
                         DeltaStudentInformationFlagDefinition.lblSaveInfo.Text = "The record was saved successfully"
                         DeltaStudentInformationFlagDefinition.lblSaveInfo.Visible = True
@@ -482,14 +482,14 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
         ' Returns: A status code telling whether the record was saved, needed no action or failed validation.
 
-        Dim intReturn As Integer = 4
+        Dim intReturn As Integer = Enums.DataAction_Update.NoUpdate_Continue
 
         If ValidateData() = "" Then
 
             If HasDataChanged() Then
 
                 Call UpdateData(ID)
-                If m_UpdateFailed Then Return 1
+                If m_UpdateFailed Then Return Enums.DataAction_Update.NoUpdate_NoContinue
 
                 DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.RefreshGrid()
 
@@ -497,7 +497,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
                 intReturn = -1
 
-                intReturn = 3
+                intReturn = Enums.DataAction_Update.Update_Continue
 
                 If DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.RowCount = 0 Then
                     ' There are no records in the table at all. Remove the record navigation buttons and delete button.
@@ -515,7 +515,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
             ' Display an error message with the information returned in the error message.
             MsgBox(ValidateData())
 
-            intReturn = 1
+            intReturn = Enums.DataAction_Update.NoUpdate_NoContinue
         End If
 
         Return intReturn
