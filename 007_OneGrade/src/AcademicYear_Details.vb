@@ -116,7 +116,7 @@ Public Class AcademicYear_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub AcademicYear_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' The clamp applies only when the main tab control is on the primary screen. Example:
             ' dragging to (10, 20) snaps to (30, 45). Setting Location raises Move again, but that

@@ -146,7 +146,7 @@ Public Class CAQualTypeGrade_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
+    Private Sub CAQualTypeGrade_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
         Try
             ' The clamp applies only when the screen holding Main.TabControl1 is the primary one.
             ' It keeps the form at least 30 pixels from the left and 45 from the top.

@@ -206,7 +206,7 @@ Public Class CAQualType_Details
 
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub CAQualType_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
 
         Try
             'Stop dialog boxes being moved off the primary monitor

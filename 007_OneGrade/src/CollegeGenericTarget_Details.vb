@@ -164,7 +164,7 @@ Public Class CollegeGenericTarget_Details
     ''' On the primary screen, this keeps the form's top-left corner at least 30 px from the left
     ''' and 45 px from the top.
     ''' </summary>
-    Private Sub Sample_Details_Move(sender As System.Object, e As System.EventArgs) Handles Me.Move
+    Private Sub CollegeGenericTarget_Details_Move(sender As System.Object, e As System.EventArgs) Handles Me.Move
         Try
             If System.Windows.Forms.Screen.FromControl(Main.TabControl1).Primary Then
                 Dim bolMove_X As Integer = Me.Location.X

@@ -201,7 +201,7 @@ Public Class DeltaAcYrWeek1StartDate_Details
     ''' The clamp only applies when the main window's tab control is on the primary screen. For
     ''' example, a drag to (10, 100) snaps to (30, 100).
     ''' </summary>
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move
+    Private Sub DeltaAcYrWeek1StartDate_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move
         ' Restrict the user from moving the userform off the visible screen
         ' OR
         ' If running over two monitors, restrict the userform from being moved off the primary screen

@@ -247,7 +247,7 @@ Public Class DeltaCategoryBanding_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub DeltaCategoryBanding_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' The position is only clamped when the main tab control is on the primary screen.
             ' Example: dragging to (10, 20) puts the form at (30, 45).

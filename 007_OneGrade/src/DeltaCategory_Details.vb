@@ -306,7 +306,7 @@ Public Class DeltaCategory_Details
     ''' the top. For example, dragging it to (10, 100) puts it at (30, 100). Setting Location again
     ''' leaves values already in range unchanged.
     ''' </summary>
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub DeltaCategory_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             If Screen.FromControl(Main.TabControl1).Primary Then
                 Dim new_x As Integer = Me.Location.X

@@ -152,7 +152,7 @@ Public Class DeltaStudentInformationFlagDefinition_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move
+    Private Sub DeltaStudentInformationFlagDefinition_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move
 
         Try
             ' While moving, make sure this window is not moved off of the workable area of the primary screen.  The screen the Tabcontrol resides on is assumed to be the primary screen.

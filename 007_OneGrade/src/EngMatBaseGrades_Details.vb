@@ -262,7 +262,7 @@ Public Class EngMatBaseGrades_Details
     ''' This also runs when the window is closed without the Close button, so the parent form is
     ''' enabled again either way.
     ''' </summary>
-    Private Sub Sample_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+    Private Sub EngMatBaseGrades_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Try
 
             'Reenable form
@@ -279,7 +279,7 @@ Public Class EngMatBaseGrades_Details
     ''' On the primary screen, the window is kept at least 30 pixels from the left and 45 from the
     ''' top.
     ''' </summary>
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub EngMatBaseGrades_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             If (Screen.FromControl(Main.TabControl1).Primary) Then
                 Dim xLoc As Integer = Location.X

@@ -118,7 +118,7 @@ Public Class EngMatDfE3YrAnalysis_Details
     ''' Closing runs however the window is closed, including the title-bar close box, so the
     ''' analysis form is re-enabled even when btnClose is not used.
     ''' </summary>
-    Private Sub Sample_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+    Private Sub EngMatDfE3YrAnalysis_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Try
             EngMatDfE3YrAnalysis.Enabled = True
         Catch ex As Exception
@@ -129,7 +129,7 @@ Public Class EngMatDfE3YrAnalysis_Details
 
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub EngMatDfE3YrAnalysis_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
 
         Try
 

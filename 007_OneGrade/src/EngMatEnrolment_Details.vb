@@ -382,7 +382,7 @@ Public Class EngMatEnrolment_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
+    Private Sub EngMatEnrolment_Details_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
         Try
             EngMatEnrolment.Enabled = True
         Catch ex As Exception
@@ -395,7 +395,7 @@ Public Class EngMatEnrolment_Details
     ''' at least 30 from the left and 45 from the top; for example, a move to (10, 20) becomes (30,
     ''' 45). Setting Location raises Move again, but the second pass changes nothing, so it stops.
     ''' </summary>
-    Private Sub Sample_Details_Move(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Move
+    Private Sub EngMatEnrolment_Details_Move(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Move
         Try
             Dim currentScreen = Screen.FromControl(Main.TabControl1)
             If currentScreen.Primary Then

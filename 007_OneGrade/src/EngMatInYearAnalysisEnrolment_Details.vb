@@ -114,7 +114,7 @@ Public Class EngMatInYearAnalysisEnrolment_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+    Private Sub EngMatInYearAnalysisEnrolment_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Try
             ' Closing also fires for the window's own close box, so the list form is re-enabled on
             ' that path too.
@@ -124,7 +124,7 @@ Public Class EngMatInYearAnalysisEnrolment_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub EngMatInYearAnalysisEnrolment_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' Clamps only when the main tab control is on the primary screen. For example,
             ' dragging to (10, 20) snaps to (30, 45).

@@ -133,7 +133,7 @@ Public Class EngMatInYearAnalysis_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub EngMatInYearAnalysis_Details_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Try
             ' Closing also runs for the title-bar close and for Escape via CancelButton, so the
             ' parent is re-enabled on every close path.
@@ -144,7 +144,7 @@ Public Class EngMatInYearAnalysis_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub EngMatInYearAnalysis_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' Clamping only runs when the main window is on the primary screen. On other monitors
             ' negative coordinates can be valid positions.

@@ -299,7 +299,7 @@ Public Class EngMatInYear_Details
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
+    Private Sub EngMatInYear_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
         'Ensure the details form is not displayed off screen
         Dim posX, posY As Integer
         Try

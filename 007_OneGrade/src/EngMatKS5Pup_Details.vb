@@ -123,7 +123,7 @@ Public Class EngMatKS5Pup_Details
     ''' Runs on every way of closing, including the title bar and Escape, so the search form is
     ''' always re-enabled.
     ''' </summary>
-    Private Sub Sample_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+    Private Sub EngMatKS5Pup_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Try
             EngMatKS5Pup.Enabled = True
         Catch ex As Exception
@@ -131,7 +131,7 @@ Public Class EngMatKS5Pup_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub EngMatKS5Pup_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' The clamp applies only when the main tab control is on the primary screen. It keeps
             ' the window at least 30 across and 45 down, so a drag to (10, 200) snaps to (30,

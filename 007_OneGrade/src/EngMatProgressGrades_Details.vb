@@ -217,7 +217,7 @@ Public Class EngMatProgressGrades_Details
     ''' The main form is re-enabled here as well as in btnClose, so closing by the title bar or
     ''' Escape also restores it.
     ''' </summary>
-    Private Sub Sample_Details_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
+    Private Sub EngMatProgressGrades_Details_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
         Try
             EngMatProgressGrades.Enabled = True
         Catch ex As Exception
@@ -225,7 +225,7 @@ Public Class EngMatProgressGrades_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles MyBase.Move
+    Private Sub EngMatProgressGrades_Details_Move(sender As Object, e As EventArgs) Handles MyBase.Move
         Try
             ' The form is clamped to at least (30, 45) only when the main tab control is on the
             ' primary screen. Setting Location raises Move again, but the values are then within

@@ -452,7 +452,7 @@ Public Class EngMatStudentQOEByQualandGrade_Details
     ''' Also runs after btnClose_Click, so the main form is re-enabled on every way of closing,
     ''' including the title-bar close box.
     ''' </summary>
-    Private Sub Sample_Details_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
+    Private Sub EngMatStudentQOEByQualandGrade_Details_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
 
         Try
             'Re Enable the main form
@@ -468,7 +468,7 @@ Public Class EngMatStudentQOEByQualandGrade_Details
     ''' 45. Dropping it at (-200, 10) moves it to (30, 45). Any Move raised by this assignment finds
     ''' the point already in range.
     ''' </summary>
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles MyBase.Move
+    Private Sub EngMatStudentQOEByQualandGrade_Details_Move(sender As Object, e As EventArgs) Handles MyBase.Move
 
         Try
             'Ensure that the user can't drag the form to the SECOND Screen / Monitor if the primary Main Screen is maximised.

@@ -372,7 +372,7 @@ Public Class EngMatStudentQOE_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub EngMatStudentQOE_Details_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Try
             ' Covers the title-bar close, which does not pass through btnClose_Click.
             EngMatStudentQOE.Enabled = True
@@ -387,7 +387,7 @@ Public Class EngMatStudentQOE_Details
     ''' (10, 100) ends at (30, 100). Setting Location raises Move again, but the clamped point is
     ''' unchanged, so it stops there.
     ''' </summary>
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Move
+    Private Sub EngMatStudentQOE_Details_Move(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Move
         Try
             'on the Primary Screen keep the form away from the top and left edges
             If Screen.FromControl(Main.TabControl1).Primary Then

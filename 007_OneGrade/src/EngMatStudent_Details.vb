@@ -127,7 +127,7 @@ Public Class EngMatStudent_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
+    Private Sub EngMatStudent_Details_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
         Try
             ' This repeats the re-enable done in btnClose_Click, so closing from the title bar
             ' also leaves the analysis screen usable.
@@ -137,7 +137,7 @@ Public Class EngMatStudent_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As System.EventArgs) Handles MyBase.Move
+    Private Sub EngMatStudent_Details_Move(sender As Object, e As System.EventArgs) Handles MyBase.Move
         Try
             Dim x As Integer
             Dim y As Integer

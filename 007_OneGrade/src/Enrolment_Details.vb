@@ -354,7 +354,7 @@ Public Class Enrolment_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+    Private Sub Enrolment_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Try
             ' Re-enabling the parent form here as well means it comes back however the dialog is
             ' closed, not only through the Close button.
@@ -364,7 +364,7 @@ Public Class Enrolment_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub Enrolment_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' The form's top-left is held at or beyond (30, 45), but only while the screen holding
             ' Main.TabControl1 is the primary screen. Assigning Location raises Move again, but

@@ -258,7 +258,7 @@ Public Class EntryLearningAimTypeGrade_Details
 
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub EntryLearningAimTypeGrade_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' Only on the primary screen, the window is kept at least 30 px from the left and 45
             ' px from the top. Setting Location raises Move again, but the clamped values already

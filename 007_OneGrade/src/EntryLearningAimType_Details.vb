@@ -129,7 +129,7 @@ Public Class EntryLearningAimType_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
+    Private Sub EntryLearningAimType_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
         Try
             ' Clamping applies only when the screen holding Main.TabControl1 is the primary one.
             ' Setting Location raises Move again, but the values are then already within range, so

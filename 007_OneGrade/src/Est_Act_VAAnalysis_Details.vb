@@ -514,7 +514,7 @@ Public Class Est_Act_VAAnalysis_Details
     ''' Also re-enables the parent when the form is closed from the title bar or with Escape,
     ''' because btnClose is the CancelButton.
     ''' </summary>
-    Private Sub Sample_Details_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
+    Private Sub Est_Act_VAAnalysis_Details_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
         Try
             'Enable the Parent Form
             Est_Act_VAAnalysis.Enabled = True
@@ -528,7 +528,7 @@ Public Class Est_Act_VAAnalysis_Details
     ''' screen. Setting Location raises Move again, but the second pass finds the point inside the
     ''' limits and stops.
     ''' </summary>
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move
+    Private Sub Est_Act_VAAnalysis_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move
         Try
 
             'Keep the form clear of the main form's tabs on the primary screen

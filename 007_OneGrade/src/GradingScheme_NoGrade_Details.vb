@@ -182,7 +182,7 @@ Public Class GradingScheme_NoGrade_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move
+    Private Sub GradingScheme_NoGrade_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move
         Try
             'v1.16 This code is needed to prevent users moving the form off the left hand side or the top of the main screen.
             If Screen.FromControl(Main.TabControl1).Primary = True Then

@@ -174,7 +174,7 @@ Public Class GradingScheme_Ofqual_Details
         '
     End Sub
     '
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles MyBase.Move
+    Private Sub GradingScheme_Ofqual_Details_Move(sender As Object, e As EventArgs) Handles MyBase.Move
         '
         'Ajusts the position so the form cannot be moved to view the main form information.
         '

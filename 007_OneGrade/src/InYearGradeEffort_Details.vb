@@ -107,7 +107,7 @@ Public Class InYearGradeEffort_Details
     End Sub
 
     'KEEP THE FORM ON THE CORRECT MONITOR AND RESET IF NECESSARY
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub InYearGradeEffort_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' This applies only when the main tab control is on the primary screen. Setting
             ' Location raises Move again, but the new values already meet the limits, so the

@@ -161,7 +161,7 @@ Public Class InYearGradeSettings_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Move
+    Private Sub InYearGradeSettings_Details_Move(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Move
         Try
             'If the form is being displayed on the primary screen
             'Check the form is not off the top of the screen or off the screen

@@ -328,7 +328,7 @@ Public Class InYear_Details
     ''' Keeps the form at least 30 px from the left and 45 px from the top. The check tests the
     ''' screen holding Main's TabControl1, not the screen this form is on.
     ''' </summary>
-    Private Sub Sample_Details_Move(sender As System.Object, e As System.EventArgs) Handles Me.Move
+    Private Sub InYear_Details_Move(sender As System.Object, e As System.EventArgs) Handles Me.Move
         Try
             'Check to see if on main screen
             If Screen.FromControl(Main.TabControl1).Primary Then

@@ -285,7 +285,7 @@ Public Class JobSchedule_Details
     ''' Setting Location raises Move again, but the second pass leaves the values unchanged, so it
     ''' stops.
     ''' </summary>
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles MyBase.Move
+    Private Sub JobSchedule_Details_Move(sender As Object, e As EventArgs) Handles MyBase.Move
 
         Try
             If Screen.FromControl(Main.TabControl1).Primary Then

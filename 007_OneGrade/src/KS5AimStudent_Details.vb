@@ -116,7 +116,7 @@ Public Class KS5AimStudent_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Closing(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub KS5AimStudent_Details_Closing(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Try
             ' The parent is re-enabled here as well, so closing by the title bar or Esc also
             ' leaves it usable.
@@ -126,7 +126,7 @@ Public Class KS5AimStudent_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As System.EventArgs) Handles Me.Move
+    Private Sub KS5AimStudent_Details_Move(sender As Object, e As System.EventArgs) Handles Me.Move
         Try
             ' Only when the main tab control is on the primary screen, the form is kept at least
             ' 30 px from the left and 45 px from the top. For example, a drag to (10, 20) snaps to

@@ -119,7 +119,7 @@ Public Class KS5PupStudent_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub KS5PupStudent_Details_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Try
             KS5PupStudent.Enabled = True
 
@@ -128,7 +128,7 @@ Public Class KS5PupStudent_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As System.EventArgs) Handles Me.Move
+    Private Sub KS5PupStudent_Details_Move(sender As Object, e As System.EventArgs) Handles Me.Move
 
         Try
             ' Only when the main tab control is on the primary screen, the form is kept at least

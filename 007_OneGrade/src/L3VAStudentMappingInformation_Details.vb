@@ -34,7 +34,7 @@ Public Class L3VAStudentMappingInformation_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+    Private Sub L3VAStudentMappingInformation_Details_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Try
             ' Also covers closing from the title bar, so the list form never stays disabled.
             L3VAStudentMappingInformation.Enabled = True
@@ -43,7 +43,7 @@ Public Class L3VAStudentMappingInformation_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub L3VAStudentMappingInformation_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' Only applies when the main tab control is on the primary screen. A move to (10, 20)
             ' snaps to (30, 45).

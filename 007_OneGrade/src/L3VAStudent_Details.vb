@@ -112,7 +112,7 @@ Public Class L3VAStudent_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
+    Private Sub L3VAStudent_Details_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
         Try
             L3VAStudent.Enabled = True
         Catch ex As Exception
@@ -120,7 +120,7 @@ Public Class L3VAStudent_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles MyBase.Move
+    Private Sub L3VAStudent_Details_Move(sender As Object, e As EventArgs) Handles MyBase.Move
         Try
             If Screen.FromControl(Main.TabControl1).Primary Then
                 Dim X As Integer = Me.Location.X

@@ -185,7 +185,7 @@ Public Class PermissionGroup_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub PermissionGroup_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             'Check if this form is not being dragged off to the second screen
             If Screen.FromControl(Main.TabControl1).Primary = True Then

@@ -126,7 +126,7 @@ Public Class QualificationCodeGrade_Details
 
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub QualificationCodeGrade_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             Dim CurrentScreen As Screen = Screen.FromControl(Main.TabControl1)
             ' The window is kept at least 30 px from the left and 45 px from the top, but only

@@ -182,7 +182,7 @@ Public Class QualificationCode_Details
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub QualificationCode_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         'Don't let the dialog be moved to the left of the 1st screen: we don't want
         'to encourage users to put the product on two screens.
         Try

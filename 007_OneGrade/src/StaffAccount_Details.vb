@@ -203,7 +203,7 @@ Public Class StaffAccount_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub StaffAccount_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             If Screen.FromControl(Main.TabControl1).Primary Then
                 'The form is displayed on the primary monitor, which means that we can reposition it within the

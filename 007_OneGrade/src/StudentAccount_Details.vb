@@ -182,7 +182,7 @@ Public Class StudentAccount_Details
     ''' top. Setting Location raises Move again, but the second time the values are already in
     ''' range.
     ''' </summary>
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
+    Private Sub StudentAccount_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
         Try
             If Screen.FromControl(Main.TabControl1).Primary Then
                 Dim xx As Integer = Location.X

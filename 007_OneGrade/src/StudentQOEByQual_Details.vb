@@ -195,7 +195,7 @@ Public Class StudentQOEByQual_Details
     ''' Only applies when the main tab control is on the primary screen. There the form is kept at
     ''' least 30 pixels from the left and 45 from the top, so a drag to (10, 20) lands at (30, 45).
     ''' </summary>
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub StudentQOEByQual_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             With Screen.FromControl(Main.TabControl1)
                 If .Primary = True Then

@@ -169,7 +169,7 @@ Public Class StudentQOE_Details
     End Sub
 
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub StudentQOE_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' Clamps only when the main tab control is on the primary screen. The dialog is kept
             ' at least 30 px from the left and 45 px from the top. Setting Location raises Move

@@ -162,7 +162,7 @@ Public Class SystemSettingFlag_Details
     ''' left and 45 px from the top. Setting Location raises Move again, but the values are already
     ''' clamped then, so it stops.
     ''' </summary>
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
+    Private Sub SystemSettingFlag_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
         Try
             If Screen.FromControl(Main.TabControl1).Primary Then
                 Dim x As Integer = Me.Location.X

@@ -195,7 +195,7 @@ Public Class SystemSettingValue_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move
+    Private Sub SystemSettingValue_Details_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move
         Try
             ' The form is kept at least 30 px from the left and 45 px from the top, but only when
             ' the main tab control is on the primary screen.

@@ -118,7 +118,7 @@ Public Class SystemUserAccount_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub SystemUserAccount_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             If Screen.FromControl(Main.TabControl1).Primary = True Then
                 Dim X As Integer = Me.Location.X

@@ -171,7 +171,7 @@ Public Class UngradedQualifications_PointsGrades_Details
     ''' the top. Setting Location raises Move again, but by then the values are in range, so it does
     ''' not repeat.
     ''' </summary>
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub UngradedQualifications_PointsGrades_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             If Screen.FromControl(Main.TabControl1).Primary Then
                 Dim NewX As Integer = Me.Location.X

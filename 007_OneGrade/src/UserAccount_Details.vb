@@ -263,7 +263,7 @@ Public Class UserAccount_Details
             ErrMsgbox.Show(ex.Message, ex.StackTrace)
         End Try
     End Sub
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub UserAccount_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         'This keeps the screen away from the top left corner when it is on the primary monitor.
 
         Try

@@ -200,7 +200,7 @@ Public Class UserDefinedFields_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object,
+    Private Sub UserDefinedFields_Details_Move(sender As Object,
                                         e As EventArgs) Handles Me.Move
         Try
 

@@ -430,7 +430,7 @@ Public Class VAMapping_Details
         End Try
     End Sub
 
-    Private Sub Sample_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
+    Private Sub VAMapping_Details_Move(sender As Object, e As EventArgs) Handles Me.Move
         Try
             ' This applies only while the main tab control is on the primary screen. The dialog's
             ' top-left is kept at or beyond (30, 45), so a drag to (10, 100) becomes (30, 100).
