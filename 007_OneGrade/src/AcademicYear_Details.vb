@@ -73,7 +73,6 @@ Public Class AcademicYear_Details
         If chkVisible.Checked = False And chkVisible.Checked Then
             ValidateData = "The Checkbox must be ticked or unticked."
         End If
-        ValidateData = ValidateData
     End Function
 
     Private Function HasDataChanged() As Boolean
@@ -83,7 +82,6 @@ Public Class AcademicYear_Details
         If Not blnVisible = chkVisible.Checked Then
             HasDataChanged = True
         End If
-        HasDataChanged = HasDataChanged
     End Function
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
@@ -237,7 +235,6 @@ Public Class AcademicYear_Details
         Else
             UpdateData = False
         End If
-        UpdateData = UpdateData
     End Function
 
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click

@@ -304,8 +304,6 @@ Public Class CollegeGenericTarget_Details
         Else
             UpdateData = False
         End If
-
-        UpdateData = UpdateData
     End Function
     Private Sub btnSave_Click(sender As System.Object, e As System.EventArgs) Handles btnSave.Click
         Try

@@ -227,8 +227,6 @@ Public Class DeltaCategory
             msg = "There was a problem connecting to the SQL Server Database."
         End If
 
-        msg = msg
-
         Return msg
     End Function
 End Class

@@ -306,7 +306,6 @@ Partial Public Class DeltaImportData
                 End If
         End Select
 
-        strConString = strConString
         Return strConString
     End Function
 
@@ -337,8 +336,6 @@ Partial Public Class DeltaImportData
                 End If
             End If
         End If
-
-        intTimeout = intTimeout
 
         Return intTimeout
     End Function

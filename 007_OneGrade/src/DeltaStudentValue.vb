@@ -39,7 +39,6 @@ Public Class DeltaStudentValue
         End If
 
         If IsNothing(cboDeltaCategoryID.SelectedValue) Then
-            strWhereClause = strWhereClause
         Else
 
 

@@ -47,10 +47,6 @@ Partial Public Class EngMatImportData
                     ImportSummary = sqlCmd.ExecuteScalar()
                 End Using
 
-                If Len(ImportSummary) > 1 Then
-                    ImportSummary = ImportSummary
-                End If
-
             Catch ex As Exception
                 ErrMsgbox.Show("There was a problem Populating the Summary data table" & vbCrLf _
                                & ex.Message, ex.StackTrace)

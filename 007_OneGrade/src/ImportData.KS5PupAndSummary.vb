@@ -303,14 +303,9 @@ Partial Public Class ImportData
                     cmd.Parameters.AddWithValue("@AcYrID", Convert.ToString(strAcYrID))
                     cmd.CommandTimeout = dbConnString.Timeout
                     cmd.CommandType = CommandType.Text
-                    ' If the procedure returns no value, returnValue becomes Nothing. Len then
-                    ' gives 0.
+                    ' If the procedure returns no value, returnValue becomes Nothing.
                     returnValue = cmd.ExecuteScalar()
                 End Using
-
-                If Len(returnValue) > 1 Then
-                    returnValue = returnValue
-                End If
 
             Catch ex As Exception
                 returnValue = "ERROR:There was a problem Populating the Summary data table" & strAcYrID & vbNewLine & ex.Message & vbNewLine & ex.StackTrace
