@@ -294,7 +294,6 @@ Public Class AcademicYear_Details
                 End If
                 AcademicYear.ExtendedDataGridView1.RefreshGrid()
                 AcademicYear.ExtendedDataGridView1.SelectRecord(ID)
-                intRowType = -1
 
                 intRowType = Enums.DataAction_Update.Update_Continue
                 ' An empty grid after the refresh leaves nothing to move to or save, so navigation

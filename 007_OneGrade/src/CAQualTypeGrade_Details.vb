@@ -374,7 +374,6 @@ Public Class CAQualTypeGrade_Details
                 CAQualTypeGrade.ExtendedDataGridView1.RefreshGrid()
                 CAQualTypeGrade.ExtendedDataGridView1.SelectRecord(ID)
 
-                intReturn = -1
 
                 'Return success code
                 intReturn = Enums.DataAction_Update.Update_Continue

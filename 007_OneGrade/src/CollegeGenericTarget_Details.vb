@@ -369,7 +369,6 @@ Public Class CollegeGenericTarget_Details
                 ' RefreshGrid reloads the rows, so the edited record is selected again by ID. Its
                 ' row index can now differ from SelectedRowIndex.
                 CollegeGenericTarget.ExtendedDataGridView1.SelectRecord(ID)
-                DataAction_Update = -1
                 DataAction_Update = Enums.DataAction_Update.Update_Continue
                 'Disable the navigation buttons if there are no records in the
                 'datagrid of the main form

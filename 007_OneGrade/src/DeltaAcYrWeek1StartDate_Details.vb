@@ -596,7 +596,6 @@ Public Class DeltaAcYrWeek1StartDate_Details
                 'Refocus the row selection on the saved record
                 DeltaAcYrWeek1StartDate.ExtendedDataGridView1.SelectRecord(ID)
 
-                m_SaveMode = -1
 
                 ' Set Mode - Data Saved
                 m_SaveMode = Enums.DataAction_Update.Update_Continue

@@ -683,7 +683,6 @@ Public Class DeltaCategoryBanding_Details
                 ' record even if its row moves.
                 DeltaCategoryBanding.ExtendedDataGridView1.RefreshGrid()
                 DeltaCategoryBanding.ExtendedDataGridView1.SelectRecord(ID)
-                Result = -1
                 Result = Enums.DataActionResults.Save_Continue
                 If DeltaCategoryBanding.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False

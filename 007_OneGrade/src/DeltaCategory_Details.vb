@@ -682,7 +682,6 @@ Public Class DeltaCategory_Details
                 If m_UpdateFailed Then Return Enums.DataAction_Update.NoUpdate_NoContinue
                 DeltaCategory.ExtendedDataGridView1.RefreshGrid()
                 DeltaCategory.ExtendedDataGridView1.SelectRecord(ID)
-                retval = -1
                 retval = Enums.DataAction_Update.Update_Continue
                 If DeltaCategory.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False

@@ -495,7 +495,6 @@ Public Class DeltaStudentInformationFlagDefinition_Details
 
                 DeltaStudentInformationFlagDefinition.ExtendedDataGridView1.SelectRecord(ID)
 
-                intReturn = -1
 
                 intReturn = Enums.DataAction_Update.Update_Continue
 

@@ -701,7 +701,6 @@ Public Class EntryLearningAimTypeGrade_Details
                 If m_UpdateFailed Then Return FormMode.Cancel
                 EntryLearningAimTypeGrade.ExtendedDataGridView1.RefreshGrid()
                 EntryLearningAimTypeGrade.ExtendedDataGridView1.SelectRecord(ID)
-                DataAction_Update = CInt(True)
                 DataAction_Update = FormMode.SaveSuccessful
                 If EntryLearningAimTypeGrade.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False

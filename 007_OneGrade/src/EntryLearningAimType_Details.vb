@@ -448,7 +448,6 @@ Public Class EntryLearningAimType_Details
                 If Not m_UpdateOK Then Return Enums.DataAction_Update.NoUpdate_NoContinue
                 EntryLearningAimType.ExtendedDataGridView1.RefreshGrid()
                 EntryLearningAimType.ExtendedDataGridView1.SelectRecord(ID)
-                result = -1     'Null the result value
                 result = Enums.DataAction_Update.Update_Continue
 
                 If EntryLearningAimType.ExtendedDataGridView1.RowCount = 0 Then

@@ -410,7 +410,6 @@ Public Class GradingScheme_Ofqual_Details
                 ' ID afterwards.
                 GradingScheme_Ofqual.ExtendedDataGridView1.SelectRecord(ID)
                 'Data has been changed and saved
-                intReturn = -1
                 intReturn = Enums.DataAction_Update.Update_Continue
                 If GradingScheme_Ofqual.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False

@@ -918,7 +918,6 @@ Public Class InYear_Details
             'Validation passed then update 
             If HasDataChanged() = True Then
                 Dim blnUpdated As Boolean = UpdateData(ID)
-                intReturn = -1
                 intReturn = If(blnUpdated, Enums.DataAction_Update.Update_Continue, Enums.DataAction_Update.NoUpdate_NoContinue)
                 If InYear.ExtendedDataGridView1.RowCount = 0 Then
                     btnBack.Enabled = False

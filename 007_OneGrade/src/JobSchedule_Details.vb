@@ -528,7 +528,6 @@ Public Class JobSchedule_Details
                 JobSchedule.ExtendedDataGridView1.RefreshGrid()
                 JobSchedule.ExtendedDataGridView1.SelectRecord(ID)
 
-                DataAction_Update = -1
                 DataAction_Update = 3
 
                 If JobSchedule.ExtendedDataGridView1.RowCount = 0 Then
