@@ -166,6 +166,22 @@ namespace BrileDor.Tests
             Assert.IsType<DataSourceResult>(result.Data);
         }
 
+        [Theory]
+        [InlineData(false, typeof(JavaScriptResult))]
+        [InlineData(true, typeof(JsonResult))]
+        public void CourseQuestionWritesNeedTheUpdatePermission(bool admin, Type expected)
+        {
+            Setting("OGP_CONNECTION_STRING", "Data Source=localhost,1;Connect Timeout=2");
+            var context = NewRequest();
+            SecurityHelper.SetUserLoginDetails(context, new UserDetsDTO { IsLoggedInOk = true, WebPlusLicenceKeyOk = true, IsStaff = true, IsAdmin = admin, UserName = "staff" });
+            var controller = new SkillsCourseQuestionsController { Url = new UrlHelper(new RequestContext(new HttpContextWrapper(context), new RouteData())) };
+            var question = new SkillsCourseQuestionsMaintViewModel();
+            Assert.IsType(expected, controller.SkillsCourseQuestions_Update(new DataSourceRequest(), question));
+            Assert.IsType(expected, controller.SkillsCourseQuestions_Create(new DataSourceRequest(), question));
+            Assert.IsType(expected, controller.SkillsCourseQuestions_Delete(5));
+            Assert.IsType(expected, controller.CopySelectedQuestions(new[] { 5 }, 2));
+        }
+
         [Fact]
         public void DepartmentsRootGoesToAllDepartmentsOfItsController()
         {

@@ -183,9 +183,9 @@ namespace BrileDor.Controllers
             HttpContext context = SessionHelper.PerformInitFunctions
                 (System.Web.HttpContext.Current, className, ajaxCall: true);
 
-            //check page access permission
-            if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))
-                return JavaScript(SecurityHelper.PermissionRedirectURL(this, Permission.READ, CallType.READ));
+            //check update permission
+            if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.Update))
+                return JavaScript(SecurityHelper.PermissionRedirectURL(this, Permission.Update, CallType.READ));
 
             SessionParams param = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.LONG);
             if (skillsCourseQuestion.CourseID < 1)
@@ -284,9 +284,9 @@ namespace BrileDor.Controllers
             HttpContext context = SessionHelper.PerformInitFunctions
                 (System.Web.HttpContext.Current, className, ajaxCall: true);
 
-            //check page access permission
-            if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))
-                return JavaScript(SecurityHelper.PermissionRedirectURL(this, Permission.READ, CallType.READ));
+            //check update permission
+            if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.Update))
+                return JavaScript(SecurityHelper.PermissionRedirectURL(this, Permission.Update, CallType.READ));
 
             SessionParams param = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.LONG);
 
@@ -379,9 +379,9 @@ namespace BrileDor.Controllers
             string className = this.PathGet(_ClassName);
             HttpContext context = SessionHelper.PerformInitFunctions(
                 System.Web.HttpContext.Current, className, true);
-            if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))
+            if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.Update))
                 return JavaScript(SecurityHelper.PermissionRedirectURL(this,
-                   Permission.READ, CallType.READ));
+                   Permission.Update, CallType.READ));
             SessionParams param = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.LONG);
             BaseViewModel vm;
             try
@@ -434,9 +434,9 @@ namespace BrileDor.Controllers
                 HttpContext context = SessionHelper.PerformInitFunctions
                     (System.Web.HttpContext.Current, className, ajaxCall: true);
 
-                //check page access permission
-                if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.READ))
-                    return JavaScript(SecurityHelper.PermissionRedirectURL(this, Permission.READ, CallType.READ));
+                //check update permission
+                if (!SecurityHelper.CheckUserAndPermission(context, this, className, Permission.Update))
+                    return JavaScript(SecurityHelper.PermissionRedirectURL(this, Permission.Update, CallType.READ));
 
                 SessionParams param = SessionHelper.GetSessionParams(context, MGRHelper.TimeoutTypes.LONG);
 
