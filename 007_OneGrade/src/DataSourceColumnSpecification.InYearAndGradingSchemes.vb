@@ -334,7 +334,7 @@ Partial Public Class DataSourceColumnSpecification
 
 		result(1).Add("Grade") : result(1).Add("50") : result(1).Add("system.string") : result(1).Add("Grade") : result(1).Add("True")
 		result(2).Add("Points") : result(2).Add("50") : result(2).Add("system.decimal") : result(2).Add("Points") : result(2).Add("True")
-		result(3).Add("GradeNo") : result(3).Add("50") : result(3).Add("system.integer") : result(3).Add("GradeNo") : result(3).Add("True")
+		result(3).Add("GradeNo") : result(3).Add("50") : result(3).Add("system.int32") : result(3).Add("GradeNo") : result(3).Add("True")
 		result(4).Add("DefaultGrade") : result(4).Add("50") : result(4).Add("system.boolean") : result(4).Add("Default Target Grade") : result(4).Add("True")
 		result(5).Add("InflatedGrade") : result(5).Add("50") : result(5).Add("system.boolean") : result(5).Add("Default Target Inflated Grade") : result(5).Add("True")
 		result(6).Add("ViewOnWebsite") : result(6).Add("50") : result(6).Add("system.boolean") : result(6).Add("View On Website") : result(6).Add("True")
@@ -383,7 +383,7 @@ Partial Public Class DataSourceColumnSpecification
       result(1).Add("Description") : result(1).Add("100") : result(1).Add("system.string") : result(1).Add("Description") : result(1).Add("True")
       result(2).Add("Grade") : result(2).Add("50") : result(2).Add("system.string") : result(2).Add("Grade") : result(2).Add("True")
       result(3).Add("Points") : result(3).Add("50") : result(3).Add("system.decimal") : result(3).Add("Points") : result(3).Add("True")
-      result(4).Add("GradeNo") : result(4).Add("50") : result(4).Add("system.integer") : result(4).Add("GradeNo") : result(4).Add("True")
+      result(4).Add("GradeNo") : result(4).Add("50") : result(4).Add("system.int32") : result(4).Add("GradeNo") : result(4).Add("True")
       result(5).Add("DefaultTarget") : result(5).Add("50") : result(5).Add("system.boolean") : result(5).Add("Default Target Grade") : result(5).Add("True")
       result(6).Add("Obsolete") : result(6).Add("50") : result(6).Add("system.boolean") : result(6).Add("Obsolete") : result(6).Add("True")
       Return result
@@ -431,7 +431,7 @@ Partial Public Class DataSourceColumnSpecification
       result(1).Add("OfqualGradingScheme") : result(1).Add("100") : result(1).Add("system.string") : result(1).Add("OfqualGradingScheme") : result(1).Add("True")
       result(2).Add("Grade") : result(2).Add("50") : result(2).Add("system.string") : result(2).Add("Grade") : result(2).Add("True")
       result(3).Add("Points") : result(3).Add("50") : result(3).Add("system.decimal") : result(3).Add("Points") : result(3).Add("True")
-      result(4).Add("GradeNo") : result(4).Add("50") : result(4).Add("system.integer") : result(4).Add("GradeNo") : result(4).Add("True")
+      result(4).Add("GradeNo") : result(4).Add("50") : result(4).Add("system.int32") : result(4).Add("GradeNo") : result(4).Add("True")
       result(5).Add("AltGrade1") : result(5).Add("50") : result(5).Add("system.string") : result(5).Add("Alt Grade 1") : result(5).Add("True")
       result(6).Add("AltGrade2") : result(6).Add("50") : result(6).Add("system.string") : result(6).Add("Alt Grade 2") : result(6).Add("True")
       result(7).Add("AltGrade3") : result(7).Add("50") : result(7).Add("system.string") : result(7).Add("Alt Grade 3") : result(7).Add("True")

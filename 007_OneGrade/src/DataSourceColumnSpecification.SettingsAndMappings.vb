@@ -550,7 +550,7 @@ Partial Public Class DataSourceColumnSpecification
 
         returnList(2).Add("GradeNo")
         returnList(2).Add("10")
-        returnList(2).Add("system.integer")
+        returnList(2).Add("system.int32")
         returnList(2).Add("GradeNo")
         returnList(2).Add("False")
 
@@ -589,7 +589,7 @@ Partial Public Class DataSourceColumnSpecification
 
         returnList(3).Add("GradeNo")
         returnList(3).Add("10")
-        returnList(3).Add("system.integer")
+        returnList(3).Add("system.int32")
         returnList(3).Add("GradeNo")
         returnList(3).Add("False")
 
