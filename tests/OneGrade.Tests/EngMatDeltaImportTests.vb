@@ -54,6 +54,21 @@ Public Class EngMatDeltaImportTests
         Assert.Equal(1, gridRows)
     End Sub
 
+    ' A spreadsheet that no provider can open: the Delta screen's xls read shows its error and returns no table.
+    <Fact>
+    Sub DeltaXlsReadThatNoProviderOpensStopsAfterItsMessage()
+        OneGradeTests.WriteSettings()
+        Dim result As Object = "not run"
+        Dim shown = OneGradeTests.RunUi(Sub()
+                                            Using f As New DeltaImportData
+                                                result = GetType(DeltaImportData).GetMethod("ReadXLSFile", BindingFlags.NonPublic Or BindingFlags.Instance).
+                                                    Invoke(f, {csv & ".xls", "18/19", New List(Of List(Of String)) From {New List(Of String) From {"ID", "System.Int32", "10", "False"}}})
+                                            End Using
+                                        End Sub)
+        Assert.Contains(shown, Function(s) s IsNot Nothing AndAlso s.StartsWith("There was a problem connecting to and reading from the Excel spreadsheet"))
+        Assert.Null(result)
+    End Sub
+
     ' With no year chosen the transfer asks for one; with a year and no database, its first step shows its own error.
     <Fact>
     Sub MarkbookTransferAsksForAYearAndReportsAFailedConnection()
