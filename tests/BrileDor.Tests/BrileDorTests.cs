@@ -142,6 +142,21 @@ namespace BrileDor.Tests
             Assert.Equal("page", SessionHelper.GetLastUserOperation(context).LastUrl);
         }
 
+        [Theory]
+        [InlineData(3, "Error: An error occured Saving EnrolmentElement data")]
+        [InlineData(5, "You must be an Administrator or Allocated to the Group in order to modify details")]
+        public void EnrolmentElementSaveNeedsAStaffMemberOfTheGroup(int groupID, string message)
+        {
+            Setting("OGP_CONNECTION_STRING", "Data Source=localhost,1;Connect Timeout=2");
+            var context = NewRequest();
+            context.Session["KEEPCACHE_SELECTED_YEAR"] = "2324";
+            context.Session["SESSION_ALL_GROUPS_FOR_2324"] = new List<TeachingGroupDTO> { new TeachingGroupDTO { GroupID = 3 } };
+            SecurityHelper.SetUserLoginDetails(context, new UserDetsDTO { IsLoggedInOk = true, WebPlusLicenceKeyOk = true, IsStaff = true, StaffID = "7", UserId = 7 });
+            var controller = new MarkbookMaintController { Url = new UrlHelper(new RequestContext(new HttpContextWrapper(context), new RouteData())) };
+            var result = (JsonResult)controller.MarkbookMaint_SaveEnrolmentElement_AjaxPost(new DataSourceRequest(), groupID, 11, 12, true, "E1");
+            Assert.Equal(message, result.Data);
+        }
+
         [Fact]
         public void CommentTypeDeleteReportsTheManagersFailure()
         {

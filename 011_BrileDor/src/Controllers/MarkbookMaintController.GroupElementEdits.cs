@@ -430,7 +430,7 @@ namespace BrileDor.Controllers
 
         [ValidateAntiForgeryToken]
         [HttpPost]
-        public ActionResult MarkbookMaint_SaveEnrolmentElement_AjaxPost([DataSourceRequest]DataSourceRequest request, int enrolmentID, int elementID, bool studentDoesElement, string groupElementCode)
+        public ActionResult MarkbookMaint_SaveEnrolmentElement_AjaxPost([DataSourceRequest]DataSourceRequest request, int selectedGroupID, int enrolmentID, int elementID, bool studentDoesElement, string groupElementCode)
         {
             String procName = this.PathGet(_ClassName);
             HttpContext context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, true, "", "");
@@ -445,6 +445,11 @@ namespace BrileDor.Controllers
             if (!SecurityHelper.CheckLicenceProductOk(context, this, procName, product, sysSetting))
             {
                 return Json(SecurityHelper.LicenceRedirectURL(this, Products.ONEGRADEWEB, callType));
+            }
+
+            if (!CanAdministerMarkbook(context) && !DataHelper.IsStaffAssignedToGroup(context, selectedGroupID, DataHelper.GetLoggedOnStaffId(context)))
+            {
+                return Json(SecurityHelper.AdminOrGroupPermissionRedirectURL(this, CallType.OTHER), JsonRequestBehavior.AllowGet);
             }
 
             BaseViewModel baseVM = new BaseViewModel();
