@@ -163,6 +163,24 @@ public class SELDEVEXTests
         Assert.Equal("ABC", section.SQLQueryParameters.Single(p => p.Tag == "@College").ReplaceValue);
     }
 
+    private static void SetContextWithSession(string url, string query)
+    {
+        var context = new HttpContext(new HttpRequest("", url, query), new HttpResponse(new StringWriter()));
+        System.Web.SessionState.SessionStateUtility.AddHttpSessionStateToContext(context, new System.Web.SessionState.HttpSessionStateContainer("s1", new System.Web.SessionState.SessionStateItemCollection(), new HttpStaticObjectsCollection(), 20, true, HttpCookieMode.UseCookies, System.Web.SessionState.SessionStateMode.InProc, false));
+        HttpContext.Current = context;
+    }
+
+    [Theory]
+    [InlineData("")]
+    [InlineData("12345")]
+    public void Office365ConfirmationWithAnotherStateIsRefused(string state)
+    {
+        SetContextWithSession("http://localhost/Account/Office365LoginConfirmed", "code=abc&state=" + state);
+        SessionHelper.SetSessionValue(SessionHelper.SessionVariable.Office365State, "9f86d081884c7d659a2feaa0c55ad015");
+        var result = new PlanningLive.Controllers.AccountController().Office365LoginConfirmed("abc", state);
+        Assert.Equal(400, Assert.IsType<System.Web.Mvc.HttpStatusCodeResult>(result).StatusCode);
+    }
+
     [Fact]
     public void FolderDeleteKeepsAnIgnoredSubfolder()
     {

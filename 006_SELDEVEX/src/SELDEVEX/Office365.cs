@@ -42,12 +42,14 @@ namespace SELDEVEX {
         }
 
         /// <summary>
-        /// Generates the login url required to login to Microsoft Office 365
+        /// Generates the login url required to login to Microsoft Office 365, with a new state kept
+        /// in the session for Office365LoginConfirmed to check
         /// </summary>
         /// <returns></returns>
         public static string LoginURL() {
+            SessionHelper.SetSessionValue(SessionHelper.SessionVariable.Office365State, Guid.NewGuid().ToString("N"));
             return "https://login.microsoftonline.com/common/oauth2/v2.0/authorize?client_id=" + ClientID() + "&response_type=code&redirect_uri=" +
-                    Uri.EscapeDataString(RedirectURL()) + "&" + "response_mode=query&scope=" + Uri.EscapeDataString(Scope) + "%20offline_access%20https%3A%2F%2Fgraph.microsoft.com%2Fmail.read&state=12345";
+                    Uri.EscapeDataString(RedirectURL()) + "&" + "response_mode=query&scope=" + Uri.EscapeDataString(Scope) + "%20offline_access%20https%3A%2F%2Fgraph.microsoft.com%2Fmail.read&state=" + SessionHelper.GetSessionValue(SessionHelper.SessionVariable.Office365State);
         }
 
         /// <summary>

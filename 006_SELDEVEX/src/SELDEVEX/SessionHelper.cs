@@ -24,6 +24,7 @@ namespace SELDEVEX
             Office365AccessToken,
             Office365RefreshToken,
             Office365AccessTokenExpiryDate,
+            Office365State,
             SidePanelOpen
         }
 

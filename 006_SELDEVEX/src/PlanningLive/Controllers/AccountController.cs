@@ -44,10 +44,12 @@ namespace PlanningLive.Controllers
 
         /// <summary>
         /// Office 365 sends the user back here (Office365.RedirectURL) with the code that is
-        /// exchanged for the access and refresh tokens.
+        /// exchanged for the access and refresh tokens, and the state of the session's log-in link.
         /// </summary>
-        public ActionResult Office365LoginConfirmed(string code)
+        public ActionResult Office365LoginConfirmed(string code, string state)
         {
+            if (string.IsNullOrEmpty(state) || state != SessionHelper.GetSessionValue(SessionHelper.SessionVariable.Office365State))
+                return new HttpStatusCodeResult(System.Net.HttpStatusCode.BadRequest);
             Office365.GenerateAccessToken(code);
             return Redirect("~/");
         }
