@@ -182,6 +182,18 @@ public class SELDEVEXTests
     }
 
     [Fact]
+    public void NewDatasourcePasswordIsEncryptedOnlyOnceOnAdd()
+    {
+        var datasource = new vImportDatasourceView { Server = "localhost", DatabaseName = "MIS", Username = "import", Password = Security.EncrytPassword("Sql!pass") };
+        datasource.PreAddNew();
+        Assert.Equal("Sql!pass", Security.DecrytPassword(datasource.Password));
+
+        var windowsDatasource = new vImportDatasourceView { Server = "localhost", DatabaseName = "MIS", WindowsAuthentication = true };
+        windowsDatasource.PreAddNew();
+        Assert.Null(windowsDatasource.Password);
+    }
+
+    [Fact]
     public void FolderDeleteKeepsAnIgnoredSubfolder()
     {
         string root = Path.Combine(Path.GetTempPath(), "seldevex-" + Guid.NewGuid());

@@ -21,7 +21,7 @@ namespace SELDEVEX
         public string UserName { get; set; }
 
         /// <summary>
-        /// Stored here as entered; this model does no encryption, unlike vImportDatasourceView.
+        /// Stored here as entered; EmailViewModel.SaveEmailSetting encrypts it before saving.
         /// </summary>
         [StringLength(200)]
         public string Password { get; set; }

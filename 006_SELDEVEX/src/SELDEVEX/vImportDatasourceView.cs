@@ -28,13 +28,5 @@ namespace SELDEVEX
         public bool WindowsAuthentication { get; set; }
 
         public int? CountOfDatasourcesInUse { get; set; }
-
-        /// <summary>
-        /// Encrypts only on add, so an edit saves Password in whatever form it is given.
-        /// </summary>
-        public override void PreAddNew()
-        {
-            Password = Security.EncrytPassword(Password);
-        }
     }
 }
