@@ -26,12 +26,12 @@ namespace SELDEVEX
 
             List<GridButton> GridColumnButtons = new List<GridButton>();
             GridColumnButtons.Add(new GridButton { ButtonType = GridButton.buttonType.Command, CommandName = "Reorder", ButtonClass = "glyphicon-resize-vertical", ToolTip = "Reorder Columns" });
-            GridColumnButtons.Add(new GridButton { ButtonType = GridButton.buttonType.Popup, CommandName = "Popup", URL = "~/Views/Manage/RoomDetail.cshtml" });
+            GridColumnButtons.Add(new GridButton { ButtonType = GridButton.buttonType.Popup, CommandName = "Popup", URL = "~/Views/Reporting/DashboardSectionColumnGridDetail.cshtml" });
 
             Grid GridColumn = new Grid
             {
                 HasAddNewButton = false,
-                AddNewPopUpFile = "~/Views/Manage/RoomDetail.cshtml",
+                AddNewPopUpFile = "~/Views/Reporting/DashboardSectionColumnGridDetail.cshtml",
                 HasFilter = true,
                 PagerRowsPerPage = 500,
                 HasPager = false,
