@@ -5,6 +5,7 @@ using System.Configuration;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Threading.Tasks;
 using System.Web;
 using System.Web.Mvc;
 using System.Web.Routing;
@@ -15,6 +16,7 @@ using BrileDor.Models;
 using IxdeRex;
 using Kendo.Mvc.UI;
 using Microsoft.Owin.Host.SystemWeb;
+using TC.DAL.DataMGT;
 using TC.DAL.DataMGT.DTO;
 using TC.DAL.Utils;
 using Xunit;
@@ -155,6 +157,23 @@ namespace BrileDor.Tests
             var controller = new MarkbookMaintController { Url = new UrlHelper(new RequestContext(new HttpContextWrapper(context), new RouteData())) };
             var result = (JsonResult)controller.MarkbookMaint_SaveEnrolmentElement_AjaxPost(new DataSourceRequest(), groupID, 11, 12, true, "E1");
             Assert.Equal(message, result.Data);
+        }
+
+        [Theory]
+        [InlineData(false, "0", "You dont have the required permission to view this group")]
+        [InlineData(false, "5", "You dont have the required permission to view this group")]
+        [InlineData(false, "3", "")]
+        [InlineData(true, "0", "")]
+        public async Task AuditEntriesOfAGroupNeedAnAdministratorOrAMember(bool admin, string groupID, string message)
+        {
+            Setting("OGP_CONNECTION_STRING", "Data Source=localhost,1;Connect Timeout=2");
+            var context = NewRequest();
+            context.Session["KEEPCACHE_SELECTED_YEAR"] = "2324";
+            context.Session["SESSION_ALL_GROUPS_FOR_2324"] = new List<TeachingGroupDTO> { new TeachingGroupDTO { GroupID = 3 } };
+            SecurityHelper.SetUserLoginDetails(context, new UserDetsDTO { IsLoggedInOk = true, WebPlusLicenceKeyOk = true, IsStaff = true, IsAdmin = admin, StaffID = "7" });
+            var filters = new List<MarkBookMGR.Filter> { new MarkBookMGR.Filter { Field = "GroupIDFK", Operator = "eq", Value = groupID } };
+            var result = (JsonResult)await new MarkbookAuditController().GetPaginatedMarkbookAuditEntries(new MarkbookAuditController.RequestPayload { Filters1 = filters, Take = 10 });
+            Assert.Equal(message, new RouteValueDictionary(result.Data)["message"]);
         }
 
         [Fact]

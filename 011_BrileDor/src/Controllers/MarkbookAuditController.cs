@@ -37,6 +37,12 @@ namespace BrileDor.Controllers
                         payload.Filters1.Remove(filter);
                     }
                 }
+                // As on the Audit page, a non-administrator sees only a group they are a member of.
+                if (!SecurityHelper.IsAdmin(this.PathGet(_ClassName)) && !payload.Filters1.Any(f => string.Equals(f.Field, "GroupIDFK", StringComparison.OrdinalIgnoreCase)
+                        && string.Equals(f.Operator, "eq", StringComparison.OrdinalIgnoreCase) && int.TryParse(f.Value, out int groupId) && groupId > 0 && new BL.MarkbookData().IsUserMemberOfGroup(groupId)))
+                {
+                    return Json(new { Entries = res, success = false, message = "You dont have the required permission to view this group" }, JsonRequestBehavior.AllowGet);
+                }
                 payload.DateTo = payload.DateTo.AddDays(1);
                 (List<MarkbookAuditDto> data, int totalCount) = await GetPaginatedMarkbookAuditEntrieData(payload.Filters1, payload.Page, payload.Take, payload.OrderByField, payload.IsAscending, payload.DateFrom, payload.DateTo);
                 return new JsonResult { Data = new { Entries = data, total = totalCount }, JsonRequestBehavior = JsonRequestBehavior.AllowGet, MaxJsonLength = Int32.MaxValue };
