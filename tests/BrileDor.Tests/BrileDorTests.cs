@@ -176,6 +176,22 @@ namespace BrileDor.Tests
             Assert.Equal(message, new RouteValueDictionary(result.Data)["message"]);
         }
 
+        [Theory]
+        [InlineData(false, "S1", false)]
+        [InlineData(false, "S2", true)]
+        [InlineData(true, "S2", false)]
+        public void StudentFeedbackSaveNeedsStaffOrTheStudentThemself(bool staff, string studentRef, bool refused)
+        {
+            Setting("OGP_CONNECTION_STRING", "Data Source=localhost,1;Connect Timeout=2");
+            var context = NewRequest();
+            context.Session["KEEPCACHE_SELECTED_YEAR"] = "2324";
+            SecurityHelper.SetUserLoginDetails(context, new UserDetsDTO { IsLoggedInOk = true, WebPlusLicenceKeyOk = true, IsStaff = staff, IsStudent = !staff, UserId = 7 });
+            SecurityHelper.SetStudentLoginDetails(context, staff ? null : new StudentDetsDTO { StudentRef = "S1" });
+            var controller = new MarkbookStudentController { Url = new UrlHelper(new RequestContext(new HttpContextWrapper(context), new RouteData())) };
+            var result = (JsonResult)controller.MarkbookStudent_SaveFeedback_AjaxPost(studentRef, 4, 5, 6, 7, "Well done");
+            Assert.Equal(refused, ((string)result.Data).StartsWith("window.location"));
+        }
+
         [Fact]
         public void CommentTypeDeleteReportsTheManagersFailure()
         {

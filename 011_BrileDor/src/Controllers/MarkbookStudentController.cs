@@ -401,6 +401,13 @@ namespace BrileDor.Controllers
 
             OGWPermission.CallType callType = OGWPermission.CallType.Update;
 
+            // Check valid user: staff, or a student saving on their own record...
+            StudentDetsDTO studentLoginDetails = SecurityHelper.GetStudentLoginDetails(context);
+            if (!SecurityHelper.CheckUserAndPermission(context, this, currentProcName, MarkbookStudentController._StaffPermission)
+                && !(SecurityHelper.CheckUserAndPermission(context, this, currentProcName, MarkbookStudentController._StudentPermission)
+                     && studentLoginDetails != null && studentLoginDetails.StudentRef == StudentRef))
+                return Json(SecurityHelper.PermissionRedirectURL(this, MarkbookStudentController._StaffPermission, callType));
+
             // Check correct product Licence...
             if (!SecurityHelper.CheckLicenceProductOk(context, this, currentProcName, OGWPermission.Products.OneWeb_Plus, ""))
                 return Json(SecurityHelper.LicenceRedirectURL(this, OGWPermission.Products.OneWeb_Plus, callType));
