@@ -194,6 +194,23 @@ public class SELDEVEXTests
     }
 
     [Fact]
+    public void UploadAfterAnEmptyFileInputReadsItsOwnFile()
+    {
+        var nonPublic = System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance;
+        var request = new HttpRequest("", "http://localhost/Manage/SaveAttachment", "TableName=Email&ForeignKeyID=4&AttachmentDescription=Notes");
+        var files = (HttpFileCollection)Activator.CreateInstance(typeof(HttpFileCollection), true);
+        var notes = new MemoryStream(System.Text.Encoding.UTF8.GetBytes("Meeting notes"));
+        foreach (var file in new[] { new object[] { "", "application/octet-stream", new MemoryStream(), 0L, 0L }, new object[] { "Notes.txt", "text/plain", notes, 0L, notes.Length } })
+            typeof(HttpFileCollection).GetMethod("AddFile", nonPublic).Invoke(files, new[] { "Upload" + files.Count, Activator.CreateInstance(typeof(HttpPostedFile), nonPublic, null, file, null) });
+        Assert.Empty(request.Form); // read first, so that the form does not replace the files set next
+        typeof(HttpRequest).GetField("files", nonPublic).SetValue(request, files);
+        HttpContext.Current = new HttpContext(request, new HttpResponse(new StringWriter()));
+
+        Assert.IsType<NullReferenceException>(Record.Exception(() => PagePanelAttachment.SaveAttachment())); // no database connection string here
+        Assert.Equal(notes.Length, notes.Position);
+    }
+
+    [Fact]
     public void FolderDeleteKeepsAnIgnoredSubfolder()
     {
         string root = Path.Combine(Path.GetTempPath(), "seldevex-" + Guid.NewGuid());

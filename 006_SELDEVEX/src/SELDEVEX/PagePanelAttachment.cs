@@ -233,8 +233,8 @@ namespace SELDEVEX
                         SQLHelper.SQLQuery = "SELECT * FROM Attachment WHERE 1=0";
                         SQLHelper.UpdateTable(attachment, "AttachmentID");
                     }
-                    FileIndex++;
                 }
+                FileIndex++;
             }
         }
 
