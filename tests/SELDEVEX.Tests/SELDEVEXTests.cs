@@ -211,6 +211,15 @@ public class SELDEVEXTests
     }
 
     [Fact]
+    public void HistoryOfASuccessfulTaskRunIsValid()
+    {
+        var history = new ProcessAgentTaskHistoryView { ProcessAgentTaskID = 2, ProcessAgentTaskTitle = "Email Creator", StartTime = DateTime.Now.AddMinutes(-1), EndTime = DateTime.Now, ProcessAgentTaskHistoryStatusID = 2 };
+        foreach (var property in typeof(ProcessAgentTaskHistoryView).GetProperties().Where(p => p.DeclaringType == typeof(ProcessAgentTaskHistoryView)))
+            foreach (var validation in property.GetCustomAttributes(true))
+                Assert.True((bool)validation.GetType().GetMethod("IsValid", new[] { typeof(object) }).Invoke(validation, new[] { property.GetValue(history) }), property.Name);
+    }
+
+    [Fact]
     public void FolderDeleteKeepsAnIgnoredSubfolder()
     {
         string root = Path.Combine(Path.GetTempPath(), "seldevex-" + Guid.NewGuid());

@@ -27,10 +27,8 @@ namespace SELDEVEX
         [Required]
         public int ProcessAgentTaskHistoryStatusID { get; set; }
         /// <summary>
-        /// Required rejects null and empty strings by default, so every history row needs some
-        /// error text to validate.
+        /// Set only for a failed run.
         /// </summary>
-        [Required]
         [StringLength(8000)]
         public string ErrorMessage { get; set; }
     }
