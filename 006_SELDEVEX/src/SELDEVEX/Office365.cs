@@ -193,7 +193,7 @@ namespace SELDEVEX {
         /// Shows the details of the User
         /// </summary>
         public static void DownloadUserFile() {
-            CodeLibrary.DownloadFile(Encoding.ASCII.GetBytes(FindUser().ToString()), "User.txt");
+            CodeLibrary.DownloadFile(Encoding.UTF8.GetBytes(FindUser().ToString()), "User.txt");
         }
 
         /// <summary>
@@ -217,7 +217,7 @@ namespace SELDEVEX {
 
             JObject json = JObject.Parse((httpClient.GetAsync(findCalendarUrl)).Result.Content.ReadAsStringAsync().Result);
 
-            CodeLibrary.DownloadFile(Encoding.ASCII.GetBytes(json.ToString()), "Calendar.txt");
+            CodeLibrary.DownloadFile(Encoding.UTF8.GetBytes(json.ToString()), "Calendar.txt");
         }
 
         /// <summary>

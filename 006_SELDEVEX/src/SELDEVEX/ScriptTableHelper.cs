@@ -133,7 +133,7 @@ namespace SELDEVEX
                 TableInsert(row, IdentityValue, 2); //Next level
             }
 
-            CodeLibrary.DownloadFile(System.Text.Encoding.ASCII.GetBytes(sb.ToString()), "Script.sql");
+            CodeLibrary.DownloadFile(System.Text.Encoding.UTF8.GetPreamble().Concat(System.Text.Encoding.UTF8.GetBytes(sb.ToString())).ToArray(), "Script.sql");
 
             return sb.ToString();
         }
