@@ -44,6 +44,8 @@ namespace BrileDor.Controllers
                 // Check valid user with correct permission...
                 if (!SecurityHelper.CheckUserAndPermission(context, this, currentProcName, MarkbookStudentController._StudentPermission))
                     return JavaScript(SecurityHelper.PermissionRedirectURL(this, MarkbookStudentController._StudentPermission, callType));
+                // A student sees only their own groups, whatever reference was sent...
+                studentRef = SecurityHelper.GetStudentLoginDetails(context)?.StudentRef;
             }
             else
             {
