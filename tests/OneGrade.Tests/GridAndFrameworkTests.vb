@@ -50,6 +50,21 @@ Public Class GridAndFrameworkTests
         Assert.Equal({3, 1}, counts)
     End Sub
 
+    ' Text columns of a screen's list reach the grid's query as trimmed text, a missing value as ''.
+    <Theory>
+    <InlineData("vDeltaCategoryBandingColumnList", "DeltaScoreName")>
+    <InlineData("EstActVA_GroupingColumnList", "GroupingEstGrade_AcYr")>
+    Sub GridQueryReadsATextColumnAsText(list As String, column As String)
+        Dim sql As String = Nothing
+        OneGradeTests.RunUi(Sub()
+                                Using g As New ExtendedDataGridView
+                                    g.ColumnArrayList = CType(GetType(DataSourceColumnSpecification).GetProperty(list).GetValue(New DataSourceColumnSpecification), List(Of List(Of String)))
+                                    sql = CStr(GetType(ExtendedDataGridView).GetMethod("SQLSELECTString", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {"v"}))
+                                End Using
+                            End Sub)
+        Assert.Contains("ISNULL(RTRIM(" & column & "),'') AS " & column & ",", sql)
+    End Sub
+
     <Fact>
     Sub TargetGradeExportRemovesOnlyTheSecondCopyOfEachStudentCourse()
         Dim t As New DataTable
