@@ -680,12 +680,12 @@ Partial Public Module JobExecution
                                     fwLearnerKey = dupdt.Rows(k).Item(1).ToString
                                     addedDup = False
                                     For j = 0 To _importTable.Rows.Count - 1
-                                        ' Both fields are compared case-sensitively here, whereas
-                                        ' neighbouring branches upper-case the learner key.
-                                        If _importTable.Rows(j).Item(1).ToString() = fwAcademicYear And _importTable.Rows(j).Item(2).ToString() = fwLearnerKey And addedDup = False Then
+                                        ' The learner key is upper-cased on both sides, as
+                                        ' GetTableDuplicates groups it, so ab12 and AB12 are one key.
+                                        If _importTable.Rows(j).Item(1).ToString() = fwAcademicYear And _importTable.Rows(j).Item(2).ToString().ToUpper() = fwLearnerKey.ToUpper() And addedDup = False Then
                                             addedDup = True
                                         Else
-                                            If _importTable.Rows(j).Item(1).ToString() = fwAcademicYear And _importTable.Rows(j).Item(2).ToString() = fwLearnerKey And addedDup = True Then
+                                            If _importTable.Rows(j).Item(1).ToString() = fwAcademicYear And _importTable.Rows(j).Item(2).ToString().ToUpper() = fwLearnerKey.ToUpper() And addedDup = True Then
                                                 _importTable.Rows.RemoveAt(j)
                                                 j = j - 1
                                             End If

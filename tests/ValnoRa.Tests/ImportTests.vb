@@ -102,6 +102,21 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub StudentImageDeDuplicationEndsWhenARefIsWrittenInTwoCases()
+        Dim images As New DataTable
+        For Each name In {"ID", "AcademicYearID", "StudentRef", "StudentImage"}
+            images.Columns.Add(name)
+        Next
+        images.Rows.Add("1", "2021", "ab12", DBNull.Value)
+        images.Rows.Add("2", "2021", "AB12", DBNull.Value)
+        SetModuleField("_importTable", images)
+        SetModuleField("m_ImportLib_VAImportID", 36)
+        Dim run = Tasks.Task.Run(Function() JobExecution.P_VA_DeDuplicate(JobExecution.P_GetVADuplicates()))
+        Assert.True(run.Wait(10000))
+        Assert.Equal("1", run.Result.Rows.Cast(Of DataRow).Single()("ID"))
+    End Sub
+
+    <Fact>
     Public Sub CombinedImportStepsReportAQueryThatFails()
         Dim years As New DataTable
         years.Columns.Add("AcademicYearID")
