@@ -9,11 +9,10 @@ Partial Public Module JobExecution
     ''' </summary>
     Public Function DeDuplicateImportData(dupdt As DataTable, ImportID As Integer) As Boolean
         ' CompleteDeDupe becomes True when any branch finishes a pass. It stays False for an
-        ' unlisted ID, for an empty dupdt, or when an exception comes before the first branch
-        ' completes.
+        ' unlisted ID or an empty dupdt, and any exception sets it back to False.
         Dim CompleteDeDupe As Boolean = False
-        ' Any exception ends the work at once, and the function returns CompleteDeDupe as it
-        ' stood. _importTable keeps whatever removals were already made.
+        ' Any exception ends the work at once, and the function returns False, even after a
+        ' finished pass. _importTable keeps whatever removals were already made.
         Try
             ' Only these IDs do any work. Each listed ID needs a branch below that can remove
             ' rows, because the While loop ends only when GetTableDuplicates returns an empty
@@ -720,7 +719,7 @@ Partial Public Module JobExecution
                 End If
             End If
         Catch ex As Exception
-
+            CompleteDeDupe = False
         End Try
         Return CompleteDeDupe
     End Function
