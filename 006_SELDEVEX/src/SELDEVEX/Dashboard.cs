@@ -269,6 +269,10 @@ namespace SELDEVEX
 
         public static MessageViewer DashboardImport()
         {
+            // The delete and the import share one transaction, so an import that fails leaves the
+            // dashboard's sections, columns and filters as they were.
+            using System.Transactions.TransactionScope scope = new System.Transactions.TransactionScope();
+
             // Delete
             DataHelper dh = new DataHelper();
             dh.SQLQuery = "DELETE FROM DashboardSectionColumn WHERE DashboardSectionID IN (SELECT DashboardSectionID FROM DashboardSection WHERE DashboardID =  @DashboardID) " +
@@ -279,7 +283,9 @@ namespace SELDEVEX
 
             // Import
             XMLTableSave xts = new XMLTableSave();
-            return xts.ImportFile();
+            MessageViewer mv = xts.ImportFile();
+            if (mv.MessageType == MessageViewer.messageType.success) { scope.Complete(); }
+            return mv;
         }
     }
 }

@@ -144,7 +144,8 @@ namespace SELDEVEX
                         }
 
                         // Tables are saved one at a time, so a failure part way leaves the earlier
-                        // tables saved while the message reports failure.
+                        // tables saved while the message reports failure, unless the caller's
+                        // transaction (as in DashboardImport) rolls them back.
                         XT.SaveDataList();
                     }
 
