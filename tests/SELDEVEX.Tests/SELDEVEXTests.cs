@@ -246,4 +246,11 @@ public class SELDEVEXTests
         var button = new GridButton { ButtonType = GridButton.buttonType.Link, UseExternalLink = true, UseExternalLinkColumnID = "Link" };
         Assert.Equal("href=\"https://intranet/Course Guide.pdf?a=1&amp;b=2\"", button.LinkURL(new LinkRow { Link = "https://intranet/Course Guide.pdf?a=1&b=2" }, "ID", null));
     }
+
+    [Fact]
+    public void MailLinkKeepsTheWholeSubjectAndBody()
+    {
+        Assert.Equal("mailTo:ann@college.ac.uk?Subject=Maths%20%26%20English%3F%20%231&Body=Hi%20Ann,%0D%0A%0D%0APlease%20see%20me.%0D%0AThanks",
+            Email.MailTo("Ann", "ann@college.ac.uk", "Maths & English? #1", "Please see me.\r\nThanks"));
+    }
 }

@@ -150,14 +150,14 @@ namespace SELDEVEX
                 ToAddress + //To address
 
                 "?Subject=" +
-                Subject.Replace(" ", "%20") + //Subject
+                Uri.EscapeDataString(Subject) + //Subject
 
                 "&Body=" + "Hi%20" +
-                (Forenames != null ? Forenames.Trim() : string.Empty) + //Forename,
+                (Forenames != null ? Uri.EscapeDataString(Forenames.Trim()) : string.Empty) + //Forename,
                 ","+
                 breakCharacter +
                 breakCharacter +
-                Body.Replace(" ", "%20"); //Body text            
+                Uri.EscapeDataString(Body); //Body text            
 
             return Link;
         }
