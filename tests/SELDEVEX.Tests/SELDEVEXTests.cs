@@ -253,4 +253,24 @@ public class SELDEVEXTests
         Assert.Equal("mailTo:ann@college.ac.uk?Subject=Maths%20%26%20English%3F%20%231&Body=Hi%20Ann,%0D%0A%0D%0APlease%20see%20me.%0D%0AThanks",
             Email.MailTo("Ann", "ann@college.ac.uk", "Maths & English? #1", "Please see me.\r\nThanks"));
     }
+
+    [Fact]
+    public void ApplicationPathWithoutAnEntryAssemblyIsInTheApplicationFolder()
+    {
+        AppDomain web = AppDomain.CreateDomain("web", null, new AppDomainSetup { ApplicationBase = AppDomain.CurrentDomain.BaseDirectory });
+        try
+        {
+            web.DoCallBack(ApplicationPathOfWebsite);
+            Assert.Equal(Path.GetDirectoryName(AppDomain.CurrentDomain.BaseDirectory) + "\\Website", web.GetData("path"));
+        }
+        finally
+        {
+            AppDomain.Unload(web);
+        }
+    }
+
+    private static void ApplicationPathOfWebsite()
+    {
+        AppDomain.CurrentDomain.SetData("path", FileHelper.ApplicationPath("Website"));
+    }
 }

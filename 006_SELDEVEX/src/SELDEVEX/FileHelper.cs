@@ -163,13 +163,14 @@ namespace SELDEVEX
         }
 
         /// <summary>
-        /// Returns the given file path relative to the folder of the entry assembly
+        /// Returns the given file path relative to the folder of the entry assembly, or of the
+        /// application where there is none
         /// </summary>
         /// <param name="filePath">The relative path of the file</param>
         public static string ApplicationPath(string filePath)
         {
-            // Under ASP.NET the entry assembly can be null, which makes this call throw.
-            return System.IO.Path.GetDirectoryName(Assembly.GetEntryAssembly().Location) + "\\" + filePath;
+            // Under ASP.NET there is no entry assembly, so the application's base folder is used.
+            return System.IO.Path.GetDirectoryName(Assembly.GetEntryAssembly()?.Location ?? AppDomain.CurrentDomain.BaseDirectory) + "\\" + filePath;
         }
 
         ///<summary>
