@@ -80,6 +80,19 @@ namespace BrileDor.Tests
         }
 
         [Fact]
+        public void PasswordChangeWithInvalidValuesIsNotReportedAsChanged()
+        {
+            Setting("OGP_AUTH_MODE", "FORMS");
+            var context = NewRequest();
+            SecurityHelper.SetUserLoginDetails(context, new UserDetsDTO { IsLoggedInOk = true, WebPlusLicenceKeyOk = true, IsStaff = true, UserId = 7, UserName = "staff" });
+            var controller = new LoginController();
+            controller.ModelState.AddModelError("CurrentPassword", "Please enter your Current Password");
+            var result = controller.UserAdmin(new UserDetailsViewModel { UserID = 7, Username = "staff", NewPassword1 = "newpassword", NewPassword2 = "newpassword" });
+            Assert.IsType<ViewResult>(result);
+            Assert.DoesNotContain("Password Changed", SessionHelper.GetSessionMsgs(context));
+        }
+
+        [Fact]
         public void EntraStartupRegistersNothingUnlessOAuth()
         {
             Setting("OGP_AUTH_MODE", "FORMS");

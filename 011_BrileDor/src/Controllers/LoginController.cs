@@ -724,6 +724,7 @@ namespace BrileDor.Controllers
             }
             else
             {
+                validationOk = false;
                 friendlyMsg = $"Values are incorrect";
             }
 
