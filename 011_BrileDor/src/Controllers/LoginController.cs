@@ -96,7 +96,7 @@ namespace BrileDor.Controllers
             }
             // After a Windows or demo logout this marker stops the automatic sign-in below from
             // logging the user straight back in. Restart clears it.
-            if (context.Session["SESSION_LOGGED_OUT"] != null)
+            if (context.Request.Cookies["SESSION_LOGGED_OUT"] != null)
             {
                 return RedirectToAction("logout", "Login");
             }
@@ -549,8 +549,9 @@ namespace BrileDor.Controllers
                 if (intAuth || isDemoMode)
                 {
                     // Windows and demo modes would sign the user back in automatically. The marker
-                    // keeps them on the logout page until restart clears it.
-                    context.Session["SESSION_LOGGED_OUT"] = DateTime.Now;
+                    // keeps them on the logout page until restart clears it. It is a cookie, as the
+                    // session was abandoned above and loses what is written to it now.
+                    context.Response.Cookies.Add(new HttpCookie("SESSION_LOGGED_OUT", DateTime.Now.Ticks.ToString()));
                     return View();
                 }
                 else
@@ -570,7 +571,7 @@ namespace BrileDor.Controllers
             //deal with Session and Cookie variables
             var context = SessionHelper.PerformInitFunctions(System.Web.HttpContext.Current, procName, false, "", "");
             // The logout marker is cleared, so Index may sign in automatically again.
-            context.Session["SESSION_LOGGED_OUT"] = null;
+            context.Response.Cookies.Add(new HttpCookie("SESSION_LOGGED_OUT") { Expires = DateTime.Now.AddDays(-1) });
 
             bool isSudentImpersonating = false;
             var sessionObject = context.Session["SESSION_STUDENT_IMPERSONATE"];
