@@ -75,12 +75,14 @@ namespace EvreMex
 
             if (reload)
             {
-                this.txtAppPoolName.Text = Global.WebsiteAppPoolName;
                 // Setting Text on this drop-down list selects the matching site, which raises
                 // SelectedIndexChanged and refills the website, pool and path boxes. The saved
                 // values below are assigned after it for that reason.
                 this.cboSites.Text = Global.SiteName;
                 this.txtWebsite.Text = Global.WebsiteName;
+                // The pool is restored after the website name because the website name's
+                // TextChanged handler sets the pool to the name.
+                this.txtAppPoolName.Text = Global.WebsiteAppPoolName;
                 // The path is restored after the website name because the website name's
                 // TextChanged handler rewrites the path when it contains "inetpub".
                 this.txtPhysicalPath.Text = Global.WebsitePhysicalPath;

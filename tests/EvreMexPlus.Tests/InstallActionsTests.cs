@@ -91,6 +91,22 @@ namespace EvreMex.Tests
     
 
         [Fact]
+        public void NewWebsiteForm_ReloadKeepsTheSavedAppPoolName()
+        {
+            string dir = NewFolder();
+            Environment.SetEnvironmentVariable("IIS_APPLICATIONHOST_CONFIG", Path.Combine(dir, "applicationHost.config"));
+            Global.SiteName = "Default Web Site";
+            Global.WebsiteName = "Portal";
+            Global.WebsiteAppPoolName = "PortalPool";
+            Global.WebsitePhysicalPath = dir;
+            using (var form = new NewWebsiteForm(true))
+            {
+                var pool = (TextBox)typeof(NewWebsiteForm).GetField("txtAppPoolName", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+                Assert.Equal("PortalPool", pool.Text);
+            }
+        }
+
+        [Fact]
         public void UpgradeWebsiteNext_StopsWhenThePayloadIsMissing()
         {
             string dir = NewFolder(), cwd = Directory.GetCurrentDirectory(), shown = null;
