@@ -517,6 +517,7 @@ Public Class DeltaCategory_Details
                     End Using
                 End Using
             Catch ex As Exception
+                m_UpdateFailed = True
                 ErrMsgbox.Show("There was a problem saving the data to the database." & Chr(13) & Chr(10) & ex.Message, ex.StackTrace)
             Finally
             End Try
