@@ -119,8 +119,8 @@ Partial Public Class CombinedImportData
                                     Cm.Parameters.Add("@ID", SqlDbType.Int)
                                     Cm.Parameters("@ID").Value = Me.ImportID
                                     Cm.Parameters.Add("@ImportSource", SqlDbType.VarChar)
-                                    ' ImportSource holds a short code per source: "CSV", "SQL" or
-                                    ' "PTH".
+                                    ' ImportSource holds a short code per source: "CSV", "SQL",
+                                    ' "XLS" or "PTH".
                                     Cm.Parameters("@ImportSource").Value = "SQL"
                                     Cm.Parameters.Add("@ServerName", SqlDbType.VarChar)
                                     Cm.Parameters("@ServerName").Value = txtServer.Text
@@ -155,6 +155,30 @@ Partial Public Class CombinedImportData
                                     Cn.Close()
                                 End Using
 
+                            End If
+
+                            If Me.rbXLS.Checked Then
+                                Using Cm As New SqlCommand("UPDATE Import SET " _
+                                        & "ImportSource = @ImportSource, " _
+                                        & "XLSFilePath = @XLSFilePath, " _
+                                        & "AcademicYearID = @AcademicYearID " _
+                                        & "WHERE Import.ID = @ID", Cn)
+                                    Cm.Parameters.Add("@ID", SqlDbType.Int)
+                                    Cm.Parameters("@ID").Value = Me.ImportID
+                                    Cm.Parameters.Add("@ImportSource", SqlDbType.VarChar)
+                                    Cm.Parameters("@ImportSource").Value = "XLS"
+                                    Cm.Parameters.Add("@XLSFilePath", SqlDbType.VarChar)
+                                    Cm.Parameters("@XLSFilePath").Value = txtXLSFilePathplusFile.Text
+                                    Cm.Parameters.Add("@AcademicYearID", SqlDbType.VarChar)
+                                    ' Not Nothing here, because the validation above rejects a
+                                    ' missing academic year for XLS.
+                                    Cm.Parameters("@AcademicYearID").Value = cboAcademicYearID.SelectedValue.ToString()
+
+                                    Cm.CommandType = CommandType.Text
+                                    Cn.Open()
+                                    Cm.ExecuteNonQuery()
+                                    Cn.Close()
+                                End Using
                             End If
 
                             If Me.rbFolder.Checked Then
