@@ -74,17 +74,25 @@ Public Class ImportDataTests
         Assert.StartsWith("There was a problem with the data being imported.", text)
     End Sub
 
-    ' The SQL Server source's settings reach the connection as entered, a password with ; = and " and a timeout of 12.5.
-    <Fact>
-    Sub SqlServerSourceSettingsReachTheConnectionAsEntered()
+    ' The SQL Server source's settings reach the connection as entered, a password with ; = and " and a timeout of 12.5,
+    ' on the Import Data screen and on the Combined Import screen.
+    <Theory>
+    <InlineData(GetType(ImportData), "SQLConnString")>
+    <InlineData(GetType(CombinedImportData), "SQLConnectionString")>
+    Sub SqlServerSourceSettingsReachTheConnectionAsEntered(screen As Type, member As String)
         Dim conn As String = Nothing
-        OnImportScreen(Sub(f)
-                           For Each pair In {"txtServer=localhost", "txtDatabase=OneGrade", "txtUserName=importer", "txtPassword=p;w=1""x", "txttimeout=12.5"}
-                               f.Controls.Find(pair.Split("="c)(0), True)(0).Text = pair.Substring(pair.IndexOf("="c) + 1)
-                           Next
-                           CType(f.Controls.Find("chkWinAuth", True)(0), CheckBox).Checked = False
-                           conn = f.SQLConnString
-                       End Sub)
+        OneGradeTests.WriteSettings()
+        OneGradeTests.RunUi(Sub()
+                                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+                                Using f As Form = CType(Activator.CreateInstance(screen), Form)
+                                    For Each pair In {"txtServer=localhost", "txtDatabase=OneGrade", "txtUserName=importer", "txtPassword=p;w=1""x", "txttimeout=12.5"}
+                                        f.Controls.Find(pair.Split("="c)(0), True)(0).Text = pair.Substring(pair.IndexOf("="c) + 1)
+                                    Next
+                                    CType(f.Controls.Find("chkWinAuth", True)(0), CheckBox).Checked = False
+                                    conn = CStr(screen.InvokeMember(member, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or
+                                                                    BindingFlags.InvokeMethod Or BindingFlags.GetProperty, Nothing, f, Nothing))
+                                End Using
+                            End Sub)
         Dim b As New SqlConnectionStringBuilder(conn)
         Assert.Equal({"localhost", "importer", "p;w=1""x"}, {b.DataSource, b.UserID, b.Password})
         Assert.Equal(12, b.ConnectTimeout)
