@@ -482,7 +482,8 @@ Partial Public Class DeltaImportData
     ''' <summary>
     ''' Returns one row for each parsed line whose field count differs from NumCols, plus one row
     ''' for each line the parser rejects. The header line is counted as row 1. If every line
-    ''' matches, the result is an empty table. If the file yields no fields, the result is Nothing.
+    ''' matches, the result is an empty table. If the file yields no fields, the result is one row
+    ''' of 0 columns.
     ''' </summary>
     Private Function CheckNumColumnsCSV(ByVal strFilePathandName As String, ByVal NumCols As Integer) As DataTable
         Dim MaxProgressBar As Integer = 20
@@ -581,6 +582,15 @@ Partial Public Class DeltaImportData
             dtParser.Dispose()
             dtParser = Nothing
         End Try
+        If dt Is Nothing Then
+            dt = New DataTable("dt_ColCount")
+            dt.Columns.Add("RowNumber", GetType(String)).ReadOnly = True
+            dt.Columns.Add("ExpectedColumns", GetType(String)).Caption = "Expected Columns"
+            dt.Columns("ExpectedColumns").ReadOnly = True
+            dt.Columns.Add("ActualColumns", GetType(String)).Caption = "Actual Columns"
+            dt.Columns("ActualColumns").ReadOnly = True
+            dt.Rows.Add("1", NumCols, 0)
+        End If
         Return dt
     End Function
 

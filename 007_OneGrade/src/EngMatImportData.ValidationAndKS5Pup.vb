@@ -106,8 +106,8 @@ Partial Public Class EngMatImportData
 
     ''' <summary>
     ''' Returns one row for each CSV record whose field count differs from NumCols or which the
-    ''' parser reports as malformed. The header record is counted too. Returns Nothing when the file
-    ''' yields no records.
+    ''' parser reports as malformed. The header record is counted too. A file that yields no records
+    ''' gives one row of 0 columns.
     ''' </summary>
     Private Function CheckNumColumnsCSV(ByVal strFilePathandName As String, ByVal NumCols As Integer) As System.Data.DataTable
 
@@ -212,6 +212,15 @@ Partial Public Class EngMatImportData
         Finally
             fileReader.Dispose()
         End Try
+        If dt_ColCount Is Nothing Then
+            dt_ColCount = New System.Data.DataTable("dt_ColCount")
+            dt_ColCount.Columns.Add("RowNumber", GetType(String)).ReadOnly = True
+            dt_ColCount.Columns.Add("ExpectedColumns", GetType(String)).Caption = "Expected Columns"
+            dt_ColCount.Columns("ExpectedColumns").ReadOnly = True
+            dt_ColCount.Columns.Add("ActualColumns", GetType(String)).Caption = "Actual Columns"
+            dt_ColCount.Columns("ActualColumns").ReadOnly = True
+            dt_ColCount.Rows.Add("1", NumCols, 0)
+        End If
 
         Return dt_ColCount
 

@@ -191,8 +191,8 @@ Partial Public Class ImportData
 
 
     ''' <summary>
-    ''' Returns Nothing when the file yields no rows. Otherwise it returns a table listing only rows
-    ''' whose field count differs from NumCols or that fail to parse. An empty table means every row
+    ''' Returns a table listing only rows whose field count differs from NumCols or that fail to
+    ''' parse, or one row of 0 columns when the file yields no rows. An empty table means every row
     ''' matched.
     ''' </summary>
     Private Function CheckNumColumnsCSV(ByVal strFilePathandName As String, ByVal NumCols As Integer) As DataTable
@@ -280,6 +280,10 @@ Partial Public Class ImportData
                 cnt_RowID = cnt_RowID + 1
             End Try
         Loop
+        If dt Is Nothing Then
+            dt = NewColumnCountTable()
+            dt.Rows.Add("1", NumCols, 0)
+        End If
 
         tfp.Dispose()
         Return dt

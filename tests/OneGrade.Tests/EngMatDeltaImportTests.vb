@@ -28,11 +28,13 @@ Public Class EngMatDeltaImportTests
     End Sub
 
     ' A CSV whose header has an unclosed quote: the column check reports it in the grid instead of failing the import.
-    ' The KS5 Pupil import of an empty file reports its missing columns the same way.
+    ' An empty file reports its missing columns the same way, in the KS5 Pupil import and the others.
     <Theory>
     <InlineData(GetType(EngMatImportData), "rbStudent", """StudentRef,Surname" & vbCrLf & "A1,Smith" & vbCrLf)>
     <InlineData(GetType(DeltaImportData), "rbEnrolmentInformation", """StudentRef,Value" & vbCrLf & "A1,1" & vbCrLf)>
     <InlineData(GetType(EngMatImportData), "rbKS5Pup", "")>
+    <InlineData(GetType(EngMatImportData), "rbStudent", "")>
+    <InlineData(GetType(DeltaImportData), "rbEnrolmentInformation", "")>
     Sub ImportOfABadCsvShowsItsColumnReport(screen As Type, import As String, content As String)
         OneGradeTests.WriteSettings()
         File.WriteAllText(csv, content)

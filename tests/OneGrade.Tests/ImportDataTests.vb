@@ -98,16 +98,18 @@ Public Class ImportDataTests
         Assert.Equal(12, b.ConnectTimeout)
     End Sub
 
-    ' The KS5 Pupil import of an empty CSV reports its missing columns in the grid instead of failing.
-    <Fact>
-    Sub EmptyKS5PupilCsvShowsItsColumnReport()
+    ' An empty CSV, in the KS5 Pupil import and the others, reports its missing columns in the grid instead of failing.
+    <Theory>
+    <InlineData("rbKS5Pup")>
+    <InlineData("rbStudent")>
+    Sub EmptyCsvShowsItsColumnReport(import As String)
         Dim csv = Path.GetTempFileName(), info As String = Nothing, gridRows As Integer = -1
         OneGradeTests.WriteSettings()
         Dim shown = OneGradeTests.RunUi(Sub()
                                             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
                                             Using f As New ImportData
                                                 f.Show()
-                                                EngMatDeltaImportTests.Find(Of RadioButton)(f, "rbKS5Pup").Checked = True
+                                                EngMatDeltaImportTests.Find(Of RadioButton)(f, import).Checked = True
                                                 EngMatDeltaImportTests.Find(Of RadioButton)(f, "rbCSV").Checked = True
                                                 EngMatDeltaImportTests.Find(Of TextBox)(f, "txtFilePathplusFile").Text = csv
                                                 EngMatDeltaImportTests.Click(EngMatDeltaImportTests.Find(Of Button)(f, "btnImportData"))
