@@ -403,6 +403,7 @@ Partial Public Class ImportData
         Me.lblProgressBar.Text = "Checking the number Of columns In the xls File (Student worksheet)."
         Dim dt As DataTable = Nothing
         Dim dt_Uncategorised_Data As New DataTable
+        Dim strReadError As String = Nothing
         Try
             Dim oledbconn As OleDb.OleDbConnection
             Dim adapter As OleDb.OleDbDataAdapter
@@ -422,6 +423,7 @@ Partial Public Class ImportData
                     oledbconn.Close()
                 Catch ex12 As Exception
                     ErrMsgbox.Show("There was a problem connecting to and reading from the Excel spreadsheet" & vbNewLine & ex8.Message & vbNewLine & ex12.Message, ex8.StackTrace & vbNewLine & ex12.StackTrace)
+                    strReadError = ex12.Message
                 End Try
             End Try
 
@@ -450,6 +452,13 @@ Partial Public Class ImportData
                 dcErrors.ReadOnly = True
                 dcErrors.Unique = False
                 dt.Columns.Add(dcErrors)
+            End If
+            If strReadError IsNot Nothing Then
+                Dim drErrors As DataRow = dt.NewRow
+                drErrors("RowNumber") = "1"
+                drErrors("ExpectedColumns") = "Malformed Row"
+                drErrors("ActualColumns") = strReadError
+                dt.Rows.Add(drErrors)
             End If
         Catch ex As Exception
             Dim drErrors As DataRow = dt.NewRow

@@ -98,27 +98,31 @@ Public Class ImportDataTests
         Assert.Equal(12, b.ConnectTimeout)
     End Sub
 
-    ' An empty CSV, in the KS5 Pupil import and the others, reports its missing columns in the grid instead of failing.
+    ' An empty CSV, in the KS5 Pupil import and the others, reports its missing columns in the grid instead of failing;
+    ' a spreadsheet that no provider opens shows its one error box, then the same report.
     <Theory>
-    <InlineData("rbKS5Pup")>
-    <InlineData("rbStudent")>
-    Sub EmptyCsvShowsItsColumnReport(import As String)
+    <InlineData("rbKS5Pup", "rbCSV", 0)>
+    <InlineData("rbStudent", "rbCSV", 0)>
+    <InlineData("rbStudent", "rbXLS", 1)>
+    Sub EmptyOrUnreadableFileShowsItsColumnReport(import As String, source As String, errorBoxes As Integer)
         Dim csv = Path.GetTempFileName(), info As String = Nothing, gridRows As Integer = -1
         OneGradeTests.WriteSettings()
         Dim shown = OneGradeTests.RunUi(Sub()
                                             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
                                             Using f As New ImportData
                                                 f.Show()
+                                                EngMatDeltaImportTests.OfferOneYear(f, "cboAcademicYearID")
                                                 EngMatDeltaImportTests.Find(Of RadioButton)(f, import).Checked = True
-                                                EngMatDeltaImportTests.Find(Of RadioButton)(f, "rbCSV").Checked = True
+                                                EngMatDeltaImportTests.Find(Of RadioButton)(f, source).Checked = True
                                                 EngMatDeltaImportTests.Find(Of TextBox)(f, "txtFilePathplusFile").Text = csv
+                                                EngMatDeltaImportTests.Find(Of TextBox)(f, "txtXLSFilePathplusFile").Text = csv
                                                 EngMatDeltaImportTests.Click(EngMatDeltaImportTests.Find(Of Button)(f, "btnImportData"))
                                                 info = EngMatDeltaImportTests.Find(Of Label)(f, "lblImportInformation").Text
                                                 gridRows = EngMatDeltaImportTests.Find(Of DataGridView)(f, "DataGridView1").Rows.Count
                                             End Using
                                         End Sub)
         File.Delete(csv)
-        Assert.DoesNotContain(shown, Function(s) s IsNot Nothing AndAlso s.StartsWith("There was a problem"))
+        Assert.Equal(errorBoxes, shown.Where(Function(s) s IsNot Nothing AndAlso s.StartsWith("There was a problem")).Count())
         Assert.StartsWith("The number of Columns in the selected datasource is incorrect", info)
         Assert.Equal(1, gridRows)
     End Sub
