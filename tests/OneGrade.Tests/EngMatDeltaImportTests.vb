@@ -56,14 +56,17 @@ Public Class EngMatDeltaImportTests
         Assert.Equal(1, gridRows)
     End Sub
 
-    ' A spreadsheet that no provider can open: the Delta screen's xls read shows its error and returns no table.
-    <Fact>
-    Sub DeltaXlsReadThatNoProviderOpensStopsAfterItsMessage()
+    ' A spreadsheet that no provider can open: each import screen's xls read shows its error and returns no table.
+    <Theory>
+    <InlineData(GetType(DeltaImportData))>
+    <InlineData(GetType(ImportData))>
+    <InlineData(GetType(EngMatImportData))>
+    Sub XlsReadThatNoProviderOpensStopsAfterItsMessage(screen As Type)
         OneGradeTests.WriteSettings()
         Dim result As Object = "not run"
         Dim shown = OneGradeTests.RunUi(Sub()
-                                            Using f As New DeltaImportData
-                                                result = GetType(DeltaImportData).GetMethod("ReadXLSFile", BindingFlags.NonPublic Or BindingFlags.Instance).
+                                            Using f = CType(Activator.CreateInstance(screen), Form)
+                                                result = screen.GetMethod("ReadXLSFile", BindingFlags.NonPublic Or BindingFlags.Instance).
                                                     Invoke(f, {csv & ".xls", "18/19", New List(Of List(Of String)) From {New List(Of String) From {"ID", "System.Int32", "10", "False"}}})
                                             End Using
                                         End Sub)
