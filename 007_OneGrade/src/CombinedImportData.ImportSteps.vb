@@ -456,10 +456,10 @@ Partial Public Class CombinedImportData
                 End If
 
 
-                ' An empty result after deduplicating counts as a failure. Deduplicated stays
-                ' False, so the label further down reports that the data has not been
-                ' deduplicated.
-                If DeduppedDT.Rows.Count > 0 Then
+                ' A failed (Nothing) or empty result after deduplicating counts as a failure.
+                ' Deduplicated stays False, so the label further down reports that the data has
+                ' not been deduplicated.
+                If DeduppedDT IsNot Nothing AndAlso DeduppedDT.Rows.Count > 0 Then
                     'Show deduplicated table
                     Deduplicated = True
                 Else
