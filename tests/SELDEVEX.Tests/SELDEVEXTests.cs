@@ -182,6 +182,37 @@ public class SELDEVEXTests
     }
 
     [Fact]
+    public void ConnectionCheckSendsTheLoggedInAccessToken()
+    {
+        SetContextWithSession("http://localhost/Home/CheckConnectionToMicrosoftGraphWebsite", "");
+        SessionHelper.SetSessionValue(SessionHelper.SessionVariable.Office365AccessToken, "token1");
+        SessionHelper.SetSessionValue(SessionHelper.SessionVariable.Office365AccessTokenExpiryDate, DateTime.Now.AddHours(1).ToString());
+        int port = new Random().Next(20000, 40000);
+        var graph = new System.Net.HttpListener();
+        graph.Prefixes.Add("http://127.0.0.1:" + port + "/v1.0/");
+        graph.Start();
+        string graphUrl = Office365.MicrosoftGraphURL;
+        try
+        {
+            Office365.MicrosoftGraphURL = "http://127.0.0.1:" + port + "/v1.0/";
+            graph.BeginGetContext(ar =>
+            {
+                var call = graph.EndGetContext(ar);
+                byte[] body = System.Text.Encoding.UTF8.GetBytes(call.Request.Headers["Authorization"] == "Bearer token1" ? "{\"value\":[]}" : "{\"error\":{\"code\":\"InvalidAuthenticationToken\"}}");
+                call.Response.OutputStream.Write(body, 0, body.Length);
+                call.Response.Close();
+            }, null);
+            Office365.CheckConnectionToMicrosoftGraphWebsite();
+            Assert.Equal("True", ApplicationHelper.GetApplicationValue(ApplicationHelper.ApplicationVariable.Office365ConnectionValid));
+        }
+        finally
+        {
+            Office365.MicrosoftGraphURL = graphUrl;
+            graph.Close();
+        }
+    }
+
+    [Fact]
     public void NewDatasourcePasswordIsEncryptedOnlyOnceOnAdd()
     {
         var datasource = new vImportDatasourceView { Server = "localhost", DatabaseName = "MIS", Username = "import", Password = Security.EncrytPassword("Sql!pass") };

@@ -169,6 +169,7 @@ namespace SELDEVEX {
 
             try {
                 System.Net.Http.HttpClient httpClient = new System.Net.Http.HttpClient();
+                httpClient.DefaultRequestHeaders.Add("Authorization", "Bearer " + FindAccessToken());
                 string graphUrl = MicrosoftGraphURL;
 
                 JObject json = JObject.Parse((httpClient.GetAsync(graphUrl)).Result.Content.ReadAsStringAsync().Result);
