@@ -25,6 +25,7 @@ Partial Public Class CombinedImportData
                 EnableDisableSaveSettingsBtn()
                 rbSQLServer.Enabled = True
                 rbXLS.Enabled = False
+                rbCSV.Enabled = Not rbStudentImage.Checked
                 rbFolder.Enabled = Not rbStudentImage.Checked
                 lblL3VAInfo.Visible = False
                 ImgInformation.Visible = False

@@ -98,6 +98,24 @@ Public Class ImportDataTests
         Assert.Equal(12, b.ConnectTimeout)
     End Sub
 
+    ' The Combined Import screen's Student Image import takes its data from SQL Server alone; another import type picked
+    ' after it offers CSV and Folder again.
+    <Fact>
+    Sub CombinedImportOffersCsvAndFolderAgainAfterStudentImage()
+        Dim enabled As Boolean() = Nothing
+        OneGradeTests.WriteSettings()
+        OneGradeTests.RunUi(Sub()
+                                Using f As New CombinedImportData
+                                    f.Show()
+                                    EngMatDeltaImportTests.Find(Of RadioButton)(f, "rbStudentImage").Checked = True
+                                    EngMatDeltaImportTests.Find(Of RadioButton)(f, "rbSQLServer").Checked = True
+                                    EngMatDeltaImportTests.Find(Of RadioButton)(f, "rbStudent").Checked = True
+                                    enabled = {"rbCSV", "rbSQLServer", "rbFolder"}.Select(Function(n) EngMatDeltaImportTests.Find(Of RadioButton)(f, n).Enabled).ToArray()
+                                End Using
+                            End Sub)
+        Assert.Equal({True, True, True}, enabled)
+    End Sub
+
     ' An empty CSV, in the KS5 Pupil import and the others, reports its missing columns in the grid instead of failing;
     ' a spreadsheet that no provider opens shows its one error box, then the same report.
     <Theory>
