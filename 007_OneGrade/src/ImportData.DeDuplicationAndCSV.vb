@@ -543,9 +543,10 @@ Partial Public Class ImportData
 
         Catch ex As Exception
             ' Any exception ends the routine here. The wait cursor is reset, and the function
-            ' returns whatever result was last assigned. Rows removed before the failure stay
+            ' returns False, even after a finished pass. Rows removed before the failure stay
             ' removed.
             Cursor.Current = Cursors.Default
+            DeDuplicateImportData = False
         End Try
     End Function
 
