@@ -32,6 +32,7 @@ Public Class EngMatDeltaImportTests
     <Theory>
     <InlineData(GetType(EngMatImportData), "rbStudent", """StudentRef,Surname" & vbCrLf & "A1,Smith" & vbCrLf)>
     <InlineData(GetType(DeltaImportData), "rbEnrolmentInformation", """StudentRef,Value" & vbCrLf & "A1,1" & vbCrLf)>
+    <InlineData(GetType(ImportData), "rbStudent", """StudentRef,Surname" & vbCrLf & "A1,Smith" & vbCrLf)>
     <InlineData(GetType(EngMatImportData), "rbKS5Pup", "")>
     <InlineData(GetType(EngMatImportData), "rbStudent", "")>
     <InlineData(GetType(DeltaImportData), "rbEnrolmentInformation", "")>
