@@ -417,9 +417,13 @@ Public Class Home
 
     Private Sub btnOpenOneGradePlus_Click(sender As Object, e As EventArgs) Handles btnOpenOneGradePlus.Click
         ' COALESCE falls back only on NULL, so an empty stored value is passed to Process.Start
-        ' unchanged.
+        ' unchanged, which fails and is shown in the error box.
         Dim OPCURL As String = GetSingleSQLStringValue("SELECT COALESCE(SystemSettingValue,DefaultValue) FROM SystemSettingValue WHERE SystemSettingName = 'OneGradePlus Root URL'")
-        Process.Start(OPCURL)
+        Try
+            Process.Start(OPCURL)
+        Catch ex As Exception
+            ErrMsgbox.Show("There was a problem opening OneGrade Plus." & vbCrLf & "Ensure the OneGradePlus Root URL is correct (System Values screen)." & vbCrLf & ex.Message, ex.StackTrace)
+        End Try
     End Sub
 
     ''' <summary>

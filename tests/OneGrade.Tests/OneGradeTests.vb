@@ -102,6 +102,19 @@ Public Class OneGradeTests
         Assert.Equal("OneGrade", conn.DatabaseName)
     End Sub
 
+    ' An unset OneGradePlus URL (read here as "", as for an empty stored value) is reported, not thrown from the click.
+    <Fact>
+    Sub OpenOneGradePlusWithNoUrlShowsTheErrorBox()
+        WriteSettings()
+        Dim shown = RunUi(Sub()
+                              Using f As New Home
+                                  f.Show()
+                                  EngMatDeltaImportTests.Click(f.Controls.Find("btnOpenOneGradePlus", True)(0))
+                              End Using
+                          End Sub)
+        Assert.Contains(shown, Function(s) s IsNot Nothing AndAlso s.StartsWith("There was a problem opening OneGrade Plus."))
+    End Sub
+
     <Theory>
     <InlineData("NOTAKEY")>
     <InlineData("NOT A LICENCE KEY")>
