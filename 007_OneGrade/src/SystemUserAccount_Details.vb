@@ -8,6 +8,7 @@ Public Class SystemUserAccount_Details
     Private strSurname As String = ""
     Private strForenames As String = ""
     Private strPassword As String = ""
+    Private strUnreadPassword As String = ""
     Private blnIsLocked As Boolean = False
     Private intID As Integer = 0
     Private DataAction As Integer
@@ -259,7 +260,7 @@ Public Class SystemUserAccount_Details
                         command.Parameters("@Forenames").Value = txtForeNames.Text.ToString
                         command.Parameters.Add("@Password", SqlDbType.VarChar)
                         Try
-                            command.Parameters("@Password").Value = IIf(String.IsNullOrWhiteSpace(txtPassword.Text), "", EncryptDecrypt.Encrypt(txtPassword.Text))
+                            command.Parameters("@Password").Value = IIf(String.IsNullOrWhiteSpace(txtPassword.Text), strUnreadPassword, EncryptDecrypt.Encrypt(txtPassword.Text))
                         Catch ex As Exception
                             MsgBox("The password could not be saved." & vbCrLf & ex.Message, MsgBoxStyle.Information, "Problem Saving Password")
                             command.Parameters("@Password").Value = ""
@@ -302,6 +303,7 @@ Public Class SystemUserAccount_Details
                             strSurname = reader("Surname").ToString
                             strForenames = reader("Forenames").ToString
                             strPassword = reader("Password").ToString
+                            strUnreadPassword = ""
                             blnIsLocked = reader("IsLocked")
                             intID = reader("ID")
                         End While
@@ -327,6 +329,9 @@ Public Class SystemUserAccount_Details
                 Catch ex As Exception
                     MsgBox("The password could not be retrived and decrypted from the database." & vbCrLf & ex.Message, MsgBoxStyle.Information, "Password Reading Problem")
                     txtPassword.Text = ""
+                    ' The blank box stands for the stored password, which UpdateData keeps.
+                    strUnreadPassword = strPassword
+                    strPassword = ""
                 End Try
             End If
         End If

@@ -28,6 +28,24 @@ Public Class SettingsAndAccountFormTests
         Assert.NotEqual("The record was saved successfully", listMessage)
     End Sub
 
+    ' A stored password that can't be decrypted (here one kept as plain text) leaves the box blank; closing untouched asks nothing.
+    <Fact>
+    Sub UndecryptablePasswordLeftBlankIsNoChange()
+        OneGradeTests.WriteSettings()
+        Dim shown = OneGradeTests.RunUi(Sub()
+                                            Using f As New SystemUserAccount_Details
+                                                f.Show()
+                                                Dim field = Function(name As String) GetType(SystemUserAccount_Details).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+                                                field("strPassword").SetValue(f, "secret!") ' as LoadData's read leaves the record
+                                                field("intID").SetValue(f, 1)
+                                                GetType(SystemUserAccount_Details).GetMethod("LoadData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {1})
+                                                f.Close()
+                                            End Using
+                                        End Sub)
+        Assert.Contains(shown, Function(s) s IsNot Nothing AndAlso s.StartsWith("The password could not be retrived"))
+        Assert.DoesNotContain("Are you sure you wish to close?", shown)
+    End Sub
+
     ' A month-first culture (en-US) with start and end days after the 12th: closing compares the dates and asks.
     <Fact>
     Sub JobScheduleDatesAfterTheTwelfthAreComparedOnAMonthFirstCulture()
