@@ -513,6 +513,9 @@ Public Class StaffAccount_Details
                     txtForeNames.Text = ""
                     txtEmailAddress.Text = ""
                     chkEnabled.Checked = True
+                    ' The list is read again without the user just linked, and nothing is selected.
+                    Loadcbo()
+                    cboUserID.SelectedValue = DBNull.Value
 
                     TimerDisplay.Interval = 4000
                     lblSaveInfo.Text = "The record was saved successfully"
