@@ -12,6 +12,7 @@ Public Class UserAccount_Details
     Dim strSurname As String = ""
     Dim strForenames As String = ""
     Dim strPassword As String = ""
+    Dim strUnreadPassword As String = ""
     Dim strEmailAddress As String = ""
     Dim blnEnabled As Boolean = True
     Dim PermissionGroupTypeID As Integer = 0
@@ -513,7 +514,7 @@ Public Class UserAccount_Details
 
                         cmd.Parameters.Add("@Password", SqlDbType.VarChar)
                         Try
-                            cmd.Parameters("@Password").Value = IIf(String.IsNullOrWhiteSpace(txtPassword.Text), "", "ENCRYPTED:" + EncryptDecrypt.Encrypt(txtPassword.Text))
+                            cmd.Parameters("@Password").Value = IIf(String.IsNullOrWhiteSpace(txtPassword.Text), strUnreadPassword, "ENCRYPTED:" + EncryptDecrypt.Encrypt(txtPassword.Text))
                             'If the Encrypt function fails, the record is saved without a password.
 
                         Catch ex As Exception
@@ -686,6 +687,7 @@ Public Class UserAccount_Details
                             strForenames = (readercommand("Forenames").ToString())
                             strEmailAddress = (readercommand("EmailAddress").ToString())
                             strPassword = (readercommand("Password").ToString())
+                            strUnreadPassword = ""
                             blnEnabled = CBool(readercommand("Enabled"))
                             intID = CInt(readercommand("UserID"))
 
@@ -734,6 +736,9 @@ Public Class UserAccount_Details
                 Catch ex As Exception
                     MsgBox("The password could not be retrived and decrypted from the database." + vbCrLf + ex.Message, MsgBoxStyle.Information, "Password Reading Problem")
                     txtPassword.Text = ""
+                    ' The blank box stands for the stored password, which UpdateData keeps.
+                    strUnreadPassword = strPassword
+                    strPassword = ""
                 End Try
             End If
         End If

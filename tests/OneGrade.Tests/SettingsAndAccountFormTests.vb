@@ -29,16 +29,18 @@ Public Class SettingsAndAccountFormTests
     End Sub
 
     ' A stored password that can't be decrypted (here one kept as plain text) leaves the box blank; closing untouched asks nothing.
-    <Fact>
-    Sub UndecryptablePasswordLeftBlankIsNoChange()
+    <Theory>
+    <InlineData(GetType(SystemUserAccount_Details))>
+    <InlineData(GetType(UserAccount_Details))>
+    Sub UndecryptablePasswordLeftBlankIsNoChange(formType As Type)
         OneGradeTests.WriteSettings()
         Dim shown = OneGradeTests.RunUi(Sub()
-                                            Using f As New SystemUserAccount_Details
+                                            Using f As Form = Activator.CreateInstance(formType)
                                                 f.Show()
-                                                Dim field = Function(name As String) GetType(SystemUserAccount_Details).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+                                                Dim field = Function(name As String) formType.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
                                                 field("strPassword").SetValue(f, "secret!") ' as LoadData's read leaves the record
                                                 field("intID").SetValue(f, 1)
-                                                GetType(SystemUserAccount_Details).GetMethod("LoadData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {1})
+                                                formType.GetMethod("LoadData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {1})
                                                 f.Close()
                                             End Using
                                         End Sub)
