@@ -541,8 +541,8 @@ Partial Public Class EngMatImportData
         mTextFileParser.TextFieldType = FileIO.FieldType.Delimited
         mTextFileParser.SetDelimiters(",")
         dt = Nothing
-        ' Any exception while handling one record drops that record without notice, and reading
-        ' goes on with the next.
+        ' Any exception while handling one record closes the file and goes on to the caller, which
+        ' shows it and stops the import.
         Do Until mTextFileParser.EndOfData
             Dim mNewRow As DataRow
             Dim strRowArray() As String
@@ -562,8 +562,8 @@ Partial Public Class EngMatImportData
                     If dt Is Nothing Then
 
                         ' The table is built from the first record, so its field count fixes the
-                        ' columns. A later record with more fields throws and is skipped. One with
-                        ' fewer fields leaves the remaining columns DBNull.
+                        ' columns. A later record with more fields throws. One with fewer fields
+                        ' leaves the remaining columns DBNull.
                         dt = New DataTable("TextFileTable")
                         Dim mColumn As New DataColumn
                         With mColumn
@@ -614,8 +614,7 @@ Partial Public Class EngMatImportData
 
                     If ImportID = 7 Or ImportID = 5 Then
                         ' For imports 7 and 5, ImportSpec(1) must be named AcademicYearID.
-                        ' Otherwise this assignment throws, and every record is dropped by the
-                        ' Catch below.
+                        ' Otherwise this assignment throws on the first record.
                         mNewRow("AcademicYearID") = AcademicYearIDcsv
                     End If
 
@@ -654,7 +653,8 @@ Partial Public Class EngMatImportData
 
                 End If
             Catch ex As Exception
-
+                mTextFileParser.Dispose()
+                Throw
             End Try
         Loop
 

@@ -75,6 +75,29 @@ Public Class EngMatDeltaImportTests
         Assert.Null(result)
     End Sub
 
+    ' A record that a CSV read can't take once the column check has passed (here a value over 5000 characters; in the
+    ' KS5 Pupil reads, whose check counts only the header, also a malformed or longer record) goes on to the screen's
+    ' error box instead of being left out of the import without notice.
+    <Theory>
+    <InlineData(GetType(EngMatImportData), "rbStudent", "ReadCSVFile")>
+    Sub CsvReadPassesOnARecordItCannotTake(screen As Type, import As String, reader As String)
+        OneGradeTests.WriteSettings()
+        File.WriteAllText(csv, "StudentRef,Surname" & vbCrLf & "A1," & New String("x"c, 5001) & vbCrLf)
+        Dim spec As New List(Of List(Of String)) From {New List(Of String) From {"ID"}, New List(Of String) From {"StudentRef"}, New List(Of String) From {"Surname"}}
+        Dim failure As Exception = Nothing
+        OneGradeTests.RunUi(Sub()
+                                Using f = CType(Activator.CreateInstance(screen), Form)
+                                    Find(Of RadioButton)(f, import).Checked = True
+                                    Try
+                                        screen.GetMethod(reader, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {csv, "18/19", spec})
+                                    Catch ex As TargetInvocationException
+                                        failure = ex.InnerException
+                                    End Try
+                                End Using
+                            End Sub)
+        Assert.IsAssignableFrom(Of ArgumentException)(failure)
+    End Sub
+
     ' With no year chosen the transfer asks for one; with a year and no database, its first step shows its own error.
     <Fact>
     Sub MarkbookTransferAsksForAYearAndReportsAFailedConnection()
