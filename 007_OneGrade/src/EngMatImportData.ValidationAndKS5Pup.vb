@@ -709,8 +709,8 @@ Partial Public Class EngMatImportData
 
                     NumCols = currentField.GetUpperBound(0)
                     ' A record with more fields than the header throws here, and the catch below
-                    ' skips the whole record without notice. Fewer fields leave the remaining
-                    ' columns empty.
+                    ' closes the file and passes it on to the caller. Fewer fields leave the
+                    ' remaining columns empty.
                     For j = 0 To NumCols
                         dr.Item(j + 2) = currentField(j).ToString
                     Next
@@ -737,6 +737,8 @@ Partial Public Class EngMatImportData
 
 
             Catch ex As Exception
+                fileReader.Dispose()
+                Throw
             End Try
         Loop
         If dt Is Nothing Then
