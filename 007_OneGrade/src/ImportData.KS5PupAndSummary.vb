@@ -100,8 +100,8 @@ Partial Public Class ImportData
                     For j As Integer = 0 To k
 
                         ' Fields are shifted by two because ID and AcademicYearID take columns 0
-                        ' and 1. A row with more fields than the header throws here, the outer
-                        ' Catch swallows it, and that row is dropped without notice.
+                        ' and 1. A row with more fields than the header throws here, and the
+                        ' outer Catch closes the file and passes it on to the caller.
                         DataRow(j + 2) = currentRow(j).ToString()
 
                     Next
@@ -133,7 +133,9 @@ Partial Public Class ImportData
 
                 End If
             Catch ex As Exception
-                'This catches any problems with the length of the line being greater than a 2000 which errors the import bottoms out
+                'A line that can't be read or doesn't fit the table stops the import: the caller shows the error
+                MyReader.Dispose()
+                Throw
             End Try
         End While
         If ImportTable Is Nothing Then
