@@ -360,8 +360,8 @@ Partial Public Class DeltaImportData
         Dim skipFirstRow As Boolean = True
         '
         While Not (MyReader.EndOfData)
-            ' Any read or parse error for a record, such as a malformed line, discards that record
-            ' and reading carries on with the next one.
+            ' Any read or parse error for a record, such as a malformed line, closes the file and
+            ' goes on to the caller.
             Try
                 Dim currentField As String
                 '
@@ -427,8 +427,8 @@ Partial Public Class DeltaImportData
                         '
                         currentField = FieldValue(x).ToString
                         ' Fields fill from column 2 onward after ID and AcademicYearID. A record
-                        ' with more fields than the header throws here and is dropped by the
-                        ' Catch. A record with fewer fields leaves the remaining columns DBNull.
+                        ' with more fields than the header throws here and the Catch passes it
+                        ' on. A record with fewer fields leaves the remaining columns DBNull.
                         row(x + 2) = currentField
                     Next
                     If curRowCount = 1 And skipFirstRow = True Then
@@ -455,7 +455,8 @@ Partial Public Class DeltaImportData
                 End If
 
             Catch ex As Exception
-
+                MyReader.Dispose()
+                Throw
             End Try
         End While
 

@@ -82,6 +82,7 @@ Public Class EngMatDeltaImportTests
     <InlineData(GetType(EngMatImportData), "rbStudent", "ReadCSVFile")>
     <InlineData(GetType(EngMatImportData), "rbKS5Pup", "ReadCSVFile_KS5Pup")>
     <InlineData(GetType(ImportData), "rbKS5Pup", "ReadCSVFile_KS5Pup")>
+    <InlineData(GetType(DeltaImportData), "rbEnrolmentInformation", "ReadCSVFile_KS5Pup")>
     Sub CsvReadPassesOnARecordItCannotTake(screen As Type, import As String, reader As String)
         OneGradeTests.WriteSettings()
         File.WriteAllText(csv, "StudentRef,Surname" & vbCrLf & "A1," & New String("x"c, 5001) & vbCrLf)
