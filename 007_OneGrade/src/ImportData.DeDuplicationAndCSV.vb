@@ -552,8 +552,8 @@ Partial Public Class ImportData
 
     ''' <summary>
     ''' Reads a comma-separated file into a table of string columns. An ID column comes first, and
-    ''' the rest are named from ImportSpec entries starting at index 1. Records that fail to parse
-    ''' or to fit the table are skipped. If the file yields no records, the result is Nothing.
+    ''' the rest are named from ImportSpec entries starting at index 1. A record that fails to parse
+    ''' or to fit the table throws. If the file yields no records, the result is Nothing.
     ''' </summary>
     Private Function ReadCSVFile(strFilePathandName As String, AcademicYearIDcsv As String, ImportSpec As List(Of List(Of String))) As DataTable
 
@@ -626,7 +626,7 @@ Partial Public Class ImportData
                             dc.ColumnName = ImportSpec(i + 1)(0)
                             dc.Caption = ImportSpec(i + 1)(0)
                             ' A field longer than 5000 characters throws when assigned, and the
-                            ' Catch below drops that record.
+                            ' Catch below passes that on to the caller.
                             dc.MaxLength = 5000
                             dc.ReadOnly = False
                             dc.Unique = False
@@ -635,8 +635,7 @@ Partial Public Class ImportData
                     End If
                     Dim dr As DataRow = dt.NewRow
                     ' IDs count every record read, starting at 1. For ImportID 5 and 7 the header
-                    ' record uses 1, so data rows start at 2. A record that throws before the
-                    ' counter moves does not use up a number.
+                    ' record uses 1, so data rows start at 2.
                     dr("ID") = rowcounter
                     If ImportID = 7 Or ImportID = 5 Then
                         dr("AcademicYearID") = AcademicYearIDcsv
@@ -676,7 +675,8 @@ Partial Public Class ImportData
                 End If
 
             Catch ex As Exception
-
+                MyReader.Dispose()
+                Throw
             End Try
 
         End While

@@ -81,6 +81,7 @@ Public Class EngMatDeltaImportTests
     <Theory>
     <InlineData(GetType(EngMatImportData), "rbStudent", "ReadCSVFile")>
     <InlineData(GetType(EngMatImportData), "rbKS5Pup", "ReadCSVFile_KS5Pup")>
+    <InlineData(GetType(ImportData), "rbStudent", "ReadCSVFile")>
     <InlineData(GetType(ImportData), "rbKS5Pup", "ReadCSVFile_KS5Pup")>
     <InlineData(GetType(DeltaImportData), "rbEnrolmentInformation", "ReadCSVFile_KS5Pup")>
     Sub CsvReadPassesOnARecordItCannotTake(screen As Type, import As String, reader As String)
