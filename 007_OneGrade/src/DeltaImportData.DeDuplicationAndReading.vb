@@ -231,8 +231,8 @@ Partial Public Class DeltaImportData
         dtParser.SetDelimiters(",")
         Dim dt As DataTable = Nothing
         While Not dtParser.EndOfData
-            ' Any line that fails to parse or to fill its row is skipped without being reported.
-            ' CheckNumColumnsCSV is where malformed lines are reported.
+            ' A line that fails to parse or to fill its row closes the file and goes on to the
+            ' caller, which shows it. CheckNumColumnsCSV is where malformed lines are reported.
             Try
                 ' Read current line fields, pointer moves to the next line.
                 Dim dtFields As String() = dtParser.ReadFields()
@@ -275,8 +275,8 @@ Partial Public Class DeltaImportData
                         dr("AcademicYearID") = AcademicYearIDcsv
                     End If
                     ' Each line uses its own field count. A line with more fields than the first
-                    ' line names a column that does not exist, so it fails and is skipped by the
-                    ' outer Catch.
+                    ' line names a column that does not exist, so it fails and the outer Catch
+                    ' passes that on.
                     numberOfColumns = dtFields.GetUpperBound(0)
                     For I = 0 To numberOfColumns
                         If ImportID = 7 Or ImportID = 5 Then
@@ -302,6 +302,8 @@ Partial Public Class DeltaImportData
                     End Try
                 End If
             Catch ex As Exception
+                dtParser.Dispose()
+                Throw
             End Try
         End While
         dtParser.Dispose()

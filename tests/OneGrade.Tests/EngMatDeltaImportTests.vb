@@ -83,6 +83,7 @@ Public Class EngMatDeltaImportTests
     <InlineData(GetType(EngMatImportData), "rbKS5Pup", "ReadCSVFile_KS5Pup")>
     <InlineData(GetType(ImportData), "rbStudent", "ReadCSVFile")>
     <InlineData(GetType(ImportData), "rbKS5Pup", "ReadCSVFile_KS5Pup")>
+    <InlineData(GetType(DeltaImportData), "rbEnrolmentInformation", "ReadCSVFile")>
     <InlineData(GetType(DeltaImportData), "rbEnrolmentInformation", "ReadCSVFile_KS5Pup")>
     Sub CsvReadPassesOnARecordItCannotTake(screen As Type, import As String, reader As String)
         OneGradeTests.WriteSettings()
